@@ -1,0 +1,49 @@
+Partial Class talderexDBUpdate
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents tlpForm As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents pnlMenu As System.Windows.Forms.Panel
+    Friend WithEvents lnklblExit_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnklblStructure_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents pnlLog As System.Windows.Forms.Panel
+    Friend WithEvents rtbLog As System.Windows.Forms.RichTextBox
+    Friend WithEvents rtbErrorLog As System.Windows.Forms.RichTextBox
+    Friend WithEvents pnlConfirmation As System.Windows.Forms.Panel
+    Friend WithEvents lnklblProceed As System.Windows.Forms.LinkLabel
+    Friend WithEvents lblPW As System.Windows.Forms.Label
+    Friend WithEvents txtConfirm As System.Windows.Forms.TextBox
+    Friend WithEvents pb1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents pb2 As System.Windows.Forms.ProgressBar
+    Friend WithEvents lnklblSynckTracking_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnklblCreateSingleDb_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnkLblCreateSyncDbs_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnklblSyncDefTbl_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents tbSingleDBName As System.Windows.Forms.TextBox
+    Friend WithEvents lnklblExportDatastoSingledb_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnklblResetDefaults_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnklblAutono_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnklblExecuteScript_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents FolderBrowserDialog1 As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents lnklblDropTriggers_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnklblSno_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnklblVersion_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnklblRemovePartition_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnklblAIRemove_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnklblRestore_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnklblDump_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents dgvSchema As System.Windows.Forms.DataGridView
+    Friend WithEvents dgvTable As System.Windows.Forms.DataGridView
+    Friend WithEvents btnBackUp_Highlight As System.Windows.Forms.Button
+    Friend WithEvents btnSelectTo_Highlight As System.Windows.Forms.Button
+    Friend WithEvents lblToPath As System.Windows.Forms.Label
+    Friend WithEvents txtToPath As System.Windows.Forms.TextBox
+    Friend WithEvents chkboxTriggers As System.Windows.Forms.CheckBox
+    Friend WithEvents chkboxEvents As System.Windows.Forms.CheckBox
+    Friend WithEvents chkboxRoutines As System.Windows.Forms.CheckBox
+    Friend WithEvents lnklblBrTno_Font_7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents grpboxOption As System.Windows.Forms.GroupBox
+    Friend WithEvents pnlWBControls As System.Windows.Forms.Panel
+    Friend WithEvents pnlWBActions As System.Windows.Forms.Panel
+    Friend WithEvents txtTable As System.Windows.Forms.TextBox
+End Class
