@@ -1209,6 +1209,17 @@ Public Class lstMasterCodeList
     End Sub
 #End Region
 
+    Private Sub lstMasterCodeList_MouseDown(sender As Object, e As MouseEventArgs)
+        Try
+            ' Joined in New; starts the drag that MouseMove follows, from the grabbed point.
+            allowCoolMove = True
+            myCoolPoint = New Point(e.X, e.Y)
+            Cursor = Cursors.SizeAll
+        Catch ex As Exception
+            renriZaVariables.talderexErrorHandler(ex)
+        End Try
+    End Sub
+
     Private Sub lstMasterCodeList_MouseMove(sender As Object, e As MouseEventArgs) Handles MyBase.MouseMove
         Try
             ' Moves the control by the pointer's offset from where the drag began. With X at 100,

@@ -156,6 +156,17 @@ Partial Public Class optionlist
 
 #Region "FormEvents"
 
+    Private Sub optionlist_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+        Try
+            ' Starts the drag that MouseMove follows, from the grabbed point.
+            allowCoolMove = True
+            myCoolPoint = New Point(e.X, e.Y)
+            Me.Cursor = Cursors.SizeAll
+        Catch ex As Exception
+            renriZaVariables.talderexErrorHandler(ex)
+        End Try
+    End Sub
+
     Private Sub optionlist_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         Try
             If allowCoolMove Then

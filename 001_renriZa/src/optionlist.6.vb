@@ -4,8 +4,6 @@ Imports CrystalDecisions.CrystalReports.Engine
 Partial Public Class optionlist
     Inherits System.Windows.Forms.UserControl
 
-    Public Property varChanged As Boolean
-
     Private Sub dgvCurrent_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dgvCurrent.KeyDown
         Try
             Select Case e.KeyCode

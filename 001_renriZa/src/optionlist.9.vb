@@ -1,8 +1,6 @@
 Partial Public Class optionlist
     Inherits System.Windows.Forms.UserControl
 
-    Private Property talderexDbsTool As talderexDatabaseTools
-
     ''' <summary>
     ''' Binds the current and option grids for groupString and idString as a side effect of reading.
     ''' Returns True on success, or False after the error handler reports an exception, which leaves

@@ -12,7 +12,7 @@ Partial Public Class talderexMdiParent
     Public WithEvents pgText As System.Windows.Forms.ToolStripStatusLabel
     Public WithEvents ep1 As System.Windows.Forms.ErrorProvider
     Public WithEvents ToolTipMdi As System.Windows.Forms.ToolTip
-    Public WithEvents optionlist1 As renriZa.optionlist
+    Public WithEvents optionlist1 As New renriZa.optionlist
 
     ''' <summary>
     '''  THIS FILE IS PART 3 OF THE SAME FILE - THIS IS REQUIRED TO REDUCE THE CODE LINES IN ONE FILE TO OPTIMISE

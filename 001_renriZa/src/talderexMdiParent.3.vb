@@ -5,7 +5,7 @@ Partial Public Class talderexMdiParent
     Inherits System.Windows.Forms.Form
 
     Private talderexGV As New renriZaVariables
-    Public lstMasterCodeList1 As New lstMasterCodeList, optionlist1 As New optionlist
+    Public lstMasterCodeList1 As New lstMasterCodeList
     Public mdiFrmCall As String() = {"", ""}
     Public menulist As New List(Of talderexRAFiles)
     Public editList As New List(Of talderexRAFiles)

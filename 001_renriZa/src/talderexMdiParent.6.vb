@@ -184,7 +184,7 @@ Partial Public Class talderexMdiParent
                     pnlFavourite.Visible = False
             End Select
             Dim mList = From m In menulist
-              Where m.fldCode = "menuBar" And Not (m.fldGroup = "mpTab")
+              Where m.fldValue.Split(",")(0) = "menuBar" And Not (m.fldGroup = "mpTab")
               Order By m.fldDescription
             For Each tabObj As talderexRAFiles In mList
                 Dim tabsSplit() As String
@@ -214,7 +214,7 @@ Partial Public Class talderexMdiParent
             Next
 
             Dim menuBar = From m In menulist
-               Where m.fldCode = "menuBar" And Not (m.fldGroup = "mpTab")
+               Where m.fldValue.Split(",")(0) = "menuBar" And Not (m.fldGroup = "mpTab")
                Order By m.fldDescription
 
             ' Each menuBar record becomes one top-level menu, and it is added even when none of
@@ -225,7 +225,7 @@ Partial Public Class talderexMdiParent
                 ' A menuItem whose fldGroup equals its fldDescription is a parent entry. Its
                 ' children are the menuItems where the two fields differ.
                 Dim parentItems = From d In distList
-                  Where d.fldCode = "menuItem" And d.fldGroup = d.fldDescription
+                  Where d.fldValue.Split(",")(0) = "menuItem" And d.fldGroup = d.fldDescription
                   Order By d.fldDescription
 
                 For Each subObj In parentItems
@@ -293,7 +293,7 @@ Partial Public Class talderexMdiParent
                         ' leaves it with an empty dropdown.
                         distList = talderexGV.talderexListObject(menulist, "=", "List", subObj.fldGroup, "", "", "", subObj.fldId)
                         Dim childItem = From c In distList
-                          Where c.fldCode = "menuItem" And Not (c.fldGroup = c.fldDescription)
+                          Where c.fldValue.Split(",")(0) = "menuItem" And Not (c.fldGroup = c.fldDescription)
                           Order By c.fldDescription
 
                         For Each cmenuObj In childItem

@@ -29,8 +29,8 @@ Partial Public Class talderexMdiParent
             Select Case mdiFrmCall(0)
                 Case "0030", "0031", "0035", "6801", "SR01", "J001", "0032", "0033"
                     'Update yearend if yes enable consolidate to talderex year and chart of accounts
-                    updatePost = ovipnClass.get_talderexExecuteSQL("UPDATE " & talderexGV.get_talderexDatabaseName("talderex", False, "") & "." & _
-                                                           talderexGV.get_talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", "0011", "", "TableFinancialYear", "", "") & " " & _
+                    updatePost = ovipnClass.talderexExecuteSQL("UPDATE " & talderexGV.talderexDatabaseName("talderex", False, "") & "." & _
+                                                           talderexGV.talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", "0011", "", "TableFinancialYear", "", "") & " " & _
                                                            "SET `flddescription`= 'SYNC," & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("counterNo") & "") & "' WHERE " & _
                                                            "fldtype = '" & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("companyId") & "") & "' AND " & _
                                                            "fldid = '" & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("databaseYear") & "") & "'", 0, False)
@@ -40,7 +40,7 @@ Partial Public Class talderexMdiParent
             Select Case mdiFrmCall(0)
                 Case "0030", "0031", "0035", "6801", "SR01", "J001"
                     'Load class object
-                    cipnClass = talderexGV.talderexClassName("6519", "galreniaPostingMethods")
+                    cipnClass = talderexGV.galreniaReflection("6519", "galreniaPostingMethods")
 
                     'Create Instance
                     ovipnObject = Activator.CreateInstance(cipnClass)
@@ -51,15 +51,15 @@ Partial Public Class talderexMdiParent
                     Dim postSettingValue As String = Nothing
 
                     'Extended Posting
-                    postSP = talderexGV.get_talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", "0034", "", "TableDefaults", "", "")
+                    postSP = talderexGV.talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", "0034", "", "TableDefaults", "", "")
                     ' The text before the first underscore names the database, and the full value
                     ' stays as the table. For example, "acc_defaults" becomes "<database for
                     ' acc>.acc_defaults".
-                    postSP = talderexGV.get_talderexDatabaseName(postSP.Split("_")(0), False, "") & "." & postSP
+                    postSP = talderexGV.talderexDatabaseName(postSP.Split("_")(0), False, "") & "." & postSP
 
                     Select Case mdiFrmCall(0)
                         Case "0030"
-                            postSettingValue = ovipnClass.get_talderexScalarDataValue("fldvalue", postSP, "fldgroup = '0034' AND flddescription = 'Accounts Bulk Post SP'", False)
+                            postSettingValue = ovipnClass.talderexScalarDataValue("fldvalue", postSP, "fldgroup = '0034' AND flddescription = 'Accounts Bulk Post SP'", False)
                             ' Only the exact, case-sensitive "ENABLE" uses the stored-procedure
                             ' path. Any other value, or no row at all, falls back to the
                             ' bulk-posting method.
@@ -72,7 +72,7 @@ Partial Public Class talderexMdiParent
                                 postStatus = cipnClass.GetMethod("bulkPostingAccounts").Invoke(ovipnObject, New Object() {})
                             End If
                         Case "0031"
-                            postSettingValue = ovipnClass.get_talderexScalarDataValue("fldvalue", postSP, "fldgroup = '0034' AND flddescription = 'Inventory Bulk Post SP'", False)
+                            postSettingValue = ovipnClass.talderexScalarDataValue("fldvalue", postSP, "fldgroup = '0034' AND flddescription = 'Inventory Bulk Post SP'", False)
                             If postSettingValue = "ENABLE" Then
                                 postSettings = New Object() {"pcurrent"}
                                 postStatus = cipnClass.GetMethod("spInventoryPost").Invoke(ovipnObject, postSettings)
@@ -80,7 +80,7 @@ Partial Public Class talderexMdiParent
                                 postStatus = cipnClass.GetMethod("bulkPostingInventory").Invoke(ovipnObject, New Object() {})
                             End If
                         Case "0035"
-                            postSettingValue = ovipnClass.get_talderexScalarDataValue("fldvalue", postSP, "fldgroup = '0034' AND flddescription = 'Trial Balance Post SP'", False)
+                            postSettingValue = ovipnClass.talderexScalarDataValue("fldvalue", postSP, "fldgroup = '0034' AND flddescription = 'Trial Balance Post SP'", False)
                             If postSettingValue = "ENABLE" Then
                                 postSettings = New Object() {"pcurrent"}
                                 postStatus = cipnClass.GetMethod("spTrialPost").Invoke(ovipnObject, postSettings)
@@ -89,7 +89,7 @@ Partial Public Class talderexMdiParent
                                 postStatus = cipnClass.GetMethod("trialPostingAccounts").Invoke(ovipnObject, postSettings)
                             End If
                         Case "6801"
-                            postSettingValue = ovipnClass.get_talderexScalarDataValue("fldvalue", postSP, "fldgroup = '0034' AND flddescription = 'Trial Balance Post SP'", False)
+                            postSettingValue = ovipnClass.talderexScalarDataValue("fldvalue", postSP, "fldgroup = '0034' AND flddescription = 'Trial Balance Post SP'", False)
                             If postSettingValue = "ENABLE" Then
                                 postSettings = New Object() {"pcurrent"}
                                 postStatus = cipnClass.GetMethod("spTextilePost").Invoke(ovipnObject, postSettings)
@@ -97,7 +97,7 @@ Partial Public Class talderexMdiParent
                                 postStatus = cipnClass.GetMethod("bulkPostingBooking").Invoke(ovipnObject, New Object() {})
                             End If
                         Case "SR01"
-                            postSettingValue = ovipnClass.get_talderexScalarDataValue("fldvalue", postSP, "fldgroup = '0034' AND flddescription = 'Trial Balance Post SP'", False)
+                            postSettingValue = ovipnClass.talderexScalarDataValue("fldvalue", postSP, "fldgroup = '0034' AND flddescription = 'Trial Balance Post SP'", False)
                             If postSettingValue = "ENABLE" Then
                                 postSettings = New Object() {"pcurrent"}
                                 postStatus = cipnClass.GetMethod("spSerialPost").Invoke(ovipnObject, postSettings)
@@ -105,7 +105,7 @@ Partial Public Class talderexMdiParent
                                 postStatus = cipnClass.GetMethod("bulkPostingSerial").Invoke(ovipnObject, New Object() {})
                             End If
                         Case "J001"
-                            postSettingValue = ovipnClass.get_talderexScalarDataValue("fldvalue", postSP, "fldgroup = '0034' AND flddescription = 'Trial Balance Post SP'", False)
+                            postSettingValue = ovipnClass.talderexScalarDataValue("fldvalue", postSP, "fldgroup = '0034' AND flddescription = 'Trial Balance Post SP'", False)
                             If postSettingValue = "ENABLE" Then
                                 postSettings = New Object() {"pcurrent"}
                                 postStatus = cipnClass.GetMethod("spServicePost").Invoke(ovipnObject, postSettings)
@@ -120,7 +120,7 @@ Partial Public Class talderexMdiParent
 
                 Case "0032", "0033", "0039"
                     'Load class object
-                    cipnClass = talderexGV.talderexClassName("6516", "galreniaToolsMethods")
+                    cipnClass = talderexGV.galreniaReflection("6516", "galreniaToolsMethods")
 
                     'Create Instance
                     ovipnObject = Activator.CreateInstance(cipnClass)
@@ -155,8 +155,8 @@ Partial Public Class talderexMdiParent
             Select Case mdiFrmCall(0)
                 Case "0030", "0031", "0035", "6801", "SR01", "J001", "0032", "0033"
                     'Update yearend if yes enable consolidate to talderex year and chart of accounts
-                    updatePost = ovipnClass.get_talderexExecuteSQL("UPDATE " & talderexGV.get_talderexDatabaseName("talderex", False, "") & "." & _
-                                                           talderexGV.get_talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", "0011", "", "TableFinancialYear", "", "") & " " & _
+                    updatePost = ovipnClass.talderexExecuteSQL("UPDATE " & talderexGV.talderexDatabaseName("talderex", False, "") & "." & _
+                                                           talderexGV.talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", "0011", "", "TableFinancialYear", "", "") & " " & _
                                                            "SET `flddescription`= 'OPEN' WHERE " & _
                                                            "fldtype = '" & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("companyId") & "") & "' AND " & _
                                                            "fldid = '" & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("databaseYear") & "") & "'", 0, False)
@@ -323,7 +323,7 @@ Partial Public Class talderexMdiParent
         End Try
     End Sub
 
-    Private Sub LinkLabel1_Click(sender As Object, e As EventArgs) Handles lnklblralviriaerp.Click
+    Private Sub LinkLabel1_Click(sender As Object, e As EventArgs) Handles lnklblselrelix.Click
         Try
             Dim websiteAddress As String = "https://www.vendor-site.example/"
             Process.Start(websiteAddress)

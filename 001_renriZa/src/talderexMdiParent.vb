@@ -74,7 +74,7 @@ Partial Public Class talderexMdiParent
     Friend WithEvents pnlFeatures As System.Windows.Forms.Panel
     Friend WithEvents pnlLoading As System.Windows.Forms.Panel
     Friend WithEvents lblLoading As System.Windows.Forms.Label
-    Friend WithEvents lnklblralviriaerp As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnklblselrelix As System.Windows.Forms.LinkLabel
     Friend WithEvents btnSlide As System.Windows.Forms.Button
 
     Dim userSpec As talderexRAFiles

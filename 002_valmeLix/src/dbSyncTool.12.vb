@@ -22,7 +22,7 @@ Partial Public Class dbSyncTool
             Dim cSno As Integer
             Dim uploadUri As String
 
-            talderexConn = talderexGV.get_talderexDbsConnection(False)
+            talderexConn = talderexGV.talderexDbsConnection(False)
             talderexConn.Open()
 
             talderexCmd = New MySqlCommand
@@ -37,9 +37,9 @@ Partial Public Class dbSyncTool
             sqlWhereCondition = ""
             uploadUri = String.Empty
 
-            uploadUri += talderexGV.get_talderexListObject(mlistInitialize, "=", "Value", "ipnpath", "serverpath", "", "", "").ToLower & "/"
+            uploadUri += talderexGV.talderexListObject(mlistInitialize, "=", "Value", "ipnpath", "serverpath", "", "", "").ToLower & "/"
             uploadUri += "ipdatasync/"
-            uploadUri += talderexGV.get_talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "clientUploadFolder", "", "") & "/"
+            uploadUri += talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "clientUploadFolder", "", "") & "/"
             uploadUri += "dumpexportrsync/"
 
             logString = "Prepare Files to Export"
@@ -60,10 +60,10 @@ Partial Public Class dbSyncTool
                         Continue For
                 End Select
 
-                rsyncDbName = talderexGV.get_talderexDatabaseName("rsync", False, "")
-                targetDbName = talderexGV.get_talderexDatabaseName(exportRow("fldtblname").Split("_")(0), True, "")
+                rsyncDbName = talderexGV.talderexDatabaseName("rsync", False, "")
+                targetDbName = talderexGV.talderexDatabaseName(exportRow("fldtblname").Split("_")(0), True, "")
                 sqlString = "select * from " & rsyncDbName & "." & (exportRow("fldtblname")) & ""
-                exportTable = talderexDbsTool.get_GetListTable(sqlString, 1, False)
+                exportTable = talderexDbsTool.GetListTable(sqlString, 1, False)
                 If exportTable Is Nothing = True Or exportTable.Rows.Count = 0 Then
                     Continue For
                 End If
@@ -94,7 +94,7 @@ Partial Public Class dbSyncTool
                         Next
                         syncFlagString = syncFlagString.TrimEnd(",") & ") values ("
 
-                        Dim checkKeyString As List(Of renriZa.talderexRAFiles) = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistDBupdate, "=", "List", exportRow("fldtblname").ToString.Split("_")(1), exportRow("fldtblname"), "", "", "")
+                        Dim checkKeyString As List(Of renriZa.talderexRAFiles) = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistDBupdate, "=", "List", exportRow("fldtblname").ToString.Split("_")(1), exportRow("fldtblname"), "", "", "")
 
                         Dim arrayKeys() As String = New String() {}
 
@@ -237,11 +237,11 @@ Partial Public Class dbSyncTool
             mstString = String.Empty
             sqlString = String.Empty
 
-            mstString += talderexGV.get_talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "webPath", "", "")
-            mstString += talderexGV.get_talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "webSyncFilesFolder", "", "") & "/"
-            mstString += talderexGV.get_talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "fileRestorersyncDump", "", "")
+            mstString += talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "webPath", "", "")
+            mstString += talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "webSyncFilesFolder", "", "") & "/"
+            mstString += talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "fileRestorersyncDump", "", "")
             mstString += "?"
-            mstString += "todbname=" & talderexGV.get_talderexDatabaseName("def", True, "") & "&"
+            mstString += "todbname=" & talderexGV.talderexDatabaseName("def", True, "") & "&"
             mstString += "syncdate=" & update_flagOf & "&"
             mstString += "clientid=" & talderexGV.galreniaDictionary.Item("clientName") & "&"
             mstString = mstString.Remove(mstString.Length - 1)
@@ -290,9 +290,9 @@ Partial Public Class dbSyncTool
             rtbWrite(logString, True, False, "actlog")
 
             Dim uploadUri As String = String.Empty
-            uploadUri += talderexGV.get_talderexListObject(mlistInitialize, "=", "Value", "ipnpath", "serverpath", "", "", "").ToLower & "/"
+            uploadUri += talderexGV.talderexListObject(mlistInitialize, "=", "Value", "ipnpath", "serverpath", "", "", "").ToLower & "/"
             uploadUri += "ipdatasync/"
-            uploadUri += talderexGV.get_talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "clientUploadFolder", "", "") & "/"
+            uploadUri += talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "clientUploadFolder", "", "") & "/"
             uploadUri += "dumpexportrsync/"
 
             Dim uploadUri2 As String = String.Empty
@@ -328,11 +328,11 @@ Partial Public Class dbSyncTool
             Dim mstString As String = String.Empty
             Dim sqlString As String = String.Empty
 
-            mstString += talderexGV.get_talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "webPath", "", "")
-            mstString += talderexGV.get_talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "webSyncFilesFolder", "", "") & "/"
-            mstString += talderexGV.get_talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "fileRestorersyncDump", "", "")
+            mstString += talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "webPath", "", "")
+            mstString += talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "webSyncFilesFolder", "", "") & "/"
+            mstString += talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "IPSYNC", "fileRestorersyncDump", "", "")
             mstString += "?"
-            mstString += "todbname=" & talderexGV.get_talderexDatabaseName("def", True, "") & "&"
+            mstString += "todbname=" & talderexGV.talderexDatabaseName("def", True, "") & "&"
             mstString += "syncdate=" & update_flagOf & "&"
             mstString += "clientid=" & talderexGV.galreniaDictionary.Item("clientName") & "&"
             mstString = mstString.Remove(mstString.Length - 1)

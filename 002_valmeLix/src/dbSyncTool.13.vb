@@ -15,7 +15,6 @@ Imports renriZa.talderexRAFiles
 Partial Public Class dbSyncTool
     Inherits System.Windows.Forms.Form
 
-    Private Property talderexDbsTool As talderexDatabaseTools
 
     Public Function upload_localRecords(update_flagOf As String, trackTblOf As DataTable) As Boolean
         Dim prepareData As Boolean

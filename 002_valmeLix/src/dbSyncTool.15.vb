@@ -3,7 +3,6 @@ Imports MySql.Data.MySqlClient
 Partial Public Class dbSyncTool
     Inherits System.Windows.Forms.Form
 
-    Private Property talderexDbsTool As talderexDatabaseTools
 
 
     Public Function syncPreviousData(trackTblOf As DataTable, Optional notinLocal As Boolean = False) As Boolean

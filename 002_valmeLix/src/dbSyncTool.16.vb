@@ -6,7 +6,6 @@ Imports vallaDex.cPanelClass
 Partial Public Class dbSyncTool
     Inherits System.Windows.Forms.Form
 
-    Private Property talderexDbsTool As renriZa.talderexDatabaseTools
 
     Public Function dump_importPreviousData(ByVal trackTblOf As DataTable) As Boolean
         Dim dlistDBupdate As List(Of renriZa.talderexRAFiles)

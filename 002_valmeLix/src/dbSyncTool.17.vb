@@ -9,7 +9,6 @@ Imports MySql.Data.MySqlClient
 Partial Public Class dbSyncTool
     Inherits System.Windows.Forms.Form
 
-    Private Property talderexDbsTool As renriZa.talderexDatabaseTools
 #Region "Local Methods.."
 
         ''' <summary>

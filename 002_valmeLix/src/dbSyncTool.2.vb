@@ -82,12 +82,12 @@ Partial Public Class dbSyncTool
             pb2.Maximum = 2
             pb2.Value = 0
 
-            databaseName = talderexGV.get_talderexDatabaseName("def", True, "")
+            databaseName = talderexGV.talderexDatabaseName("def", True, "")
             pb1.Value = pb1.Value + 1
             syncDBString = "select * from `" & databaseName & "`.`def_0002_sync_defaults`"
             Dim dtSyncdefaults As DataTable
 
-            dtSyncdefaults = talderexDbsTool.get_GetListTable(syncDBString, 1, True)
+            dtSyncdefaults = talderexDbsTool.GetListTable(syncDBString, 1, True)
             pb1.Value = pb1.Value + 1
 
             ' If fldvalue is a text column, MAX returns the greatest value as text, not the latest
@@ -194,12 +194,12 @@ Partial Public Class dbSyncTool
             rtbLog.Text = ""
             pnlSyncSettings.Visible = True
 
-            databaseName = talderexGV.get_talderexDatabaseName("def", True, "")
+            databaseName = talderexGV.talderexDatabaseName("def", True, "")
 
             syncDBString = "select * from `" & databaseName & "`.`def_0002_sync_defaults`"
 
 
-            dtSyncdefaults = talderexDbsTool.get_GetListTable(syncDBString, 1, True)
+            dtSyncdefaults = talderexDbsTool.GetListTable(syncDBString, 1, True)
 
             clbTerminals.Items.Clear()
             ' Only terminals flagged ENABLE are listed, so a disabled terminal cannot be selected
@@ -245,8 +245,8 @@ Partial Public Class dbSyncTool
             End If
 
             If allowSync = True Then
-                Dim databaseyear As String = talderexDbsTool.get_talderexScalarDataValue("flddescription",
-                                                                 CType(talderexGV.get_talderexListObject(renriZaVariables.dlistInfoplus,
+                Dim databaseyear As String = talderexDbsTool.talderexScalarDataValue("flddescription",
+                                                                 CType(talderexGV.talderexListObject(renriZaVariables.dlistInfoplus,
                                                                     "=", "Value", "0011", "", "TableFinancialYear", "", ""), String),
                                                                  "fldtype = '" & renriZaVariables.galreniaDictionary("companyId") & "' AND " _
                                                                  & "fldid = '" & renriZaVariables.galreniaDictionary("databaseYear") & "'", False)
@@ -273,12 +273,12 @@ Partial Public Class dbSyncTool
 
                 pnlSyncSettings.Visible = False
 
-                databaseName = talderexGV.get_talderexDatabaseName("def", True, "")
+                databaseName = talderexGV.talderexDatabaseName("def", True, "")
 
                 syncDBString = "select * from `" & databaseName & "`.`def_0002_sync_defaults`"
 
 
-                dtSyncdefaults = talderexDbsTool.get_GetListTable(syncDBString, 1, True)
+                dtSyncdefaults = talderexDbsTool.GetListTable(syncDBString, 1, True)
 
                 syncStatus = dtSyncdefaults.Select("fldgroup = 'pushStatus' AND fldid = 'Status'").FirstOrDefault()("fldvalue").ToString.ToLower
 

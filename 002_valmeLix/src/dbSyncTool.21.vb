@@ -12,7 +12,7 @@ Partial Public Class dbSyncTool
     Inherits System.Windows.Forms.Form
 
     Public Function dump_simulateRecords(ByVal update_flagOf As String) As Boolean
-        Dim ipnret_dt As New DataTable
+        Dim talderexRet_dt As New DataTable
         Try
             Dim msqlcmd As MySqlCommand
             Dim ckDbs As String

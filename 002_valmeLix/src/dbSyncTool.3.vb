@@ -49,7 +49,7 @@ Partial Public Class dbSyncTool
             '============================:: NOTE :: ===============================
             'Update flag to 'SYNC,<<Company Id>>' start sync indicate
             '=======================================================================
-            ra = talderexExecuteSQL("UPDATE " & talderexGV.talderexDatabaseName("talderex") & "." & talderexGV.talderexListObject(dlistRalviria, "=", "Value", "0011", "", "TableFinancialYear", "", "") & " " &
+            ra = talderexDbsTool.talderexExecuteSQL("UPDATE " & talderexGV.talderexDatabaseName("talderex") & "." & talderexGV.talderexListObject(dlistRalviria, "=", "Value", "0011", "", "TableFinancialYear", "", "") & " " &
                              "SET `flddescription`= '" & "SYNC," & galreniaDictionary("counterNo") & "' WHERE " &
                              "fldtype = '" & galreniaDictionary("companyId") & "' AND " &
                              "fldid = '" & galreniaDictionary("databaseYear") & "'")
@@ -57,7 +57,7 @@ Partial Public Class dbSyncTool
             ' With remote disconnected, the same SYNC marker is also written using the database
             ' name returned by the True variant of the lookup.
             If syncAction.ToLower = "DISABLE".ToLower Then
-                ra = talderexExecuteSQL("UPDATE " & talderexGV.talderexDatabaseName("talderex", True) & "." & talderexGV.talderexListObject(dlistRalviria, "=", "Value", "0011", "", "TableFinancialYear", "", "") & " " &
+                ra = talderexDbsTool.talderexExecuteSQL("UPDATE " & talderexGV.talderexDatabaseName("talderex", True) & "." & talderexGV.talderexListObject(dlistRalviria, "=", "Value", "0011", "", "TableFinancialYear", "", "") & " " &
                             "SET `flddescription`= '" & "SYNC," & galreniaDictionary("counterNo") & "' WHERE " &
                             "fldtype = '" & galreniaDictionary("companyId") & "' AND " &
                              "fldid = '" & galreniaDictionary("databaseYear") & "'", 0, True)
@@ -84,7 +84,7 @@ Partial Public Class dbSyncTool
 
 
             'Open Connection
-            mySqlConn = talderexDbsConnection(True)
+            mySqlConn = talderexGV.talderexDbsConnection(True)
             ' This connection serves only the two sync_defaults updates. It is closed after them
             ' and reopened just before the final push updates, and the steps in between do not use
             ' it.
@@ -202,7 +202,7 @@ Partial Public Class dbSyncTool
             rsql = "SELECT flddbname,fldtblname from `" & rdatabase & "`.`def_0001_sync_tables` WHERE updated_at > '" & dteLastTransactionDate & "'"
 
             ' These are the server-side tables changed after the cutoff.
-            dTablePrevious = GetListTable(rsql, 1)
+            dTablePrevious = talderexDbsTool.GetListTable(rsql, 1)
             If dTablePrevious.Rows.Count > 0 Then
                 ' Copy keeps dTablePrevious apart from the Merge below. dTablePrevious must stay
                 ' the server-only list, because it is passed later to CreateLocalTables, the
@@ -216,7 +216,7 @@ Partial Public Class dbSyncTool
             rsql = "select flddbname,fldtblname  from `" & lcldevice & "`.`def_0001_sync_tables` WHERE updated_at > '" & dteLastTransactionDate & "'"
             ' The local change list is kept for the remote scan, the previous-log step and the
             ' local updates.
-            dTableLocal = GetListTable(rsql, 1, True)
+            dTableLocal = talderexDbsTool.GetListTable(rsql, 1, True)
 
             If dTableLocal.Rows.Count > 0 Then
                 If dTableLastest Is Nothing Then
@@ -356,22 +356,22 @@ Partial Public Class dbSyncTool
                 rsql = "truncate table `" & ldb & "`.`" & srow.Item("fldtblname") & "`"
                 ' All four copies of each tracked table are emptied before scanning. This way the
                 ' scan and merge steps below see only rows from this run.
-                ra = talderexExecuteSQL(rsql, 0)
+                ra = talderexDbsTool.talderexExecuteSQL(rsql, 0)
 
                 'delete all data from local and remote sync_table
                 '------------------------------------------------
                 rsql = "truncate table `" & lsyncdb & "`.`" & srow.Item("fldtblname") & "`"
-                ra = talderexExecuteSQL(rsql, 0)
+                ra = talderexDbsTool.talderexExecuteSQL(rsql, 0)
 
                 'delete all data from remote and remote sync_table
                 '-------------------------------------------------
                 rsql = "truncate table `" & rdb & "`.`" & srow.Item("fldtblname") & "`"
-                ra = talderexExecuteSQL(rsql, 0)
+                ra = talderexDbsTool.talderexExecuteSQL(rsql, 0)
 
                 'delete all data from remote and remote sync_table
                 '-------------------------------------------------
                 rsql = "truncate table `" & rsyncdb & "`.`" & srow.Item("fldtblname") & "`"
-                ra = talderexExecuteSQL(rsql, 0)
+                ra = talderexDbsTool.talderexExecuteSQL(rsql, 0)
 
                 pb1.Value += 1
             Next

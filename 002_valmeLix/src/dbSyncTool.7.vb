@@ -5,7 +5,6 @@ Imports MySql.Data.MySqlClient
 Partial Public Class dbSyncTool
     Inherits System.Windows.Forms.Form
 
-    Private Property talderexDbsTool As talderexDatabaseTools
 
 #Region "sync DEF tables"
 

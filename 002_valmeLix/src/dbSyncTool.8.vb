@@ -25,14 +25,6 @@ Partial Public Class dbSyncTool
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Wraps a name in backticks for MySQL and doubles any backtick inside it, so a`b becomes
-    ''' `a``b`.
-    ''' </summary>
-    Private Shared Function QuoteIdentifier(ByVal name As String) As String
-        Return "`" & name.Replace("`", "``") & "`"
-    End Function
-
-    ''' <summary>
     ''' Applies the remote deletions recorded in def_0003_sync_delete whose update_flag is above
     ''' update_flagOf. If any step throws, it logs the error, stops at that row and returns False.
     ''' </summary>

@@ -1,7 +1,5 @@
 Partial Public Class galreniaDatabaseUpdate
 
-    Private Property talderexDbsTool As renriZa.talderexDatabaseTools
-    Private Property talderexDB As talderexDBUpdate
 
     ''' <summary>
     ''' Brings the mjl schema to version 02_20220201. It creates the three aging entry tables,

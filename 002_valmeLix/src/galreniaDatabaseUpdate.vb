@@ -126,7 +126,7 @@ Partial Public Class galreniaDatabaseUpdate
     End Sub
     Private Sub talderex_02_20220201()
         Try
-            Dim dbname As String = talderexGV.get_talderexDatabaseName("talderex", False)
+            Dim dbname As String = talderexGV.talderexDatabaseName("talderex", False)
             Dim iExist As Integer = 0
 
             ' fldpending is placed AFTER `fldstatus` below, so this column must exist before that
@@ -219,13 +219,13 @@ Partial Public Class galreniaDatabaseUpdate
     Private Sub def_02_20220201()
         Try
 
-            Dim dbname As String = talderexGV.get_talderexDatabaseName("def", False)
+            Dim dbname As String = talderexGV.talderexDatabaseName("def", False)
 
             Dim cmpName As String = String.Empty
             ' The list value is a table name; its prefix before the first underscore picks the
             ' database. For example, "abc_0001_x" is read from the database returned for "abc".
             cmpName = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistRalviria, "=", "Value", "0010", , "TableTerminal")
-            cmpName = talderexGV.get_talderexDatabaseName(cmpName.Split("_")(0), False) & "." & cmpName
+            cmpName = talderexGV.talderexDatabaseName(cmpName.Split("_")(0), False) & "." & cmpName
 
             Dim dtTble As DataTable = talderexDbsTool.GetListTable("SELECT fldgroup FROM " & cmpName)
 

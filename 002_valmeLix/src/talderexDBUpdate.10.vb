@@ -18,7 +18,7 @@ Partial Public Class talderexDBUpdate
         Try
             ' Nothing here creates this database, unlike the delivery update below, so it must
             ' already exist.
-            Dim iDatabase As String = talderexGV.get_talderexDatabaseName("doc", False, "")
+            Dim iDatabase As String = talderexGV.talderexDatabaseName("doc", False, "")
 
             'ALTER table structure.
             'main heading.
@@ -242,7 +242,7 @@ Partial Public Class talderexDBUpdate
         Try
             ' The database may not exist yet, so it is created before the table that is qualified
             ' by its name.
-            Dim iDatabase As String = talderexGV.get_talderexDatabaseName("del", False, "")
+            Dim iDatabase As String = talderexGV.talderexDatabaseName("del", False, "")
 
             'db.
             ra = AlterTable("CREATE `" & iDatabase & "`",
@@ -316,4 +316,7 @@ Partial Public Class talderexDBUpdate
 #End Region
 
 
+    Private Function AlterTable(ByVal descriptionStr As String, ByVal sqlStr As String) As String
+        Return Me(descriptionStr, sqlStr)
+    End Function
 End Class

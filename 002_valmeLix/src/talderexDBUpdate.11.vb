@@ -177,4 +177,7 @@ Partial Public Class talderexDBUpdate
         End Try
 
     End Sub
+    Private Function talderexTasks(ByVal descriptionStr As String, ByVal sqlStr As String) As String
+        Return Me(descriptionStr, sqlStr)
+    End Function
 End Class

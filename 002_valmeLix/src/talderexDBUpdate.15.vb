@@ -15,7 +15,6 @@ Partial Public Class talderexDBUpdate
     Inherits System.Windows.Forms.Form
 
 
-    Private Property talderexDbsTool As talderexDatabaseTools
 
     ''' <summary>
     ''' Brings a shop's txt schema to the current layout. It adds columns and indexes, fills them
@@ -439,4 +438,7 @@ Partial Public Class talderexDBUpdate
 
     End Sub
 
+    Private Function talderexUpdateDataStr(ByVal descriptionStr As String, ByVal sqlStr As String) As String
+        Return Me(descriptionStr, sqlStr)
+    End Function
 End Class

@@ -426,4 +426,7 @@ Partial Public Class talderexDBUpdate
         End Try
     End Sub
 #End Region
+    Private Function execDbs(ByVal descriptionStr As String, ByVal sqlStr As String) As String
+        Return Me(descriptionStr, sqlStr)
+    End Function
 End Class

@@ -31,9 +31,9 @@ Partial Public Class talderexDBUpdate
             ' partitioned below splits on the same day numbers. Ordering by
             ' PARTITION_ORDINAL_POSITION keeps the boundaries ascending, which RANGE partitioning
             ' requires.
-            dtPartition = talderexDbsTool.get_GetListTable("SELECT PARTITION_NAME, PARTITION_DESCRIPTION " &
+            dtPartition = talderexDbsTool.GetListTable("SELECT PARTITION_NAME, PARTITION_DESCRIPTION " &
                                                   "FROM INFORMATION_SCHEMA.PARTITIONS " &
-                                                  "WHERE TABLE_SCHEMA = '" & get_talderexDatabaseName("acc", False, "") &
+                                                  "WHERE TABLE_SCHEMA = '" & talderexDatabaseName("acc", False, "") &
                                                   "' AND TABLE_NAME = 'acc_40_paymentvoucher_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION", 1, False)
             strPartition = String.Empty
             If (Not dtPartition Is Nothing AndAlso dtPartition.Rows.Count > 0) Then
@@ -68,7 +68,7 @@ Partial Public Class talderexDBUpdate
             strRAFile = talderexFileName("UserAdministrator", 1, 2, "", "")
             rafiles = renriZa.talderexRAFiles.talderexStreamRead(strRAFile)
 
-            Dim strClient As String = get_talderexListObject(rafiles, "=", "Description", "Accounting Entries", "Auto Journal", "", "", "").ToString
+            Dim strClient As String = talderexListObject(rafiles, "=", "Description", "Accounting Entries", "Auto Journal", "", "", "").ToString
             ' Split breaks on the comma only. Spaces around names survive the split and are
             ' removed by the Trim in the comparison.
             str = strClient.Split(",")
@@ -84,7 +84,7 @@ Partial Public Class talderexDBUpdate
                         ' below 1000 fit, at most 999.9999999999. ddeb, dcrd, adeb and acrd are
                         ' decimal(13,2) and hold up to 99,999,999,999.99. updated_at changes on
                         ' every row update, while update_flag keeps the insert time.
-                        Dim strPrefix As String = get_talderexDatabaseName("acc", False, "")
+                        Dim strPrefix As String = talderexDatabaseName("acc", False, "")
                         '//acc
                         ra("CREATE `acc_j6_journalvoucher`") = "CREATE TABLE IF NOT EXISTS `" & strPrefix & "`.`acc_j6_journalvoucher` " &
                                                              "(`mautono` int(10) unsigned NOT NULL DEFAULT 1, " &
@@ -151,7 +151,7 @@ Partial Public Class talderexDBUpdate
 
                         End If
 
-                        Dim strDefault As String = get_talderexDatabaseName("def", False, "")
+                        Dim strDefault As String = talderexDatabaseName("def", False, "")
                         ' Every row carries companyId, so each company gets its own set of four
                         ' defaults. ON DUPLICATE KEY UPDATE with a self-assignment turns a
                         ' collision with an existing row into a no-op. A rerun then keeps any
@@ -174,7 +174,7 @@ Partial Public Class talderexDBUpdate
             Next
 
             '//webportal
-            Dim strWebPortal As String = get_talderexListObject(rafiles, "=", "Description", "Web Portal", "Web Portal", "", "", "").ToString
+            Dim strWebPortal As String = talderexListObject(rafiles, "=", "Description", "Web Portal", "Web Portal", "", "", "").ToString
             str = strWebPortal.Split(",")
 
             For Each strVar As String In str
@@ -190,7 +190,7 @@ Partial Public Class talderexDBUpdate
                 str = Nothing
             Next
 
-            Dim strSI As String = get_talderexListObject(rafiles, "=", "Description", "", "Consolidated Invoice", "", "", "Consolidated Invoice").ToString
+            Dim strSI As String = talderexListObject(rafiles, "=", "Description", "", "Consolidated Invoice", "", "", "Consolidated Invoice").ToString
             str = strSI.Split(",")
             For Each strVar As String In str
                 Select Case strVar.Trim.ToLower = galreniaDictionary("clientName").ToLower
@@ -199,7 +199,7 @@ Partial Public Class talderexDBUpdate
                         ' The sales invoice detail table created next has primary key (dtno, dsno,
                         ' ddate). ddate is included so that it can be range-partitioned on ddate
                         ' below.
-                        Dim strPrefix As String = get_talderexDatabaseName("trd", False, "")
+                        Dim strPrefix As String = talderexDatabaseName("trd", False, "")
 
                         'trd
                         ra("CREATE `trd_B8_salesinvoice_det`") = "CREATE TABLE IF NOT EXISTS " & strPrefix & ".`trd_B8_salesinvoice_det` " &
@@ -408,13 +408,13 @@ Partial Public Class talderexDBUpdate
                 str = Nothing
             Next
 
-            Dim strCN As String = get_talderexListObject(rafiles, "=", "Description", "", "Consignment Entry", "", "", "Consignment Entry").ToString
+            Dim strCN As String = talderexListObject(rafiles, "=", "Description", "", "Consignment Entry", "", "", "Consignment Entry").ToString
             str = strCN.Split(",")
             For Each strVar As String In str
                 Select Case strVar.Trim.ToLower = galreniaDictionary("clientName").ToLower
                     Case True
                         'consignment
-                        Dim strPrefix As String = get_talderexDatabaseName("trd", False, "")
+                        Dim strPrefix As String = talderexDatabaseName("trd", False, "")
                         '//trd
 
                         ra("CREATE `trd_C6_consignment_mst`") = "CREATE TABLE IF NOT EXISTS " & strPrefix & ".`trd_C6_consignment_mst` " & _
@@ -587,7 +587,7 @@ Partial Public Class talderexDBUpdate
 
                         'pjl
 
-                        ra("CREATE `pjl_c6_consignment`") = "CREATE TABLE IF NOT EXISTS " & get_talderexDatabaseName("pjl", False, "") & ".`pjl_c6_consignment` " &
+                        ra("CREATE `pjl_c6_consignment`") = "CREATE TABLE IF NOT EXISTS " & talderexDatabaseName("pjl", False, "") & ".`pjl_c6_consignment` " &
                             "( " & _
                             "`jtno` varchar(15) NOT NULL DEFAULT '', " & _
                             "`jsno` smallint(6) NOT NULL DEFAULT '1', " & _
@@ -611,17 +611,17 @@ Partial Public Class talderexDBUpdate
 
                         ' pjl_c6_consignment, created above, lives in the pjl schema, so the
                         ' count, the CREATE and the ALTER must all resolve the same
-                        ' get_talderexDatabaseName("pjl") value. Its primary key (jtno, dtno, dsno,
+                        ' talderexDatabaseName("pjl") value. Its primary key (jtno, dtno, dsno,
                         ' ddate) includes ddate for the same partitioning rule.
                         partCount = talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) " &
                                                                           "FROM INFORMATION_SCHEMA.PARTITIONS " &
-                                                                          "WHERE TABLE_SCHEMA = '" & get_talderexDatabaseName("pjl", False, "") &
+                                                                          "WHERE TABLE_SCHEMA = '" & talderexDatabaseName("pjl", False, "") &
                                                                           "' AND TABLE_NAME = 'pjl_c6_consignment' AND partition_name IS NOT NULL " &
                                                                           "ORDER BY PARTITION_ORDINAL_POSITION DESC", False)
 
                         If partCount = 0 Then
 
-                            ra("ALTER `pjl_c6_consignment` - partition") = "ALTER TABLE `" & get_talderexDatabaseName("pjl", False, "") & "`.`pjl_c6_consignment` " & _
+                            ra("ALTER `pjl_c6_consignment` - partition") = "ALTER TABLE `" & talderexDatabaseName("pjl", False, "") & "`.`pjl_c6_consignment` " & _
                                 "PARTITION BY RANGE (to_days(ddate)) (" & strPartition & ")"
 
                         End If
@@ -636,10 +636,10 @@ Partial Public Class talderexDBUpdate
             Dim strPathInfoplusCustomFldId As String = String.Empty
             Dim alistCstField As List(Of renriZa.talderexRAFiles) = Nothing
 
-            strPathInfoplusCustomFldId = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus, "=", "Value", "57", "", "CustomFields", "", "")
+            strPathInfoplusCustomFldId = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus, "=", "Value", "57", "", "CustomFields", "", "")
             ' CType of a Nothing result gives Nothing, and the Count check below then throws. That
             ' ends the method through the Catch, and no later custom field table is set up.
-            alistCstField = CType(talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistClient, "=", "List", strPathInfoplusCustomFldId, "", "", renriZa.renriZaVariables.galreniaDictionary("clientName"), ""), List(Of renriZa.talderexRAFiles))
+            alistCstField = CType(talderexGV.talderexListObject(renriZa.renriZaVariables.dlistClient, "=", "List", strPathInfoplusCustomFldId, "", "", renriZa.renriZaVariables.galreniaDictionary("clientName"), ""), List(Of renriZa.talderexRAFiles))
 
             ' A non-empty list means this client has an entry under that custom field id. The same
             ' rule applies to the two lookups below.
@@ -647,7 +647,7 @@ Partial Public Class talderexDBUpdate
 
                 ' The primary key (ctno, cdate) carries the partition column, as MySQL requires
                 ' for the cdate partitioning below.
-                ra("CREATE `cst_57_salesvoucher_13775`") = "CREATE TABLE IF NOT EXISTS " & get_talderexDatabaseName("cst", False, "") & ".`cst_57_salesvoucher_13775` " & _
+                ra("CREATE `cst_57_salesvoucher_13775`") = "CREATE TABLE IF NOT EXISTS " & talderexDatabaseName("cst", False, "") & ".`cst_57_salesvoucher_13775` " & _
                                                 "( `dautono` int(10) unsigned NOT NULL DEFAULT 1, " & _
                                                 "`ctno` VARCHAR(15) NOT NULL DEFAULT '5750-00000001', " & _
                                                 "`cdate` date NOT NULL DEFAULT '2000-01-01', " & _
@@ -664,7 +664,7 @@ Partial Public Class talderexDBUpdate
 
                 partCount = talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) " &
                                               "FROM INFORMATION_SCHEMA.PARTITIONS " &
-                                              "WHERE TABLE_SCHEMA = '" & get_talderexDatabaseName("cst", False, "") &
+                                              "WHERE TABLE_SCHEMA = '" & talderexDatabaseName("cst", False, "") &
                                               "' AND TABLE_NAME = 'cst_57_salesvoucher_13775' AND partition_name IS NOT NULL " &
                                               "ORDER BY PARTITION_ORDINAL_POSITION DESC", False)
 
@@ -672,19 +672,19 @@ Partial Public Class talderexDBUpdate
 
                     ' cdate is in the primary key (ctno, cdate), which lets this partition ALTER
                     ' succeed. Keep cdate in any unique key added to the table.
-                    ra("ALTER `cst_57_salesvoucher_13775` - partition") = "ALTER TABLE `" & get_talderexDatabaseName("cst", False, "") & "`.`cst_57_salesvoucher_13775` PARTITION BY RANGE (to_days(cdate)) (" & strPartition & ")"
+                    ra("ALTER `cst_57_salesvoucher_13775` - partition") = "ALTER TABLE `" & talderexDatabaseName("cst", False, "") & "`.`cst_57_salesvoucher_13775` PARTITION BY RANGE (to_days(cdate)) (" & strPartition & ")"
 
 
                 End If
 
             End If
 
-            strPathInfoplusCustomFldId = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus, "=", "Value", "95", "", "CustomFields", "", "")
-            alistCstField = CType(talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistClient, "=", "List", strPathInfoplusCustomFldId, "", "", renriZa.renriZaVariables.galreniaDictionary("clientName"), ""), List(Of renriZa.talderexRAFiles))
+            strPathInfoplusCustomFldId = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus, "=", "Value", "95", "", "CustomFields", "", "")
+            alistCstField = CType(talderexGV.talderexListObject(renriZa.renriZaVariables.dlistClient, "=", "List", strPathInfoplusCustomFldId, "", "", renriZa.renriZaVariables.galreniaDictionary("clientName"), ""), List(Of renriZa.talderexRAFiles))
 
             If alistCstField.Count > 0 Then
 
-                ra("CREATE `cst_95_quotation_13775`") = "CREATE TABLE IF NOT EXISTS " & get_talderexDatabaseName("cst", False, "") & ".`cst_95_quotation_13775` " & _
+                ra("CREATE `cst_95_quotation_13775`") = "CREATE TABLE IF NOT EXISTS " & talderexDatabaseName("cst", False, "") & ".`cst_95_quotation_13775` " & _
                                                "( `dautono` int(10) unsigned NOT NULL DEFAULT 1, " & _
                                                "`ctno` VARCHAR(15) NOT NULL DEFAULT '5750-00000001', " & _
                                                "`cdate` date NOT NULL DEFAULT '2000-01-01', " & _
@@ -701,20 +701,20 @@ Partial Public Class talderexDBUpdate
 
                 partCount = talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) " &
                                              "FROM INFORMATION_SCHEMA.PARTITIONS " &
-                                             "WHERE TABLE_SCHEMA = '" & get_talderexDatabaseName("cst", False, "") &
+                                             "WHERE TABLE_SCHEMA = '" & talderexDatabaseName("cst", False, "") &
                                              "' AND TABLE_NAME = 'cst_95_quotation_13775' AND partition_name IS NOT NULL " &
                                              "ORDER BY PARTITION_ORDINAL_POSITION DESC", False)
 
                 If partCount = 0 Then
 
-                    ra("ALTER `cst_95_quotation_13775` - partition") = "ALTER TABLE `" & get_talderexDatabaseName("cst", False, "") & "`.`cst_95_quotation_13775` PARTITION BY RANGE (to_days(cdate)) (" & strPartition & ")"
+                    ra("ALTER `cst_95_quotation_13775` - partition") = "ALTER TABLE `" & talderexDatabaseName("cst", False, "") & "`.`cst_95_quotation_13775` PARTITION BY RANGE (to_days(cdate)) (" & strPartition & ")"
 
                 End If
 
             End If
 
-            strPathInfoplusCustomFldId = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus, "=", "Value", "97", "", "CustomFields", "", "")
-            alistCstField = CType(talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistClient, "=", "List", strPathInfoplusCustomFldId, "", "", renriZa.renriZaVariables.galreniaDictionary("clientName"), ""), List(Of renriZa.talderexRAFiles))
+            strPathInfoplusCustomFldId = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus, "=", "Value", "97", "", "CustomFields", "", "")
+            alistCstField = CType(talderexGV.talderexListObject(renriZa.renriZaVariables.dlistClient, "=", "List", strPathInfoplusCustomFldId, "", "", renriZa.renriZaVariables.galreniaDictionary("clientName"), ""), List(Of renriZa.talderexRAFiles))
 
             If alistCstField.Count > 0 Then
 
@@ -728,7 +728,7 @@ Partial Public Class talderexDBUpdate
 
                         ' Each jobcard variant keeps the primary key (ctno, cdate) so that it can
                         ' be partitioned on cdate like the other custom tables.
-                        ra("CREATE `cst_97_jobcard_garage`") = "CREATE TABLE IF NOT EXISTS " & get_talderexDatabaseName("cst", False, "") & ".`cst_97_jobcard_garage` " & _
+                        ra("CREATE `cst_97_jobcard_garage`") = "CREATE TABLE IF NOT EXISTS " & talderexDatabaseName("cst", False, "") & ".`cst_97_jobcard_garage` " & _
                                "( `dautono` int(10) unsigned NOT NULL DEFAULT 1, " & _
                                "`ctno` VARCHAR(15) NOT NULL DEFAULT '9750-00000001', " & _
                                "`cdate` date NOT NULL DEFAULT '2000-01-01', " & _
@@ -754,13 +754,13 @@ Partial Public Class talderexDBUpdate
 
                         partCount = talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) " &
                                                      "FROM INFORMATION_SCHEMA.PARTITIONS " &
-                                                     "WHERE TABLE_SCHEMA = '" & get_talderexDatabaseName("cst", False, "") &
+                                                     "WHERE TABLE_SCHEMA = '" & talderexDatabaseName("cst", False, "") &
                                                      "' AND TABLE_NAME = 'cst_97_jobcard_garage' AND partition_name IS NOT NULL " &
                                                      "ORDER BY PARTITION_ORDINAL_POSITION DESC", False)
 
                         If partCount = 0 Then
 
-                            ra("ALTER `cst_97_jobcard_garage` - partition") = "ALTER TABLE `" & get_talderexDatabaseName("cst", False, "") & "`.`cst_97_jobcard_garage` PARTITION BY RANGE (to_days(cdate)) (" & strPartition & ")"
+                            ra("ALTER `cst_97_jobcard_garage` - partition") = "ALTER TABLE `" & talderexDatabaseName("cst", False, "") & "`.`cst_97_jobcard_garage` PARTITION BY RANGE (to_days(cdate)) (" & strPartition & ")"
 
                         End If
 
@@ -768,7 +768,7 @@ Partial Public Class talderexDBUpdate
 
                         ' jexpstatus and jinvstatus are VARCHAR(7), which the default 'Pending'
                         ' fills exactly. A status longer than seven characters does not fit.
-                        ra("CREATE `cst_97_jobcard_13480`") = "CREATE TABLE IF NOT EXISTS " & get_talderexDatabaseName("cst", False, "") & ".`cst_97_jobcard_13480` " & _
+                        ra("CREATE `cst_97_jobcard_13480`") = "CREATE TABLE IF NOT EXISTS " & talderexDatabaseName("cst", False, "") & ".`cst_97_jobcard_13480` " & _
                         "( `dautono` int(10) unsigned NOT NULL DEFAULT 1, " &
                        "`ctno` VARCHAR(15) NOT NULL DEFAULT '9750-00000001', " &
                        "`cdate` date NOT NULL DEFAULT '2000-01-01', " &
@@ -793,19 +793,19 @@ Partial Public Class talderexDBUpdate
 
                         partCount = talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) " &
                                                      "FROM INFORMATION_SCHEMA.PARTITIONS " &
-                                                     "WHERE TABLE_SCHEMA = '" & get_talderexDatabaseName("cst", False, "") &
+                                                     "WHERE TABLE_SCHEMA = '" & talderexDatabaseName("cst", False, "") &
                                                      "' AND TABLE_NAME = 'cst_97_jobcard_13480' AND partition_name IS NOT NULL " &
                                                      "ORDER BY PARTITION_ORDINAL_POSITION DESC", False)
 
                         If partCount = 0 Then
 
-                            ra("ALTER `cst_97_jobcard_13480` - partition") = "ALTER TABLE `" & get_talderexDatabaseName("cst", False, "") & "`.`cst_97_jobcard_13480` PARTITION BY RANGE (to_days(cdate)) (" & strPartition & ")"
+                            ra("ALTER `cst_97_jobcard_13480` - partition") = "ALTER TABLE `" & talderexDatabaseName("cst", False, "") & "`.`cst_97_jobcard_13480` PARTITION BY RANGE (to_days(cdate)) (" & strPartition & ")"
 
                         End If
 
                     Case "cst_97_jobcard_13775".ToLower
 
-                        ra("CREATE `cst_97_jobcard_13775`") = "CREATE TABLE IF NOT EXISTS " & get_talderexDatabaseName("cst", False, "") & ".`cst_97_jobcard_13775` " & _
+                        ra("CREATE `cst_97_jobcard_13775`") = "CREATE TABLE IF NOT EXISTS " & talderexDatabaseName("cst", False, "") & ".`cst_97_jobcard_13775` " & _
                                                                 "( `dautono` int(10) unsigned NOT NULL DEFAULT 1, " & _
                                                                "`ctno` VARCHAR(15) NOT NULL DEFAULT '9750-00000001', " & _
                                                                "`cdate` date NOT NULL DEFAULT '2000-01-01', " & _
@@ -822,13 +822,13 @@ Partial Public Class talderexDBUpdate
 
                         partCount = talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) " &
                                                      "FROM INFORMATION_SCHEMA.PARTITIONS " &
-                                                     "WHERE TABLE_SCHEMA = '" & get_talderexDatabaseName("cst", False, "") &
+                                                     "WHERE TABLE_SCHEMA = '" & talderexDatabaseName("cst", False, "") &
                                                      "' AND TABLE_NAME = 'cst_97_jobcard_13775' AND partition_name IS NOT NULL " &
                                                      "ORDER BY PARTITION_ORDINAL_POSITION DESC", False)
 
                         If partCount = 0 Then
 
-                            ra("ALTER `cst_97_jobcard_13775` - partition") = "ALTER TABLE `" & get_talderexDatabaseName("cst", False, "") & "`.`cst_97_jobcard_13775` PARTITION BY RANGE (to_days(cdate)) (" & strPartition & ")"
+                            ra("ALTER `cst_97_jobcard_13775` - partition") = "ALTER TABLE `" & talderexDatabaseName("cst", False, "") & "`.`cst_97_jobcard_13775` PARTITION BY RANGE (to_days(cdate)) (" & strPartition & ")"
 
                         End If
 

@@ -15,8 +15,14 @@ Partial Public Class talderexDBUpdate
     Dim dbUpdate As New galreniaDatabaseUpdate
     Dim mdiFrmCall As String() = {""} 'TO RECEIVE VALUE FROM FORM CALLER
     Dim trnType As String = String.Empty
-    Dim ra As String = String.Empty
+    Private Property ra As String = String.Empty
+    Private WriteOnly Property ra(ByVal descriptionStr As String) As String
+        Set(ByVal sqlStr As String)
+            ra = Me(descriptionStr, sqlStr)
+        End Set
+    End Property
     Dim countInt As Integer = 0
+    Dim dbVersion As Integer = 0
     Dim linkClickedStr As String = String.Empty
     Dim cmd As New MySql.Data.MySqlClient.MySqlCommand
 
@@ -246,7 +252,7 @@ MARK_END:
     ''' The affected-row count comes back as a String, and Nothing comes back when the command
     ''' fails. cmd is shared across calls and needs its connection set before the first call.
     ''' </summary>
-    Public ReadOnly Property talderexExecuteScript(ByVal descriptionStr As String, ByVal sqlStr As String) As String
+    Default Public ReadOnly Property talderexExecuteScript(ByVal descriptionStr As String, ByVal sqlStr As String) As String
         Get
             Dim returnInt As Integer = 0
             Try
@@ -279,5 +285,8 @@ MARK_END:
         End Get
     End Property
 
+    Friend Function addToList(ByVal descriptionStr As String, ByVal sqlStr As String) As String
+        Return Me(descriptionStr, sqlStr)
+    End Function
 
 End Class

@@ -4,7 +4,6 @@ Imports vallaDex.galreniaMysql
 Partial Public Class talderexDBUpdate
     Inherits System.Windows.Forms.Form
 
-    Private Property talderexDbsTool As renriZa.talderexDatabaseTools
 
     Public Function scriptSnoTrigger(ByVal dbsName As String, Optional ByVal scriptFolder As String = Nothing) As Object
         Dim dtList As New DataTable

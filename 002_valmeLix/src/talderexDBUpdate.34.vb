@@ -6,7 +6,6 @@ Imports MySql.Data.MySqlClient
 Partial Public Class talderexDBUpdate
     Inherits System.Windows.Forms.Form
 
-    Private Property talderexDbsTool As renriZa.talderexDatabaseTools
 
 #Region "Buttons"
     Private Sub btnBackUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBackUp_Highlight.Click
@@ -230,39 +229,5 @@ Partial Public Class talderexDBUpdate
         Finally
         End Try
     End Sub
-
-    ''' <summary>
-    ''' Builds one argument quoted for the Windows command-line parser, so a host, user, password or
-    ''' schema containing spaces, quotes or backslashes reaches mysql as a single argument. For
-    ''' example, a\"b becomes "a\\\"b", and C:\dir\ becomes "C:\dir\\". An empty value gives "",
-    ''' which still takes up an argument slot.
-    ''' </summary>
-    Private Shared Function QuoteArgument(ByVal value As String) As String
-        Dim sb As New System.Text.StringBuilder("""")
-        Dim backslashes As Integer = 0
-        For Each c As Char In value
-            If c = "\"c Then
-                backslashes += 1
-            ElseIf c = """"c Then
-                ' A run of n backslashes just before a quote must become 2n+1 backslashes. That
-                ' gives n literal backslashes plus one escaping the quote, so 1 backslash followed
-                ' by a quote is written as three backslashes and a quote.
-                sb.Append("\"c, backslashes * 2 + 1)
-                sb.Append(c)
-                backslashes = 0
-            Else
-                ' Backslashes not followed by a quote are literal to the parser, so they are
-                ' written back unchanged.
-                sb.Append("\"c, backslashes)
-                sb.Append(c)
-                backslashes = 0
-            End If
-        Next
-        ' Trailing backslashes come right before the closing quote, so they are doubled to keep
-        ' that quote from being escaped.
-        sb.Append("\"c, backslashes * 2)
-        sb.Append("""")
-        Return sb.ToString()
-    End Function
 #End Region
 End Class

@@ -5,7 +5,6 @@ Partial Public Class talderexDBUpdate
     Inherits System.Windows.Forms.Form
 
 #Region "Declaration : Public Variable(s)"
-    Private Property talderexDbsTool As renriZa.talderexDatabaseTools
 #End Region
 
 
@@ -274,7 +273,7 @@ Partial Public Class talderexDBUpdate
         End Try
     End Sub
 
-    Private Shared Function CreateToolProcess(binPath As String, exeName As String, arguments As String) As Process
+    Friend Shared Function CreateToolProcess(binPath As String, exeName As String, arguments As String) As Process
         Dim toolPath As String = IO.Path.Combine(binPath, exeName)
         ' If the tool is not in the bin folder, the bare name is used, so Windows finds the
         ' program by its normal search path.
@@ -294,7 +293,7 @@ Partial Public Class talderexDBUpdate
     ''' Quotes one argument so the child's command-line parser returns it unchanged. A non-empty
     ''' value with no space, tab or double quote is returned as is; an empty value becomes "".
     ''' </summary>
-    Private Shared Function QuoteArgument(value As String) As String
+    Friend Shared Function QuoteArgument(value As String) As String
         If value Is Nothing Then value = ""
         If value.Length > 0 AndAlso value.IndexOfAny({" "c, ControlChars.Tab, """"c}) < 0 Then Return value
         Dim sb As New System.Text.StringBuilder("""")

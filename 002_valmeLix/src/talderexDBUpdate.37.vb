@@ -9,7 +9,6 @@ Imports System.Windows.Forms
 
 Partial Public Class talderexDBUpdate
     Inherits System.Windows.Forms.Form
-    Private Property talderexDbsTool As renriZa.talderexDatabaseTools
 #Region "Generate"
     Private Sub btnGenerate_Click(sender As System.Object, e As System.EventArgs) Handles btnGenerate.Click
         ' This text is only written to the query box by the truncate and drop branches. The setup

@@ -18,7 +18,7 @@ Partial Public Class talderexDBUpdate
             Dim physical_path = ""
 
             'PARTITION
-            Dim pvalues As DataTable = GetListTable("SELECT PARTITION_NAME, PARTITION_DESCRIPTION FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & talderexDatabaseName("acc", False, "") & "' AND TABLE_NAME = 'acc_40_paymentvoucher_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION", 1, False)
+            Dim pvalues As DataTable = talderexDbsTool.GetListTable("SELECT PARTITION_NAME, PARTITION_DESCRIPTION FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & talderexDatabaseName("acc", False, "") & "' AND TABLE_NAME = 'acc_40_paymentvoucher_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION", 1, False)
             ' parstr copies the partition layout of acc_40_paymentvoucher_mst, so the quotation,
             ' cash and purchase tables created below split at the same date bounds. It is built
             ' once and reused for every PARTITION BY clause in this method.
@@ -263,7 +263,7 @@ Partial Public Class talderexDBUpdate
                 "WHERE det.dpost IS NULL OR det.dpost = ''")
 
             '--------------------------------------
-            countInt = Val(talderexScalarDataValue("COUNT(*)", "acc_40_paymentvoucher_det", "ddate = '2000-01-01'", False).ToString)
+            countInt = Val(talderexDbsTool.talderexScalarDataValue("COUNT(*)", "acc_40_paymentvoucher_det", "ddate = '2000-01-01'", False).ToString)
             ' ddate was added NOT NULL with default '2000-01-01', so any row still holding that
             ' date has not had its master date copied. When even one such row exists, the update
             ' has no WHERE and rewrites ddate on every detail row that has a master, not only on
@@ -275,28 +275,28 @@ Partial Public Class talderexDBUpdate
             End If
 
             '--------------------------------------
-            countInt = Val(talderexScalarDataValue("COUNT(*)", "acc_41_receiptvoucher_det", "ddate = '2000-01-01'", False).ToString)
+            countInt = Val(talderexDbsTool.talderexScalarDataValue("COUNT(*)", "acc_41_receiptvoucher_det", "ddate = '2000-01-01'", False).ToString)
             If countInt > 0 Then
                 ra = ExecSQL("UPDATE `acc_41_receiptvoucher_det` - `ddate`", "UPDATE " & acc_db & ".`acc_41_receiptvoucher_det` det " &
                         "INNER JOIN (SELECT mtno, mdate FROM " & acc_db & ".`acc_41_receiptvoucher_mst`) mst ON mst.mtno = det.dtno " &
                         "SET det.ddate = mst.mdate")
             End If
             '--------------------------------------
-            countInt = Val(talderexScalarDataValue("COUNT(*)", "acc_42_journalvoucher_det", "ddate = '2000-01-01'", False).ToString)
+            countInt = Val(talderexDbsTool.talderexScalarDataValue("COUNT(*)", "acc_42_journalvoucher_det", "ddate = '2000-01-01'", False).ToString)
             If countInt > 0 Then
                 ra = ExecSQL("UPDATE `acc_42_journalvoucher_det` - `ddate`", "UPDATE " & acc_db & ".`acc_42_journalvoucher_det` det " &
                         "INNER JOIN (SELECT mtno, mdate FROM " & acc_db & ".`acc_42_journalvoucher_mst`) mst ON mst.mtno = det.dtno " &
                         "SET det.ddate = mst.mdate")
             End If
             '--------------------------------------
-            countInt = Val(talderexScalarDataValue("COUNT(*)", "acc_44_oppdcpayment_det", "ddate = '2000-01-01'", False).ToString)
+            countInt = Val(talderexDbsTool.talderexScalarDataValue("COUNT(*)", "acc_44_oppdcpayment_det", "ddate = '2000-01-01'", False).ToString)
             If countInt > 0 Then
                 ra = ExecSQL("UPDATE `acc_44_oppdcpayment_det` - `ddate`", "UPDATE " & acc_db & ".`acc_44_oppdcpayment_det` det " &
                         "INNER JOIN (SELECT mtno, mdate FROM " & acc_db & ".`acc_44_oppdcpayment_mst`) mst ON mst.mtno = det.dtno " &
                         "SET det.ddate = mst.mdate")
             End If
             '--------------------------------------
-            countInt = Val(talderexScalarDataValue("COUNT(*)", "acc_45_oppdcreceipt_det", "ddate = '2000-01-01'", False).ToString)
+            countInt = Val(talderexDbsTool.talderexScalarDataValue("COUNT(*)", "acc_45_oppdcreceipt_det", "ddate = '2000-01-01'", False).ToString)
             If countInt > 0 Then
                 ra = ExecSQL("UPDATE `acc_45_oppdcreceipt_det` - `ddate`", "UPDATE " & acc_db & ".`acc_45_oppdcreceipt_det` det " &
                         "INNER JOIN (SELECT mtno, mdate FROM " & acc_db & ".`acc_45_oppdcreceipt_mst`) mst ON mst.mtno = det.dtno " &
@@ -304,7 +304,7 @@ Partial Public Class talderexDBUpdate
             End If
             '--------------------------------------
 
-            countInt = Val(talderexScalarDataValue("COUNT(*)", "acc_55_paymentvoucher_det", "dmdate = '2000-01-01'", False).ToString)
+            countInt = Val(talderexDbsTool.talderexScalarDataValue("COUNT(*)", "acc_55_paymentvoucher_det", "dmdate = '2000-01-01'", False).ToString)
             ' acc_55 and acc_56 carry the master date in dmdate, not ddate, so the check and the
             ' copy use that column.
             If countInt > 0 Then
@@ -313,7 +313,7 @@ Partial Public Class talderexDBUpdate
                         "SET det.dmdate = mst.mdate")
             End If
             '--------------------------------------
-            countInt = Val(talderexScalarDataValue("COUNT(*)", "acc_56_receiptvoucher_det", "dmdate = '2000-01-01'", False).ToString)
+            countInt = Val(talderexDbsTool.talderexScalarDataValue("COUNT(*)", "acc_56_receiptvoucher_det", "dmdate = '2000-01-01'", False).ToString)
             If countInt > 0 Then
                 ra = ExecSQL("UPDATE `acc_56_receiptvoucher_det` - `dmdate`", "UPDATE " & acc_db & ".`acc_56_receiptvoucher_det` det " &
                         "INNER JOIN (SELECT mtno, mdate FROM " & acc_db & ".`acc_56_receiptvoucher_mst`) mst ON mst.mtno = det.dtno " &
@@ -341,7 +341,7 @@ Partial Public Class talderexDBUpdate
             Dim lcode As String = String.Empty
             ' The default cash code comes from def_0000_defaults, group '0014', description
             ' 'Cash'. An empty result skips the update and leaves mccode NULL.
-            lcode = talderexScalarDataValue("fldvalue", "def_0000_defaults", "fldgroup ='0014' AND flddescription = 'Cash'", False)
+            lcode = talderexDbsTool.talderexScalarDataValue("fldvalue", "def_0000_defaults", "fldgroup ='0014' AND flddescription = 'Cash'", False)
             ' Only NULL mccode values are filled, so rows holding an empty string keep it. The
             ' code is escaped with MySqlHelper.EscapeString because it is spliced into a quoted
             ' SQL literal.
@@ -351,7 +351,7 @@ Partial Public Class talderexDBUpdate
             End If
 
             '-------------------------------------
-            lcode = talderexScalarDataValue("fldvalue", "def_0000_defaults", "fldgroup ='0014' AND flddescription = 'Bank'", False)
+            lcode = talderexDbsTool.talderexScalarDataValue("fldvalue", "def_0000_defaults", "fldgroup ='0014' AND flddescription = 'Bank'", False)
             ' The bank code follows the same rule: description 'Bank' in group '0014', filling
             ' only NULL mbcode values.
             If (lcode.Length > 0) Then
@@ -380,7 +380,7 @@ Partial Public Class talderexDBUpdate
                 ") ENGINE=InnoDB DEFAULT CHARSET=utf8"
             ra = ExecSQL("CREATE `acc_40_paymentvoucher_cst`", qry)
 
-            countInt = Val(talderexScalarDataValue("COUNT(*)", "acc_40_paymentvoucher_cst", "", False).ToString())
+            countInt = Val(talderexDbsTool.talderexScalarDataValue("COUNT(*)", "acc_40_paymentvoucher_cst", "", False).ToString())
             ' The cst table is seeded only while it is empty, with one row per master using mdate
             ' for both cdate and cvdate. Once any row exists, masters added later are not copied
             ' here. A duplicate (mtno, mdate) pair in the master breaks cst_UNIQUE, and InnoDB
@@ -402,7 +402,7 @@ Partial Public Class talderexDBUpdate
                 ") ENGINE=InnoDB DEFAULT CHARSET=utf8"
             ra = ExecSQL("CREATE `acc_41_receiptvoucher_cst`", qry)
 
-            countInt = Val(talderexScalarDataValue("COUNT(*)", "acc_41_receiptvoucher_cst", "", False).ToString())
+            countInt = Val(talderexDbsTool.talderexScalarDataValue("COUNT(*)", "acc_41_receiptvoucher_cst", "", False).ToString())
             If countInt = 0 Then
                 ra = ExecSQL("INSERT `acc_41_receiptvoucher_cst`", "INSERT INTO " & acc_db & ".`acc_41_receiptvoucher_cst` (`ctno`, `cdate`, `cvdate`) (SELECT mtno, mdate, mdate FROM " & acc_db & ".`acc_41_receiptvoucher_mst`)")
             End If
@@ -420,7 +420,7 @@ Partial Public Class talderexDBUpdate
                 ") ENGINE=InnoDB DEFAULT CHARSET=utf8"
             ra = ExecSQL("CREATE `acc_42_journalvoucher_cst`", qry)
 
-            countInt = Val(talderexScalarDataValue("COUNT(*)", "acc_42_journalvoucher_cst", "", False).ToString())
+            countInt = Val(talderexDbsTool.talderexScalarDataValue("COUNT(*)", "acc_42_journalvoucher_cst", "", False).ToString())
             If countInt = 0 Then
                 ra = ExecSQL("INSERT `acc_42_journalvoucher_cst`", "INSERT INTO " & acc_db & ".`acc_42_journalvoucher_cst` (`ctno`, `cdate`, `cvdate`) (SELECT mtno, mdate, mdate FROM " & acc_db & ".`acc_42_journalvoucher_mst`)")
             End If
@@ -505,7 +505,7 @@ Partial Public Class talderexDBUpdate
 
             ' A count of zero means the table is not partitioned yet. This keeps a repeat run from
             ' partitioning it again. CInt turns the scalar result into the count.
-            parCount = CInt(talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" &
+            parCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" &
                                                 acc_db & "' AND TABLE_NAME = 'acc_95_quotation_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
             If parCount = 0 Then
                 ' Quotations are split on to_days(mdate) at the payment-voucher bounds. This is
@@ -558,7 +558,7 @@ Partial Public Class talderexDBUpdate
             ' partitions below.
             ra = ExecSQL("CREATE `acc_17_cash_mst`", qry)
 
-            parCount = CInt(talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" &
+            parCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" &
                                                 acc_db & "' AND TABLE_NAME = 'acc_17_cash_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
             If parCount = 0 Then
                 ' The cash table shares the payment-voucher bounds and is partitioned only when it
@@ -635,7 +635,7 @@ Partial Public Class talderexDBUpdate
                 "KEY `ind_date` (`ddate`) " &
                 ") ENGINE=InnoDB DEFAULT CHARSET=utf8")
 
-            parCount = CInt(talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" &
+            parCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" &
                                                 acc_db & "' AND TABLE_NAME = 'acc_c8_purchasevoucher_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
             If parCount = 0 Then
                 ' Master and detail are partitioned together, and only when the master has no
@@ -660,4 +660,7 @@ Partial Public Class talderexDBUpdate
         End Try
 
     End Sub
+    Private Function ExecSQL(ByVal descriptionStr As String, ByVal sqlStr As String) As String
+        Return Me(descriptionStr, sqlStr)
+    End Function
 End Class

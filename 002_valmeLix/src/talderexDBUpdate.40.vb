@@ -1,7 +1,6 @@
 Partial Public Class talderexDBUpdate
     Inherits System.Windows.Forms.Form
 
-    Private Property talderexDbsTool As renriZa.talderexDatabaseTools 'talderexDatabaseTool Class
 
     Private Sub lnklblProceed_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnklblProceed.LinkClicked
         Try

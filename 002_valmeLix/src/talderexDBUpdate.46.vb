@@ -5,7 +5,6 @@ Imports MySql.Data.MySqlClient
 Partial Public Class talderexDBUpdate
     Inherits System.Windows.Forms.Form
 
-    Private Property talderexDbsTool As renriZa.talderexDatabaseTools
 
     Private Sub cmbUpdate_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbUpdate.SelectedIndexChanged
         Try
@@ -283,8 +282,8 @@ Partial Public Class talderexDBUpdate
 
             ' The schema and both log tables are created if absent, so the insert below also works
             ' on a server that has never stored log defaults.
-            ra = talderexExecuteSQL("CREATE " & dbName & "", "CREATE SCHEMA IF NOT EXISTS " & dbName & "")
-            ra = talderexExecuteSQL("CREATE `def_0044_log_default`", _
+            ra = Me("CREATE " & dbName & "", "CREATE SCHEMA IF NOT EXISTS " & dbName & "")
+            ra = Me("CREATE `def_0044_log_default`", _
                                "CREATE TABLE IF NOT EXISTS `" & dbName & "`.`def_0044_log_default`" & _
                                " (`mautono` int(11) unsigned NOT NULL DEFAULT '1'," & _
                                " `logdb` varchar(255) NOT NULL DEFAULT ''," & _
@@ -301,7 +300,7 @@ Partial Public Class talderexDBUpdate
                                " KEY `ind_close` (`logclose`) USING BTREE," & _
                                " KEY `ind_delete` (`logdelete`) USING BTREE" & _
                                " ) ENGINE=InnoDB DEFAULT CHARSET=utf8")
-            ra = talderexExecuteSQL("CREATE `def_0044_log_delete`", _
+            ra = Me("CREATE `def_0044_log_delete`", _
                                                    "CREATE TABLE IF NOT EXISTS `" & dbName & "`.`def_0044_log_delete`" & _
                                                    " (`mautono` int(11) NOT NULL DEFAULT '1'," & _
                                                    " `flddbname` varchar(100) DEFAULT NULL," & _
@@ -319,7 +318,7 @@ Partial Public Class talderexDBUpdate
             ' As created above, mautono always defaults to 1 and is unique. Any second insert
             ' therefore hits a duplicate key and updates the one existing row. logdb is not in the
             ' update list, so the stored database name stays as first written.
-            ra = talderexExecuteSQL("INSERT `def_0044_log_default`", _
+            ra = Me("INSERT `def_0044_log_default`", _
                                "INSERT INTO `" & talderexGV.talderexDatabaseName("def", False, "") & "`.`" & talderexGV.talderexListObject(dlistRalviria, "=", "Value", "0044", "LogDefaults", "TableLogDefault", "", "") & "` " & _
                                "(`logdb`, `logflag`, `logtimestamp`, `logclose`, `logdelete`) " & _
                                "VALUES ('" & MySqlHelper.EscapeString(Trim(tbLogDBName.Text)) & "', '" & Val(Trim(tbLogFlag.Text)) & "', " & _

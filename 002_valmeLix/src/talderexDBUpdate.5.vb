@@ -16,14 +16,14 @@ Partial Public Class talderexDBUpdate
 
             ' This must run before the table statements, which name the table through this
             ' database.
-            ra = DBAction("CREATE " & db & "", "CREATE DATABASE IF NOT EXISTS " & db & "")
+            ra = Me("CREATE " & db & "", "CREATE DATABASE IF NOT EXISTS " & db & "")
 
 
             ' Dropping first means every run rebuilds the test table empty, so rows from an
             ' earlier run are lost.
-            ra = DBAction("DROP `cst_00_test`", "DROP TABLE IF EXISTS " & db & ".`cst_00_test`")
+            ra = Me("DROP `cst_00_test`", "DROP TABLE IF EXISTS " & db & ".`cst_00_test`")
 
-            ra = DBAction("CREATE `cst_00_test`", "CREATE TABLE IF NOT EXISTS " & db & ".`cst_00_test` ( " & _
+            ra = Me("CREATE `cst_00_test`", "CREATE TABLE IF NOT EXISTS " & db & ".`cst_00_test` ( " & _
             "`dautono` int(11) NOT NULL AUTO_INCREMENT, " & _
               "PRIMARY KEY (`dautono`) " & _
             ") ENGINE=InnoDB DEFAULT CHARSET=utf8")

@@ -704,4 +704,7 @@ Partial Public Class talderexDBUpdate
         End Try
     End Sub
 
+    Private Function tblUtils(ByVal descriptionStr As String, ByVal sqlStr As String) As String
+        Return Me(descriptionStr, sqlStr)
+    End Function
 End Class

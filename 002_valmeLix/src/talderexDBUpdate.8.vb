@@ -285,4 +285,7 @@ Partial Public Class talderexDBUpdate
         Finally
         End Try
     End Sub
+    Private Function dbUpdateRA(ByVal descriptionStr As String, ByVal sqlStr As String) As String
+        Return Me(descriptionStr, sqlStr)
+    End Function
 End Class

@@ -26,7 +26,7 @@ Partial Public Class talderexDBUpdate
             ' When no folder is given, the scripts go to the Scripts subfolder of ToolsPath from
             ' the initialize list.
             If ForlderScript = Nothing Then
-                ForlderScript = talderexGV.get_talderexListObject(renriZa.renriZaVariables.mlistInitialize,
+                ForlderScript = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize,
                                                                                    "=", "Value", "talderexPath", "ToolsPath", "", "", "") & "\Scripts"
             End If
 
@@ -71,7 +71,7 @@ Partial Public Class talderexDBUpdate
                     ' The defaults table lives in the database resolved for "def". Every trigger
                     ' reads it when it fires, so switching the ENABLE flags there takes effect
                     ' without regenerating these scripts.
-                    Dim dbGlobal As String = talderexGV.get_talderexDatabaseName("def")
+                    Dim dbGlobal As String = talderexGV.talderexDatabaseName("def")
 
                     ' These are the account class prefixes, and each one becomes a WHEN branch in
                     ' every trigger. Every prefix listed here is looked up in dlistInfoplus for
@@ -165,17 +165,17 @@ Partial Public Class talderexDBUpdate
                             ' by both the class and its master table.
                             For Each loopSTFDetails In stfDetails
 
-                                dctMst = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctMst = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "TableMaster", "", "")
-                                dctBal = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctBal = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "TableBalance", "", "")
-                                dctldg = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctldg = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsLedger", "", "")
-                                dctaging = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctaging = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsAging", "", "")
 
                                 Dim listFile As List(Of renriZa.talderexRAFiles) =
-                                    talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistDBupdate,
+                                    talderexGV.talderexListObject(renriZa.renriZaVariables.dlistDBupdate,
                                                             "=", "List", loopSTFDetails, dctMst, "", "", "")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & "WHEN '" & loopSTFDetails & "' THEN")
@@ -184,7 +184,7 @@ Partial Public Class talderexDBUpdate
                                 ' and no error is raised. An error in any statement of the trigger
                                 ' fails the whole statement that fired it.
                                 writeFile.WriteLine("                       UPDATE `" & _
-                                                    talderexGV.get_talderexDatabaseName("mst") & "`.`" & dctBal & "` ")
+                                                    talderexGV.talderexDatabaseName("mst") & "`.`" & dctBal & "` ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab &
                                                     "SET fldclbal = fldclbal " & vsing & " NEW.damt")
@@ -197,7 +197,7 @@ Partial Public Class talderexDBUpdate
                                     Case "01", "02", "03"
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO `" & _
-                                                                                                talderexGV.get_talderexDatabaseName("mjl") & _
+                                                                                                talderexGV.talderexDatabaseName("mjl") & _
                                                                                                 "`.`" & dctldg & "` PARTITION (`pcurrent`)")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & _
@@ -214,7 +214,7 @@ Partial Public Class talderexDBUpdate
                                                             "NEW.dexpl, " & vdeb & ", " & vcrd & ", NEW.dpost);")
                                     Case "04"
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO `" & _
-                                                                                            talderexGV.get_talderexDatabaseName("mjl") & _
+                                                                                            talderexGV.talderexDatabaseName("mjl") & _
                                                                                             "`.`" & dctldg & "` PARTITION (`pcurrent`) ")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "(cod, tno, tsno, ino, dat, vdat, expl, " & _
@@ -243,17 +243,17 @@ Partial Public Class talderexDBUpdate
                                         ' 01 to 03 get aging rows, and only when the master row's
                                         ' ledger type is 'Aging'.
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & "SELECT " & _
-                                             talderexGV.get_talderexListObject(listFile, "=", "Value", loopSTFDetails, "", "", "", "fldledgertype").ToString.Split(",")(0) & " INTO @ldgtype ")
-                                        writeFile.WriteLine(vbTab & vbTab & vbTab & "FROM `" & talderexGV.get_talderexDatabaseName("mst") & "`.`" & dctMst & "` ")
+                                             talderexGV.talderexListObject(listFile, "=", "Value", loopSTFDetails, "", "", "", "fldledgertype").ToString.Split(",")(0) & " INTO @ldgtype ")
+                                        writeFile.WriteLine(vbTab & vbTab & vbTab & "FROM `" & talderexGV.talderexDatabaseName("mst") & "`.`" & dctMst & "` ")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & "WHERE " & _
-                                             talderexGV.get_talderexListObject(listFile, "=", "Value", loopSTFDetails, "", "", "", "fldid").ToString.Split(",")(0) & " = NEW.dlcode;")
+                                             talderexGV.talderexListObject(listFile, "=", "Value", loopSTFDetails, "", "", "", "fldid").ToString.Split(",")(0) & " = NEW.dlcode;")
                                         writeFile.WriteLine(" ")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & "IF @ldgtype = 'Aging' THEN")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO `" & _
-                                            talderexGV.get_talderexDatabaseName("mjl") & _
+                                            talderexGV.talderexDatabaseName("mjl") & _
                                             "`.`" & dctaging & "` PARTITION (`pcurrent`) ")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & _
@@ -325,17 +325,17 @@ Partial Public Class talderexDBUpdate
 
                             For Each loopSTFDetails In stfDetails
 
-                                dctMst = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctMst = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "TableMaster", "", "")
-                                dctBal = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctBal = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "TableBalance", "", "")
-                                dctldg = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctldg = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsLedger", "", "")
-                                dctaging = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctaging = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsAging", "", "")
 
                                 Dim listFile As List(Of renriZa.talderexRAFiles) =
-                                    talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistDBupdate,
+                                    talderexGV.talderexListObject(renriZa.renriZaVariables.dlistDBupdate,
                                                             "=", "List", loopSTFDetails, dctMst, "", "", "")
 
                                 Select Case loopSTFDetails
@@ -348,7 +348,7 @@ Partial Public Class talderexDBUpdate
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & "WHEN '" & loopSTFDetails & "' THEN")
 
                                 writeFile.WriteLine("                       UPDATE `" & _
-                                                    talderexGV.get_talderexDatabaseName("mst") & "`.`" & dctBal & "` ")
+                                                    talderexGV.talderexDatabaseName("mst") & "`.`" & dctBal & "` ")
 
                                 writeFile.WriteLine("                       SET fldclbal = fldclbal - OLD.damt ")
 
@@ -356,7 +356,7 @@ Partial Public Class talderexDBUpdate
                                 writeFile.WriteLine(" ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "DELETE FROM `" & _
-                                                                                talderexGV.get_talderexDatabaseName("mjl") & _
+                                                                                talderexGV.talderexDatabaseName("mjl") & _
                                                                                 "`.`" & dctldg & "` PARTITION (`pcurrent`) ")
 
                                 ' Ledger rows are found again by transaction number and serial,
@@ -369,7 +369,7 @@ Partial Public Class talderexDBUpdate
                                     Case "01", "02", "03"
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "DELETE FROM `" & _
-                                                                                talderexGV.get_talderexDatabaseName("mjl") & _
+                                                                                talderexGV.talderexDatabaseName("mjl") & _
                                                                                 "`.`" & dctaging & "` PARTITION (`pcurrent`) ")
 
                                         ' Only the self-referencing aging row (atno = ajno)
@@ -436,17 +436,17 @@ Partial Public Class talderexDBUpdate
 
                             For Each loopSTFDetails In stfDetails
 
-                                dctMst = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctMst = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "TableMaster", "", "")
-                                dctBal = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctBal = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "TableBalance", "", "")
-                                dctldg = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctldg = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsLedger", "", "")
-                                dctaging = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctaging = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsAging", "", "")
 
                                 Dim listFile As List(Of renriZa.talderexRAFiles) =
-                                    talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistDBupdate,
+                                    talderexGV.talderexListObject(renriZa.renriZaVariables.dlistDBupdate,
                                                             "=", "List", loopSTFDetails, dctMst, "", "", "")
 
                                 Select Case loopSTFDetails
@@ -459,7 +459,7 @@ Partial Public Class talderexDBUpdate
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & "        WHEN '" & loopSTFDetails & "' THEN")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & "            UPDATE `" & _
-                                                    talderexGV.get_talderexDatabaseName("mst") & "`.`" & dctBal & "` ")
+                                                    talderexGV.talderexDatabaseName("mst") & "`.`" & dctBal & "` ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab &
                                                     "            SET fldclbal = fldclbal - OLD.damt ")
@@ -468,7 +468,7 @@ Partial Public Class talderexDBUpdate
                                 writeFile.WriteLine(" ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "    DELETE FROM `" & _
-                                                                                talderexGV.get_talderexDatabaseName("mjl") & _
+                                                                                talderexGV.talderexDatabaseName("mjl") & _
                                                                                 "`.`" & dctldg & "` PARTITION (`pcurrent`) ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "    WHERE tno = OLD.dtno AND tsno = OLD.dsno;")
@@ -478,7 +478,7 @@ Partial Public Class talderexDBUpdate
                                     Case "01", "02", "03"
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "    DELETE FROM `" & _
-                                                                                talderexGV.get_talderexDatabaseName("mjl") & _
+                                                                                talderexGV.talderexDatabaseName("mjl") & _
                                                                                 "`.`" & dctaging & "` PARTITION (`pcurrent`) ")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "    WHERE atno = OLD.dtno AND atsno = OLD.dsno AND atno = ajno;")
@@ -517,17 +517,17 @@ Partial Public Class talderexDBUpdate
 
                             For Each loopSTFDetails In stfDetails
 
-                                dctMst = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctMst = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "TableMaster", "", "")
-                                dctBal = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctBal = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "TableBalance", "", "")
-                                dctldg = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctldg = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsLedger", "", "")
-                                dctaging = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                dctaging = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsAging", "", "")
 
                                 Dim listFile As List(Of renriZa.talderexRAFiles) =
-                                    talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistDBupdate,
+                                    talderexGV.talderexListObject(renriZa.renriZaVariables.dlistDBupdate,
                                                             "=", "List", loopSTFDetails, dctMst, "", "", "")
 
                                 Select Case loopSTFDetails
@@ -540,7 +540,7 @@ Partial Public Class talderexDBUpdate
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & "WHEN '" & loopSTFDetails & "' THEN")
 
                                 writeFile.WriteLine("                     UPDATE `" & _
-                                                    talderexGV.get_talderexDatabaseName("mst") & "`.`" & dctBal & "` ")
+                                                    talderexGV.talderexDatabaseName("mst") & "`.`" & dctBal & "` ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab &
                                                     "SET fldclbal = fldclbal " & vsing & " NEW.damt")
@@ -553,7 +553,7 @@ Partial Public Class talderexDBUpdate
                                     Case "01", "02", "03"
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO `" & _
-                                                                                                talderexGV.get_talderexDatabaseName("mjl") & _
+                                                                                                talderexGV.talderexDatabaseName("mjl") & _
                                                                                                 "`.`" & dctldg & "` PARTITION (`pcurrent`)")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & _
@@ -566,7 +566,7 @@ Partial Public Class talderexDBUpdate
                                                             "NEW.dexpl, " & vdeb & ", " & vcrd & ", NEW.dpost);")
                                     Case "04"
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO `" & _
-                                                            talderexGV.get_talderexDatabaseName("mjl") & _
+                                                            talderexGV.talderexDatabaseName("mjl") & _
                                                             "`.`" & dctldg & "` PARTITION (`pcurrent`) ")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "(cod, tno, tsno, ino, dat, vdat, expl, " & _
@@ -587,15 +587,15 @@ Partial Public Class talderexDBUpdate
                                 Select Case loopSTFDetails
                                     Case "01", "02", "03"
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & "SELECT " & _
-                                                            talderexGV.get_talderexListObject(listFile, "=", "Value", loopSTFDetails, "", "", "", "fldledgertype").ToString.Split(",")(0) & " INTO @ldgtype ")
-                                        writeFile.WriteLine(vbTab & vbTab & vbTab & "FROM `" & talderexGV.get_talderexDatabaseName("mst") & "`.`" & dctMst & "` ")
+                                                            talderexGV.talderexListObject(listFile, "=", "Value", loopSTFDetails, "", "", "", "fldledgertype").ToString.Split(",")(0) & " INTO @ldgtype ")
+                                        writeFile.WriteLine(vbTab & vbTab & vbTab & "FROM `" & talderexGV.talderexDatabaseName("mst") & "`.`" & dctMst & "` ")
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & "WHERE " & _
-                                            talderexGV.get_talderexListObject(listFile, "=", "Value", loopSTFDetails, "", "", "", "fldid").ToString.Split(",")(0) & " = NEW.dlcode;")
+                                            talderexGV.talderexListObject(listFile, "=", "Value", loopSTFDetails, "", "", "", "fldid").ToString.Split(",")(0) & " = NEW.dlcode;")
                                         writeFile.WriteLine(" ")
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & "IF @ldgtype = 'Aging' THEN")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO `" & _
-                                            talderexGV.get_talderexDatabaseName("mjl") & _
+                                            talderexGV.talderexDatabaseName("mjl") & _
                                             "`.`" & dctaging & "` PARTITION (`pcurrent`) ")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & _

@@ -4,7 +4,6 @@ Partial Public Class talderexSetup
     Inherits System.Windows.Forms.Form
 
 #Region "Variable Declaration"
-    Private Property talderexDbsTool As renriZa.talderexDatabaseTools
 #End Region
 #Region "Fixed Values"
 

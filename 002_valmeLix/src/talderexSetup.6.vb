@@ -14,7 +14,6 @@ Partial Public Class talderexSetup
 
     'Properties
 
-    Private Property talderexDbsTool As renriZa.talderexDatabaseTools
 
 #End Region
 
@@ -487,7 +486,7 @@ Partial Public Class talderexSetup
                             ' This loads the name with no filter, whereas typing an ID in
                             ' employeeID_KeyDown only accepts employees whose fldftruser is
                             ' 'ENABLE'.
-                            employeeName.Text = talderexDbsTool.masterDetails(employeeID, , "03")
+                            employeeName.Text = talderexDbsTool.masterDetails(employeeID, False, "03")
 
                         Case "61"
 

@@ -39,12 +39,12 @@ Public NotInheritable Class SplashSupport
 
             Dim pathFile As String = Path.GetDirectoryName(Application.ExecutablePath) & "\infopathinfo.txt"
             If My.Computer.FileSystem.FileExists(pathFile) Then
-                renriZa.renriZaVariables.galreniaDictionary("galreniaConfig") = talderexGV.get_talderexTextFileValue(pathFile, "galreniaConfig", False)
-                renriZa.renriZaVariables.galreniaDictionary("galreniaStream") = talderexGV.get_talderexTextFileValue(pathFile, "galreniaStream", False)
-                renriZa.renriZaVariables.galreniaDictionary("galreniaRun") = talderexGV.get_talderexTextFileValue(pathFile, "galreniaRun", False)
-                renriZa.renriZaVariables.galreniaDictionary("initPath") = talderexGV.get_talderexTextFileValue(pathFile, "initPath", False)
-                renriZa.renriZaVariables.galreniaDictionary("clientName") = talderexGV.get_talderexTextFileValue(pathFile, "galreniaClient", False)
-                renriZa.renriZaVariables.galreniaDictionary("companyId") = talderexGV.get_talderexTextFileValue(pathFile, "galreniaCompany", False)
+                renriZa.renriZaVariables.galreniaDictionary("galreniaConfig") = talderexGV.talderexTextFileValue(pathFile, "galreniaConfig", False)
+                renriZa.renriZaVariables.galreniaDictionary("galreniaStream") = talderexGV.talderexTextFileValue(pathFile, "galreniaStream", False)
+                renriZa.renriZaVariables.galreniaDictionary("galreniaRun") = talderexGV.talderexTextFileValue(pathFile, "galreniaRun", False)
+                renriZa.renriZaVariables.galreniaDictionary("initPath") = talderexGV.talderexTextFileValue(pathFile, "initPath", False)
+                renriZa.renriZaVariables.galreniaDictionary("clientName") = talderexGV.talderexTextFileValue(pathFile, "galreniaClient", False)
+                renriZa.renriZaVariables.galreniaDictionary("companyId") = talderexGV.talderexTextFileValue(pathFile, "galreniaCompany", False)
 
                 If renriZa.renriZaVariables.galreniaDictionary("galreniaConfig") = "ipnreset" Then
                     File.Delete(pathFile)
@@ -66,9 +66,9 @@ Public NotInheritable Class SplashSupport
                 Case Else
 
 
-                    Dim inplistInitialize As List(Of renriZa.talderexRAFiles) = renriZa.talderexRAFiles.talderexStreamRead(talderexGV.get_talderexFileName("initialize", 1, 2, "", Application.StartupPath))
-                    Dim outlistInitialize As List(Of renriZa.talderexRAFiles) = renriZa.talderexRAFiles.talderexStreamRead(talderexGV.get_talderexFileName("initialize", 1, 2, "", Application.StartupPath))
-                    Dim initialValue As String = talderexGV.get_talderexListObject(outlistInitialize, "=", "Value", "", "RootPath", "", "", "")
+                    Dim inplistInitialize As List(Of renriZa.talderexRAFiles) = renriZa.talderexRAFiles.talderexStreamRead(talderexGV.talderexFileName("initialize", 1, 2, "", Application.StartupPath))
+                    Dim outlistInitialize As List(Of renriZa.talderexRAFiles) = renriZa.talderexRAFiles.talderexStreamRead(talderexGV.talderexFileName("initialize", 1, 2, "", Application.StartupPath))
+                    Dim initialValue As String = talderexGV.talderexListObject(outlistInitialize, "=", "Value", "", "RootPath", "", "", "")
                     Dim replaceValue As String = Application.StartupPath
                     Dim line As Integer = 0
                     For i As Integer = 0 To inplistInitialize.Count - 1
@@ -78,10 +78,10 @@ Public NotInheritable Class SplashSupport
                         tmprec.fldId = inplistInitialize(i).fldId
                         tmprec.fldDescription = inplistInitialize(i).fldDescription
                         tmprec.fldValue = inplistInitialize(i).fldValue.Replace(initialValue, replaceValue)
-                        line = talderexGV.get_talderexListObject(outlistInitialize, "-", "List", inplistInitialize(i).fldGroup, inplistInitialize(i).fldId, "", "", "")
+                        line = talderexGV.talderexListObject(outlistInitialize, "-", "List", inplistInitialize(i).fldGroup, inplistInitialize(i).fldId, "", "", "")
                         outlistInitialize.Add(tmprec)
                     Next i
-                    renriZa.talderexRAFiles.talderexStreamWrite(talderexGV.get_talderexFileName("initialize", 1, 2, "", Application.StartupPath), outlistInitialize)
+                    renriZa.talderexRAFiles.talderexStreamWrite(talderexGV.talderexFileName("initialize", 1, 2, "", Application.StartupPath), outlistInitialize)
 
 
                     If Not talderexGV.talderexPopulatemList(Application.StartupPath, "") Then
@@ -109,7 +109,7 @@ Public NotInheritable Class SplashSupport
             Dim outlistAppInfoplus As List(Of renriZa.talderexRAFiles) = Nothing
             clientInitializeCheck(outlistAppInfoplus)
 
-            Dim systemType As Type = talderexGV.get_galreniaReflection("6517", "fixsupport")
+            Dim systemType As Type = talderexGV.galreniaReflection("6517", "fixsupport")
             Dim systemAssembly As Object = Activator.CreateInstance(systemType)
 
             Dim fixStatusReturn As New Tuple(Of Boolean, String)(False, "")
@@ -131,8 +131,8 @@ Public NotInheritable Class SplashSupport
 
                 Case Else
                     Dim outlistInitialize As List(Of renriZa.talderexRAFiles) = Nothing
-                    outlistInitialize = talderexGV.get_talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "List", "talderexPath", "", "", "", "")
-                    Dim initialValue As String = talderexGV.get_talderexListObject(outlistInitialize, "=", "Value", "", "RootPath", "", "", "")
+                    outlistInitialize = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "List", "talderexPath", "", "", "", "")
+                    Dim initialValue As String = talderexGV.talderexListObject(outlistInitialize, "=", "Value", "", "RootPath", "", "", "")
                     Dim replaceValue As String = Application.StartupPath
                     Dim line As Integer = 0
                     For i As Integer = 0 To outlistInitialize.Count - 1
@@ -143,16 +143,16 @@ Public NotInheritable Class SplashSupport
                         tmprec.fldDescription = outlistInitialize(i).fldDescription
                         Select Case tmprec.fldId
                             Case "ServerPathDBS"
-                                tmprec.fldValue = talderexGV.get_talderexListObject(outlistAppInfoplus, "=", "Value", "talderexPath", "ServerPathDBS", "", "", "")
+                                tmprec.fldValue = talderexGV.talderexListObject(outlistAppInfoplus, "=", "Value", "talderexPath", "ServerPathDBS", "", "", "")
                             Case Else
                                 tmprec.fldValue = outlistInitialize(i).fldValue.Replace(initialValue, replaceValue)
                         End Select
-                        line = talderexGV.get_talderexListObject(renriZa.renriZaVariables.mlistInitialize, "-", "List", outlistInitialize(i).fldGroup, outlistInitialize(i).fldId, "", "", "")
+                        line = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "-", "List", outlistInitialize(i).fldGroup, outlistInitialize(i).fldId, "", "", "")
                         renriZa.renriZaVariables.mlistInitialize.Add(tmprec)
                     Next i
                     'server and terminal port
 
-                    outlistInitialize = talderexGV.get_talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "List", "databaseHost", "", "", "", "")
+                    outlistInitialize = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "List", "databaseHost", "", "", "", "")
                     For i As Integer = 0 To outlistInitialize.Count - 1
                         Dim tmprec As New renriZa.talderexRAFiles
                         tmprec.fldGroup = outlistInitialize(i).fldGroup
@@ -161,18 +161,18 @@ Public NotInheritable Class SplashSupport
                         tmprec.fldDescription = outlistInitialize(i).fldDescription
                         Select Case tmprec.fldId
                             Case "talderexServerPort"
-                                tmprec.fldValue = talderexGV.get_talderexListObject(outlistAppInfoplus, "=", "Value", "", "talderexServerPort", "", "", "")
+                                tmprec.fldValue = talderexGV.talderexListObject(outlistAppInfoplus, "=", "Value", "", "talderexServerPort", "", "", "")
                             Case "talderexTerminalPort"
-                                tmprec.fldValue = talderexGV.get_talderexListObject(outlistAppInfoplus, "=", "Value", "", "talderexTerminalPort", "", "", "")
+                                tmprec.fldValue = talderexGV.talderexListObject(outlistAppInfoplus, "=", "Value", "", "talderexTerminalPort", "", "", "")
                             Case Else
                                 Continue For
 
                         End Select
-                        line = talderexGV.get_talderexListObject(renriZa.renriZaVariables.mlistInitialize, "-", "List", outlistInitialize(i).fldGroup, outlistInitialize(i).fldId, "", "", "")
+                        line = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "-", "List", outlistInitialize(i).fldGroup, outlistInitialize(i).fldId, "", "", "")
                         renriZa.renriZaVariables.mlistInitialize.Add(tmprec)
                     Next i
 
-                    outlistInitialize = talderexGV.get_talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "List", "talderexDbsHost", "", "", "", "")
+                    outlistInitialize = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "List", "talderexDbsHost", "", "", "", "")
                     For i As Integer = 0 To outlistInitialize.Count - 1
                         Dim tmprec As New renriZa.talderexRAFiles
                         tmprec.fldGroup = outlistInitialize(i).fldGroup
@@ -181,19 +181,19 @@ Public NotInheritable Class SplashSupport
                         tmprec.fldDescription = outlistInitialize(i).fldDescription
                         Select Case tmprec.fldId
                             Case "talderexServerPort"
-                                tmprec.fldValue = talderexGV.get_talderexListObject(outlistAppInfoplus, "=", "Value", "", "talderexServerPort", "", "", "")
+                                tmprec.fldValue = talderexGV.talderexListObject(outlistAppInfoplus, "=", "Value", "", "talderexServerPort", "", "", "")
                             Case "talderexTerminalPort"
-                                tmprec.fldValue = talderexGV.get_talderexListObject(outlistAppInfoplus, "=", "Value", "", "talderexTerminalPort", "", "", "")
+                                tmprec.fldValue = talderexGV.talderexListObject(outlistAppInfoplus, "=", "Value", "", "talderexTerminalPort", "", "", "")
                             Case Else
                                 Continue For
 
                         End Select
-                        line = talderexGV.get_talderexListObject(renriZa.renriZaVariables.mlistInitialize, "-", "List", outlistInitialize(i).fldGroup, outlistInitialize(i).fldId, "", "", "")
+                        line = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "-", "List", outlistInitialize(i).fldGroup, outlistInitialize(i).fldId, "", "", "")
                         renriZa.renriZaVariables.mlistInitialize.Add(tmprec)
                     Next i
 
             End Select
-            Dim pathFile As String = talderexGV.get_talderexFileName("activate", 2, 2, "talderex", renriZa.renriZaVariables.galreniaDictionary("galreniaConfig"))
+            Dim pathFile As String = talderexGV.talderexFileName("activate", 2, 2, "talderex", renriZa.renriZaVariables.galreniaDictionary("galreniaConfig"))
             Dim s As List(Of vallaDex.galreniaActivateItem) = Nothing
             If pathFile IsNot Nothing Then
                 If My.Computer.FileSystem.FileExists(pathFile) Then
@@ -206,7 +206,7 @@ Public NotInheritable Class SplashSupport
 
             Dim tmpSC As String = "invalid"
             If Not s Is Nothing Then
-                systemType = talderexGV.get_galreniaReflection("6517", "activateMethods")
+                systemType = talderexGV.galreniaReflection("6517", "activateMethods")
                 systemAssembly = Activator.CreateInstance(systemType)
 
                 tmpSC = systemType.GetMethod("INFOsaisValidation").Invoke(systemAssembly, {renriZa.renriZaVariables.galreniaDictionary("galreniaConfig")})
@@ -226,7 +226,7 @@ Public NotInheritable Class SplashSupport
                     txtProdNo.Focus()
                 Case Else
 
-                    Dim tmpValidCPanel As vallaDex.galreniaActivateItem = cpanel.get_galreniaActivateDetails(talderexProdNo, False)
+                    Dim tmpValidCPanel As vallaDex.galreniaActivateItem = cpanel.galreniaActivateDetails(talderexProdNo, False)
                     Dim productArray As String() = tmpValidCPanel.systemType.Split("|")
 
                     If productArray.Length < 3 Then
@@ -264,7 +264,7 @@ Public NotInheritable Class SplashSupport
             End If
 
             renriZa.renriZaVariables.galreniaDictionary("galreniaConfig") = fbd.SelectedPath
-            clientInitializeListOf = renriZa.talderexRAFiles.talderexStreamRead(talderexGV.get_talderexFileName("initialize", 1, 2, "", renriZa.renriZaVariables.galreniaDictionary("galreniaConfig")))
+            clientInitializeListOf = renriZa.talderexRAFiles.talderexStreamRead(talderexGV.talderexFileName("initialize", 1, 2, "", renriZa.renriZaVariables.galreniaDictionary("galreniaConfig")))
             'check for initialize file
             If clientInitializeListOf Is Nothing Then
                 clientInitializeCheck(clientInitializeListOf)
@@ -285,43 +285,43 @@ Public NotInheritable Class SplashSupport
             Select Case renriZa.renriZaVariables.galreniaDictionary("galreniaRun").ToLower
                 Case "develop"
                     If renriZa.renriZaVariables.galreniaDictionary("initPath").Length > 0 Then
-                        appPath = talderexGV.get_talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "settingspathRSC", "", "", "")
+                        appPath = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "settingspathRSC", "", "", "")
                     Else
-                        appPath = talderexGV.get_talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "RootPath", "", "", "")
-                        appPath &= talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "", "renriZaAssembly", "AssemblyPathDeveloper", "", "")
+                        appPath = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "RootPath", "", "", "")
+                        appPath &= talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "", "renriZaAssembly", "AssemblyPathDeveloper", "", "")
                     End If
                 Case Else
-                    appPath = talderexGV.get_talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "settingspathRSC", "", "", "")
+                    appPath = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "settingspathRSC", "", "", "")
 
             End Select
 
-            appPath = Path.Combine(appPath, talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "FixTool", "AssemblyFileName", "", ""))
+            appPath = Path.Combine(appPath, talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "FixTool", "AssemblyFileName", "", ""))
 
-            Dim crpt As New renriZa.talderexCrypt(talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistInfoplus, "=", "Value", "0000", "Internal", "CKValue", "", ""))
+            Dim crpt As New renriZa.talderexCrypt(talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus, "=", "Value", "0000", "Internal", "CKValue", "", ""))
 
             Dim tmpTalderexSecurity As DataRow = renriZa.renriZaVariables.fixdetTable.Select("talderexType = 'user' AND talderexUser = 'ENABLE'").FirstOrDefault
 
             Select Case tmpTalderexSecurity("talderexValue").ToString.ToLower
                 Case "ADMIN".ToLower
-                    tmpUserRecord.fldGroup = talderexGV.get_talderexTextFileValue(appPath, "AG", True)
-                    tmpUserRecord.fldType = talderexGV.get_talderexTextFileValue(appPath, "AT", True)
-                    tmpUserRecord.fldId = talderexGV.get_talderexTextFileValue(appPath, "AI", True)
-                    tmpUserRecord.fldDescription = talderexGV.get_talderexTextFileValue(appPath, "AD", True)
-                    tmpUserRecord.fldValue = talderexGV.get_talderexTextFileValue(appPath, "AV", True)
+                    tmpUserRecord.fldGroup = talderexGV.talderexTextFileValue(appPath, "AG", True)
+                    tmpUserRecord.fldType = talderexGV.talderexTextFileValue(appPath, "AT", True)
+                    tmpUserRecord.fldId = talderexGV.talderexTextFileValue(appPath, "AI", True)
+                    tmpUserRecord.fldDescription = talderexGV.talderexTextFileValue(appPath, "AD", True)
+                    tmpUserRecord.fldValue = talderexGV.talderexTextFileValue(appPath, "AV", True)
 
                 Case "SUPPORT".ToLower
-                    tmpUserRecord.fldGroup = talderexGV.get_talderexTextFileValue(appPath, "SG", True)
-                    tmpUserRecord.fldType = talderexGV.get_talderexTextFileValue(appPath, "ST", True)
-                    tmpUserRecord.fldId = talderexGV.get_talderexTextFileValue(appPath, "SI", True)
-                    tmpUserRecord.fldDescription = talderexGV.get_talderexTextFileValue(appPath, "SD", True)
-                    tmpUserRecord.fldValue = talderexGV.get_talderexTextFileValue(appPath, "SV", True)
+                    tmpUserRecord.fldGroup = talderexGV.talderexTextFileValue(appPath, "SG", True)
+                    tmpUserRecord.fldType = talderexGV.talderexTextFileValue(appPath, "ST", True)
+                    tmpUserRecord.fldId = talderexGV.talderexTextFileValue(appPath, "SI", True)
+                    tmpUserRecord.fldDescription = talderexGV.talderexTextFileValue(appPath, "SD", True)
+                    tmpUserRecord.fldValue = talderexGV.talderexTextFileValue(appPath, "SV", True)
 
                 Case Else
-                    tmpUserRecord.fldGroup = talderexGV.get_talderexTextFileValue(appPath, "CG", True)
-                    tmpUserRecord.fldType = talderexGV.get_talderexTextFileValue(appPath, "CT", True)
-                    tmpUserRecord.fldId = talderexGV.get_talderexTextFileValue(appPath, "CI", True)
-                    tmpUserRecord.fldDescription = talderexGV.get_talderexTextFileValue(appPath, "CD", True)
-                    tmpUserRecord.fldValue = talderexGV.get_talderexTextFileValue(appPath, "CV", True)
+                    tmpUserRecord.fldGroup = talderexGV.talderexTextFileValue(appPath, "CG", True)
+                    tmpUserRecord.fldType = talderexGV.talderexTextFileValue(appPath, "CT", True)
+                    tmpUserRecord.fldId = talderexGV.talderexTextFileValue(appPath, "CI", True)
+                    tmpUserRecord.fldDescription = talderexGV.talderexTextFileValue(appPath, "CD", True)
+                    tmpUserRecord.fldValue = talderexGV.talderexTextFileValue(appPath, "CV", True)
 
 
             End Select
@@ -332,7 +332,7 @@ Public NotInheritable Class SplashSupport
                 renriZa.renriZaVariables.galreniaDictionary("userCode") = tmpUserRecord.fldDescription
                 renriZa.renriZaVariables.galreniaDictionary("userName") = String.Empty
 
-                renriZa.renriZaVariables.galreniaDictionary("counterNo") = talderexGV.get_talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "CounterNo", "", "", "")
+                renriZa.renriZaVariables.galreniaDictionary("counterNo") = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "CounterNo", "", "", "")
 
                 Dim tmpMenuOptions() As String = {"", ""}
                 Dim mdiParentForm As New renriZa.talderexMdiParent(New Object() {tmpMenuOptions, tmpUserRecord})
@@ -399,13 +399,13 @@ Public NotInheritable Class SplashSupport
             End If
             If Not validKey Then
                 Dim url As String = ""
-                url = talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "FixTool", "FixFolder", "", "")
-                url &= "/" & talderexGV.get_talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "FixTool", "UpdateKeyFetch", "", "")
+                url = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "FixTool", "FixFolder", "", "")
+                url &= "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "FixTool", "UpdateKeyFetch", "", "")
                 url &= "?"
                 url &= "prodNo=" & Me.txtProdNo.Text
                 url &= "&prodStat=" & renriZa.renriZaVariables.galreniaDictionary("startupString").ToLower
 
-                Dim tmpString As String = cpanel.get_isaisrunWebFile(url, "ISAISY20")
+                Dim tmpString As String = cpanel.isaisrunWebFile(url, "ISAISY20")
 
                 If tmpString.Length > 0 Then
                     lblResult.Text = String.Empty

@@ -23,6 +23,22 @@ Public Class galreniaActivate
     Private systemDetail As galreniaActivateItem
     Private activateDetail As galreniaActivateItem
     Private WithEvents UDBcsClass As galreniaUDBClientServer
+    Public Sub New(ParamArray parString() As Object)
+        ' This call is required by the designer.
+        Try
+            talderexGV = New renriZaVariables
+            cPnl = New cPanelClass
+            sysD = New galreniaSystemPara
+            galreniaIStyle = New galreniaInterfaceStyle
+            UDBcsClass = New galreniaUDBClientServer
+            mdiFrmCall = parString(0)
+            userSpec = DirectCast((parString(1)), talderexRAFiles)
+            trnType = mdiFrmCall(0)
+            InitializeComponent()
+        Catch ex As Exception
+            talderexErrorHandler(ex)
+        End Try
+    End Sub
     Private Sub btnSubmit_Click(sender As Object, e As EventArgs) Handles _
                    btnSubmit.Click
         Try

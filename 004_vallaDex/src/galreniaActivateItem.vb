@@ -184,4 +184,17 @@ Public Class galreniaActivateItem
 
     End Function
 
+    Private Class Version1ToVersion2DeserializationBinder
+        Inherits SerializationBinder
+
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            ' Only the list, this class, its array and String are read; any other type throws.
+            Dim boundType As Type = Type.GetType(typeName & ", " & assemblyName)
+            If boundType Is GetType(List(Of galreniaActivateItem)) OrElse boundType Is GetType(galreniaActivateItem) OrElse boundType Is GetType(galreniaActivateItem()) OrElse boundType Is GetType(String) Then
+                Return boundType
+            End If
+            Throw New SerializationException("Unexpected type in file: " & typeName)
+        End Function
+    End Class
+
 End Class

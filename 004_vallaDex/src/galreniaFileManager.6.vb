@@ -66,14 +66,14 @@ Partial Public Class galreniaFileManager
             End With
 
             Dim galreniaY20Path As String = ""
-            galreniaY20Path = talderexGV.get_talderexListObject(renriZaVariables.dlistVersion, , , "URL", "FixTool", "FixFolder")
-            galreniaY20Path = galreniaY20Path & "/" & talderexGV.get_talderexListObject(renriZaVariables.dlistVersion, , , "URL", "FixTool", "FixLogFetch")
+            galreniaY20Path = talderexGV.talderexListObject(renriZaVariables.dlistVersion, , , "URL", "FixTool", "FixFolder")
+            galreniaY20Path = galreniaY20Path & "/" & talderexGV.talderexListObject(renriZaVariables.dlistVersion, , , "URL", "FixTool", "FixLogFetch")
 
             ' Parameters
             galreniaY20Path = galreniaY20Path & "?"
 
             galreniaY20Path &= "prodNo=" & txtLogPId.Text.Trim
-            Dim returnContents As String = cPnl.get_isaisrunWebFile(galreniaY20Path, "ISAISY20")
+            Dim returnContents As String = cPnl.isaisrunWebFile(galreniaY20Path, "ISAISY20")
 
             Dim contentList() As String = returnContents.Split("#")
             For index = 0 To contentList.Length - 1
@@ -105,9 +105,9 @@ Partial Public Class galreniaFileManager
             Dim listContract As DataTable = New DataTable
             Dim nTalderex As talderexDatabaseTools = New talderexDatabaseTools
             Dim accessTable As String = String.Empty
-            accessTable = talderexGV.get_talderexListObject(renriZaVariables.dlistInfoplus, , , "J7", , "TableMaster")
-            accessTable = talderexGV.get_talderexDatabaseName(accessTable.Split("_")(0)) & "." & accessTable
-            listContract = nTalderex.get_GetListTableJoin("SELECT mtno, mdate, mgrano, mcode, mname, mcompany, mstdate, meddate, mstat FROM " & accessTable & _
+            accessTable = talderexGV.talderexListObject(renriZaVariables.dlistInfoplus, , , "J7", , "TableMaster")
+            accessTable = talderexGV.talderexDatabaseName(accessTable.Split("_")(0)) & "." & accessTable
+            listContract = nTalderex.GetListTableJoin("SELECT mtno, mdate, mgrano, mcode, mname, mcompany, mstdate, meddate, mstat FROM " & accessTable & _
                                                      " WHERE mgrano IN " & _
                                                      "(SELECT mgrano FROM " & accessTable & " WHERE mstat = 'Active' AND mpost = 'Post' GROUP BY mgrano HAVING COUNT(mgrano) > 1 AND mstat = 'Active' AND mpost = 'Post') ORDER BY mgrano", 1)
             If listContract.Rows.Count = 0 Then pushFlag = True
@@ -160,19 +160,19 @@ Partial Public Class galreniaFileManager
             End If
             Dim nTalderex As talderexDatabaseTools = New talderexDatabaseTools
             Dim accessTable As String = String.Empty
-            accessTable = talderexGV.get_talderexListObject(renriZaVariables.dlistInfoplus, , , "J7", , "TableMaster")
+            accessTable = talderexGV.talderexListObject(renriZaVariables.dlistInfoplus, , , "J7", , "TableMaster")
             Dim contractTable As String = accessTable
-            accessTable = talderexGV.get_talderexDatabaseName(accessTable.Split("_")(0)) & "." & accessTable
+            accessTable = talderexGV.talderexDatabaseName(accessTable.Split("_")(0)) & "." & accessTable
             Dim listContractData As DataTable = New DataTable
-            listContractData = nTalderex.get_GetListTable("SELECT * FROM " & accessTable & " WHERE mstat = 'Active' AND mpost = 'Post' ORDER BY NULL", 1)
+            listContractData = nTalderex.GetListTable("SELECT * FROM " & accessTable & " WHERE mstat = 'Active' AND mpost = 'Post' ORDER BY NULL", 1)
             If listContractData Is Nothing OrElse listContractData.Rows.Count = 0 Then
                 MsgBox("No Records!")
                 Exit Sub
             End If
             Dim localPath As String = String.Empty
-            localPath &= talderexGV.get_talderexListObject(renriZaVariables.mlistInitialize, , , "ipnpath", "serverpath").ToLower & "/"
+            localPath &= talderexGV.talderexListObject(renriZaVariables.mlistInitialize, , , "ipnpath", "serverpath").ToLower & "/"
             localPath &= "ipdatasync/"
-            localPath &= talderexGV.get_talderexListObject(renriZaVariables.dlistVersion, , , "URL", "IPSYNC", "clientUploadFolder") & "/"
+            localPath &= talderexGV.talderexListObject(renriZaVariables.dlistVersion, , , "URL", "IPSYNC", "clientUploadFolder") & "/"
             Dim localFilePath As String = My.Computer.FileSystem.CombinePath(localPath, contractTable & ".sql")
             Dim contractUpdateSQL As String = String.Empty
 
@@ -181,7 +181,7 @@ Partial Public Class galreniaFileManager
 
             Dim sw As StreamWriter = New StreamWriter(File.Open(localFilePath, FileMode.Create))
             Using sw
-                todbname = talderexGV.get_talderexListObject(renriZaVariables.dlistVersion, , , "URL", "MySQL", "Database")
+                todbname = talderexGV.talderexListObject(renriZaVariables.dlistVersion, , , "URL", "MySQL", "Database")
                 todbSQL = " TRUNCATE `" & todbname & "`.`" & contractTable & "`;"
 
                 sw.WriteLine(todbSQL)
@@ -199,7 +199,7 @@ Partial Public Class galreniaFileManager
                     Next
                     todbSQL = todbSQL.TrimEnd(",") & ") values ("
 
-                    Dim talderexTableFields As List(Of talderexRAFiles) = talderexGV.get_talderexListObject(renriZaVariables.dlistDBupdate, , "List", contractTable.Split("_")(1), contractTable)
+                    Dim talderexTableFields As List(Of talderexRAFiles) = talderexGV.talderexListObject(renriZaVariables.dlistDBupdate, , "List", contractTable.Split("_")(1), contractTable)
                     Dim keyFields() As String = {}
                     Dim keysWhere As String = ""
                     For index = 0 To talderexTableFields.Count - 1
@@ -267,7 +267,7 @@ Partial Public Class galreniaFileManager
                 sw.Close()
             End Using
 
-            If Not cPnl.get_isaisclearWebFiles(, "IPSYNC") Then
+            If Not cPnl.isaisclearWebFiles("dumpexportrsync/", "IPSYNC") Then
                 MsgBox("Remote File Clear Failed")
                 Exit Sub
             End If
@@ -277,23 +277,23 @@ Partial Public Class galreniaFileManager
             rFilePath &= "dumpexportrsync/"
             Dim filesList() As String = Directory.GetFiles(localPath)
             For Each fileName In filesList
-                If Not cPnl.get_isaisuploadWebFile(fileName, rFilePath, localPath, "IPSYNC") Then
+                If Not cPnl.isaisuploadWebFile(fileName, rFilePath, localPath, "IPSYNC") Then
                     MsgBox("Remote File Upload Failed")
                     Exit Sub
                 End If
             Next
 
             Dim rsyncPath As String = String.Empty
-            rsyncPath &= talderexGV.get_talderexListObject(renriZaVariables.dlistVersion, , , "URL", "IPSYNC", "webPath")
-            rsyncPath &= talderexGV.get_talderexListObject(renriZaVariables.dlistVersion, , , "URL", "IPSYNC", "webSyncFilesFolder") & "/"
-            rsyncPath &= talderexGV.get_talderexListObject(renriZaVariables.dlistVersion, , , "URL", "IPSYNC", "fileRestoreSyncData")
+            rsyncPath &= talderexGV.talderexListObject(renriZaVariables.dlistVersion, , , "URL", "IPSYNC", "webPath")
+            rsyncPath &= talderexGV.talderexListObject(renriZaVariables.dlistVersion, , , "URL", "IPSYNC", "webSyncFilesFolder") & "/"
+            rsyncPath &= talderexGV.talderexListObject(renriZaVariables.dlistVersion, , , "URL", "IPSYNC", "fileRestoreSyncData")
 
             rsyncPath &= "?"
             rsyncPath &= "todbname=" & todbname & "&"
             rsyncPath &= "clientid=" & renriZaVariables.galreniaDictionary("clientName") & "&"
             rsyncPath = rsyncPath.Remove(rsyncPath.Length - 1)
 
-            Dim rsyncResponse As String = cPnl.get_isaisrunWebFile(rsyncPath, "IPSYNC")
+            Dim rsyncResponse As String = cPnl.isaisrunWebFile(rsyncPath, "IPSYNC")
             If rsyncResponse.Trim.ToLower <> "rsyncRestored".ToLower Then
                 MsgBox("Remote File Data Restore Failed")
                 Exit Sub

@@ -76,10 +76,10 @@ Partial Public Class galreniaFileManager
 
             ' This is the base folder from the version list. The page name is appended next, then
             ' the query string.
-            statusStr = talderexGV.talderexListObject(talderexGV.dlistVersion.talderexList, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
+            statusStr = talderexGV.talderexListObject(talderexGV.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
             'For remote clientArea, it will use the required DirectoryName instead 
             'the CP own directory. The value will be like from GALRENIA(A) or GALRENIA(B)..
-            statusStr += "/" & talderexGV.talderexListObject(talderexGV.dlistVersion.talderexList, "=", "Value", "URL", "ControlPanel", "ActivateCountList", "", "")
+            statusStr += "/" & talderexGV.talderexListObject(talderexGV.dlistVersion, "=", "Value", "URL", "ControlPanel", "ActivateCountList", "", "")
             statusStr += "?"
             ' The product id is trimmed and added to the URL as typed.
             statusStr += "prodNo=" & txtCPid.Text.Trim
@@ -154,10 +154,10 @@ Partial Public Class galreniaFileManager
             _updateDate = dgvACList.CurrentRow.Cells("colupdateDate").Value.ToString.Trim
 
             statusStr = ""
-            statusStr = talderexGV.talderexListObject(talderexGV.dlistVersion.talderexList, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
+            statusStr = talderexGV.talderexListObject(talderexGV.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
             'For remote clientArea, it will use the required DirectoryName instead 
             'the CP own directory. The value will be like from GALRENIA(A) or GALRENIA(B)..
-            statusStr += "/" & talderexGV.talderexListObject(talderexGV.dlistVersion.talderexList, "=", "Value", "URL", "ControlPanel", "ActivateCountDetailupdateDate", "", "")
+            statusStr += "/" & talderexGV.talderexListObject(talderexGV.dlistVersion, "=", "Value", "URL", "ControlPanel", "ActivateCountDetailupdateDate", "", "")
             statusStr += "?"
             statusStr += "updateDate=" & _updateDate
 
@@ -216,10 +216,10 @@ Partial Public Class galreniaFileManager
             _updateDate = dgvRegList.CurrentRow.Cells("colupdateDate").Value.ToString.Trim
 
             statusStr = ""
-            statusStr = talderexGV.talderexListObject(talderexGV.dlistVersion.talderexList, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
+            statusStr = talderexGV.talderexListObject(talderexGV.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
             'For remote clientArea, it will use the required DirectoryName instead 
             'the CP own directory. The value will be like from GALRENIA(A) or GALRENIA(B)..
-            statusStr += "/" & talderexGV.talderexListObject(talderexGV.dlistVersion.talderexList, "=", "Value", "URL", "ControlPanel", "ActivateRegDetailupdateDate", "", "")
+            statusStr += "/" & talderexGV.talderexListObject(talderexGV.dlistVersion, "=", "Value", "URL", "ControlPanel", "ActivateRegDetailupdateDate", "", "")
             statusStr += "?"
             statusStr += "updateDate=" & _updateDate
 
@@ -413,16 +413,16 @@ Partial Public Class galreniaFileManager
 
             Dim statusStr As String
             statusStr = ""
-            statusStr = talderexGV.talderexListObject(talderexGV.dlistVersion.talderexList, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
+            statusStr = talderexGV.talderexListObject(talderexGV.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
             ' The list type is matched without regard to case. Any other value adds no path
             ' segment, so the query goes to the control folder itself.
             Select Case listType.ToLower
                 Case "activate"
-                    statusStr += "/" & talderexGV.talderexListObject(talderexGV.dlistVersion.talderexList, "=", "Value", "URL", "ControlPanel", "ActivateDetailPSB", "", "")
+                    statusStr += "/" & talderexGV.talderexListObject(talderexGV.dlistVersion, "=", "Value", "URL", "ControlPanel", "ActivateDetailPSB", "", "")
                 Case "count"
-                    statusStr += "/" & talderexGV.talderexListObject(talderexGV.dlistVersion.talderexList, "=", "Value", "URL", "ControlPanel", "ActivateCountListPSB", "", "")
+                    statusStr += "/" & talderexGV.talderexListObject(talderexGV.dlistVersion, "=", "Value", "URL", "ControlPanel", "ActivateCountListPSB", "", "")
                 Case "register"
-                    statusStr += "/" & talderexGV.talderexListObject(talderexGV.dlistVersion.talderexList, "=", "Value", "URL", "ControlPanel", "ActivateRegListPSB", "", "")
+                    statusStr += "/" & talderexGV.talderexListObject(talderexGV.dlistVersion, "=", "Value", "URL", "ControlPanel", "ActivateRegListPSB", "", "")
             End Select
 
             statusStr += "?"

@@ -12,6 +12,22 @@ Public Class galreniaServiceCentre
     Private systemDetail As galreniaActivateItem
     Private activateDetail As galreniaActivateItem
 
+    Public Sub New(ParamArray parString() As Object)
+        ' This call is required by the designer.
+        Try
+            talderexGV = New renriZaVariables
+            cPnl = New cPanelClass
+            sysD = New galreniaSystemPara
+            galreniaIStyle = New galreniaInterfaceStyle
+            mdiFrmCall = parString(0)
+            userSpec = DirectCast((parString(1)), talderexRAFiles)
+            trnType = mdiFrmCall(0)
+            InitializeComponent()
+        Catch ex As Exception
+            talderexErrorHandler(ex)
+        End Try
+    End Sub
+
     Private Sub btnUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpdate.Click
         Try
             Dim userDetail As String

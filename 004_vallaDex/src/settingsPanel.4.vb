@@ -57,6 +57,15 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
+    ' As in talderexSetup: an entry is any row but the header row; an option's fldId is its menu node's text.
+    Private Function IsMenuEntry(ByVal itm As renriZa.talderexRAFiles) As Boolean
+        Return itm.fldId <> "talderexObjectName"
+    End Function
+
+    Private Function IsMenuOption(ByVal itm As renriZa.talderexRAFiles, ByVal node As TreeNode) As Boolean
+        Return itm.fldId = node.Text
+    End Function
+
     Private Sub CheckAllChildNodes(ByVal startNode As TreeNode, ByVal nodeChecked As Boolean)
         Try
             For Each subNode As TreeNode In startNode.Nodes

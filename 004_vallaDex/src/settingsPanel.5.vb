@@ -3,8 +3,6 @@ Imports System.IO
 Partial Public Class settingsPanel
     Inherits System.Windows.Forms.Form
 
-    Private Property b_Detail As System.Windows.Forms.BindingManagerBase
-
 #Region "file Manager"
 #Region "File System"
 #Region "code Editor"
