@@ -1,7 +1,9 @@
 #!/usr/bin/env bash
 # Starts what the program and the tests need on this machine, when it is not running yet:
-# MariaDB with the shipped database script. Sourced by test.sh and start.sh.
+# MariaDB with the shipped database scripts, the control-panel stand-in (port 8642) and the mail
+# stand-in (port 2587). Sourced by test.sh and start.sh after the build.
 here=$(cd "$(dirname "${BASH_SOURCE[0]}")" && pwd)
+listening() { (exec 3<>"/dev/tcp/127.0.0.1/$1") 2>/dev/null; }
 if ! mysqladmin ping --silent >/dev/null 2>&1; then
   mkdir -p /run/mysqld && chown mysql:mysql /run/mysqld
   (mysqld_safe --user=mysql >/dev/null 2>&1 &)
@@ -10,4 +12,22 @@ fi
 for sql in "$here"/003_IPSupport/database/*.sql; do
   [ -f "$sql" ] && mysql -uroot < "$sql"
 done
-export MONO_IOMAP=all
+if ! listening 8642; then
+  (mono "$here/stubs/ControlPanel/bin/Debug/ControlPanel.exe" port=8642 data=/var/lib/standin-cpanel \
+     "db=Server=127.0.0.1;Uid=talderex;Pwd=talderex" >/tmp/standin-cpanel.log 2>&1 &)
+  for i in $(seq 30); do listening 8642 && break; sleep 1; done
+fi
+bash "$here/stubs/mail/start-mail.sh"
+# The program's folders (RootPath is the folder of the running exe): tools, backups, and the
+# database tools under ServerPathDBS\bin with the backup certificate (SSLKey).
+for root in "$here/003_IPSupport/src/bin/Debug" "$here/tests/bin/Debug"; do
+  mkdir -p "$root"/{tools,backup,server,dbs/bin}
+  for tool in mysqldump mysql openssl; do ln -sf "$(command -v $tool)" "$root/dbs/bin/$tool.exe"; done
+  if [ ! -f "$root/talderexssl.pem" ]; then
+    openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=talderex backup" \
+      -keyout "$root/ssl.key" -out "$root/ssl.crt" 2>/dev/null
+    cat "$root/ssl.crt" "$root/ssl.key" > "$root/talderexssl.pem" && rm "$root/ssl.crt" "$root/ssl.key"
+    cp "$root/talderexssl.pem" "$root/dbs/bin/"
+  fi
+done
+export MONO_IOMAP=all LANG=en_GB.UTF-8

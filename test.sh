@@ -1,7 +1,10 @@
 #!/usr/bin/env bash
-# Builds everything and runs all tests; starts MariaDB (services.sh) when it is not running.
+# Builds everything and runs all tests; starts MariaDB and the stand-ins (services.sh) when they
+# are not running.
 set -euo pipefail
 cd "$(dirname "$0")"
-source ./services.sh
 dotnet build BackEnd.slnx -nologo -v q
-xvfb-run -a mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe tests/bin/Debug/Tests.dll -parallel none
+source ./services.sh
+# The runner sits beside the tests, so that the program finds its settings beside the running exe.
+cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/* tests/bin/Debug/
+xvfb-run -a mono tests/bin/Debug/xunit.console.exe tests/bin/Debug/Tests.dll -parallel none

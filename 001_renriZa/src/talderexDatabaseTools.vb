@@ -745,7 +745,7 @@ Public Class talderexDatabaseTools
 
                     End If
                 Next
-                tableList = tableList.TrimEnd(", ")
+                tableList = tableList.TrimEnd(","c, " "c)
                 Select Case fieldStr
                     Case "LAST_INSERT_ID"
                         sqlstr = "SELECT LAST_INSERT_ID()"
@@ -818,7 +818,7 @@ Public Class talderexDatabaseTools
                         End If
                     End If
                 Next
-                tableList = tableList.TrimEnd(", ")
+                tableList = tableList.TrimEnd(","c, " "c)
                 sqlstr = ""
                 If distinctYN Then
                     sqlstr = sqlstr & "select distinct " & fieldStr

@@ -127,7 +127,7 @@ continueFor2:
                             Squery &= (wString & ",")
 continueFor:
                         Next
-                        extraNQuery = extraNQuery.TrimEnd(", ")
+                        extraNQuery = extraNQuery.TrimEnd(","c, " "c)
                         Squery = Squery.TrimEnd(",") & ")"
                         Squery &= ";"
                         writer.WriteLine(Squery)

@@ -179,7 +179,7 @@ Partial Public Class dbSyncTool
                             End Select
                         Next
 
-                        mstString = mstString.TrimEnd(", ")
+                        mstString = mstString.TrimEnd(","c, " "c)
 
                         Select Case dr1("cud_status")
                             Case "INSERT"

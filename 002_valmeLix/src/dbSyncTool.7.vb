@@ -108,8 +108,8 @@ Partial Public Class dbSyncTool
                     fldSqlUpdate &= "t1." & row(0) & " = " & "t2." & row(0) & ", "
 
                 Next
-                allflds = allflds.TrimEnd(", ")
-                fldSqlUpdate = fldSqlUpdate.TrimEnd(", ")
+                allflds = allflds.TrimEnd(","c, " "c)
+                fldSqlUpdate = fldSqlUpdate.TrimEnd(","c, " "c)
                 ' Inserts rows marked INSERT in the sync copy. Both column lists are the same
                 ' string, so source and target columns line up by name.
                 strsqlcmd = "insert into " & l_dbs & "." & drow("fldtblname") & " (" & allflds & ") " & "select " & allflds & " from " & t_fields & "." & drow("fldtblname") & " WHERE cud_status = 'INSERT'"
