@@ -4,18 +4,6 @@
 ''' </summary>
 Public Class StartTests
 
-    Private Shared Function Find(Of T As Control)(host As Control, name As String) As T
-        Return CType(host.Controls.Find(name, True).Single, T)
-    End Function
-
-    ' The state that a passed support-status check leaves: the support rights and the key panel.
-    Private Shared Sub PassedStatusCheck(splash As Form, right As String)
-        renriZaVariables.fixdetTable.Clear()
-        renriZaVariables.fixdetTable.Rows.Add("user", right, "ENABLE", "ENABLE", "ipnsupport")
-        Find(Of Panel)(splash, "pnlPathSetup").Visible = False
-        Find(Of Panel)(splash, "pnlKeyUpdate").Visible = True
-    End Sub
-
     <Fact>
     Public Sub StartLoadsTheShippedSettingsAndShowsThePathPanel()
         Dim panelShown As Boolean

@@ -21,7 +21,6 @@ Partial Public Class talderexMdiParent
 
                 ' These settings make the active child fill its area without its own title
                 ' buttons, so it looks like the content of a tab rather than a separate window.
-                ActiveMdiChild.TopLevel = False
                 ActiveMdiChild.MinimizeBox = False
                 ActiveMdiChild.MaximizeBox = False
                 ActiveMdiChild.ControlBox = False
@@ -53,6 +52,8 @@ Partial Public Class talderexMdiParent
                     pnlRelated.Controls.Clear()
                     pnlRequire.Controls.Clear()
                 End If
+                ' Last, since a form that is no longer top-level stops being the active MDI child.
+                ActiveMdiChild.TopLevel = False
 
                 If Not (TabForms.Visible) Then
                     TabForms.Visible = True

@@ -1,0 +1,46 @@
+''' <summary>
+''' The main window as the program opens it after the login, behind the start's licence checks,
+''' and its menu clicks by key: the way into every job of the main window and the module forms.
+''' Call these inside RunUi.
+''' </summary>
+Public Module MainWindow
+
+    Public Function Find(Of T As Control)(host As Control, name As String) As T
+        Return CType(host.Controls.Find(name, True).Single, T)
+    End Function
+
+    ' The state that a passed support-status check leaves: the support rights and the key panel.
+    Public Sub PassedStatusCheck(splash As Form, right As String)
+        renriZaVariables.fixdetTable.Clear()
+        renriZaVariables.fixdetTable.Rows.Add("user", right, "ENABLE", "ENABLE", "ipnsupport")
+        Find(Of Panel)(splash, "pnlPathSetup").Visible = False
+        Find(Of Panel)(splash, "pnlKeyUpdate").Visible = True
+    End Sub
+
+    ' SplashSupport's Submit with ADMIN rights (no update key asked) opens the main window.
+    Public Function Open() As talderexMdiParent
+        Dim splash As New IPSupport.SplashSupport()
+        PassedStatusCheck(splash, "ADMIN")
+        Find(Of Button)(splash, "btnSubmit").PerformClick()
+        Return renriZaVariables.mdiParentForm
+    End Function
+
+    Public Function MenuItem(window As talderexMdiParent, key As String) As ToolStripMenuItem
+        Dim items As New List(Of ToolStripMenuItem)
+        Dim walk As Action(Of ToolStripItemCollection) = Sub(list)
+                                                             For Each item As ToolStripMenuItem In list.OfType(Of ToolStripMenuItem)
+                                                                 items.Add(item)
+                                                                 walk(item.DropDownItems)
+                                                             Next
+                                                         End Sub
+        walk(Find(Of MenuStrip)(window, "MenuStrip1").Items)
+        Return items.First(Function(i) TypeOf i.Tag Is talderexRAFiles AndAlso (CType(i.Tag, talderexRAFiles).fldValue & ",,").Split(","c)(2) = key)
+    End Function
+
+    ' Clicks the menu item of a key; returns the module form of the selected tab (the tab's Tag).
+    Public Function ClickMenu(window As talderexMdiParent, key As String) As Form
+        MenuItem(window, key).PerformClick()
+        Return CType(Find(Of TabControl)(window, "TabForms").SelectedTab?.Tag, Form)
+    End Function
+
+End Module
