@@ -43,4 +43,12 @@ Public Module MainWindow
         Return CType(Find(Of TabControl)(window, "TabForms").SelectedTab?.Tag, Form)
     End Function
 
+    ' A link label clicked as by the mouse, which raises both Click and LinkClicked (LinkLabel has
+    ' no PerformClick).
+    Public Sub ClickLink(link As LinkLabel)
+        Dim raise = Sub(name As String, args As EventArgs) GetType(LinkLabel).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(link, {args})
+        raise("OnClick", EventArgs.Empty)
+        raise("OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+    End Sub
+
 End Module
