@@ -14,7 +14,7 @@ for sql in "$here"/003_IPSupport/database/*.sql; do
 done
 if ! listening 8642; then
   (mono "$here/stubs/ControlPanel/bin/Debug/ControlPanel.exe" port=8642 data=/var/lib/standin-cpanel \
-     "db=Server=127.0.0.1;Uid=talderex;Pwd=talderex" >/tmp/standin-cpanel.log 2>&1 &)
+     "db=Server=127.0.0.1;Uid=talderex;Pwd=talderex" mirror=srv_remote_tables >/tmp/standin-cpanel.log 2>&1 &)
   for i in $(seq 30); do listening 8642 && break; sleep 1; done
 fi
 bash "$here/stubs/mail/start-mail.sh"

@@ -41,6 +41,7 @@ Public Class StartTests
         RunUi(Sub()
                   Dim splash As New IPSupport.SplashSupport()
                   PassedStatusCheck(splash, "SUPPORT")
+                  renriZaVariables.mdiParentForm = Nothing
                   Find(Of TextBox)(splash, "txtProdNo").Text = "P152090001"
                   Find(Of TextBox)(splash, "txtUpdateKey").Text = key
                   Find(Of Button)(splash, "btnSubmit").PerformClick()

@@ -36,7 +36,13 @@ Public Module UiRunner
             If box.GetType.Name.Contains("MessageBox") Then
                 Dim texts = box.GetType.GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) fi.GetValue(box))
                 messages.Add(box.Text & ": " & String.Join(" ", texts))
-                box.Close()
+                ' A question is answered Yes when that is the next answer, else closed.
+                If pending.Count > 0 AndAlso pending.Peek = "Yes" Then
+                    pending.Dequeue()
+                    box.DialogResult = DialogResult.Yes
+                Else
+                    box.Close()
+                End If
                 Continue For
             End If
             Dim owner As Object = box.GetType.GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(box)

@@ -89,10 +89,11 @@ Partial Public Class optionlist
     Private Sub dgvCurrent_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvCurrent.SelectionChanged
         Try
             'the following is a workaround to stop the datagridview staying on a value under EDIT after the    END    key has been pressed
-            If Not CurrentcelWasEndEdit Is Nothing Then Me.dgvCurrent.CurrentCell = CurrentcelWasEndEdit
             ' Cleared after one use so later selection changes are not pulled back to the old
-            ' cell.
+            ' cell, and before the cell is set again: Mono raises SelectionChanged for it once more.
+            Dim wasEndEdit As DataGridViewCell = CurrentcelWasEndEdit
             CurrentcelWasEndEdit = Nothing
+            If Not wasEndEdit Is Nothing Then Me.dgvCurrent.CurrentCell = wasEndEdit
             If dgvCurrent.SelectedRows.Count > 0 Then
                 Dim varFound As Boolean = True
 
@@ -189,8 +190,10 @@ Partial Public Class optionlist
     Private Sub dgvOptions_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvOptions.SelectionChanged
         Try
             'the following is a workaround to stop the datagridview staying on a value under EDIT after the    END    key has been pressed
-            If Not OptionscelWasEndEdit Is Nothing Then Me.dgvOptions.CurrentCell = OptionscelWasEndEdit
+            ' Cleared before the cell is set again: Mono raises SelectionChanged for it once more.
+            Dim wasEndEdit As DataGridViewCell = OptionscelWasEndEdit
             OptionscelWasEndEdit = Nothing
+            If Not wasEndEdit Is Nothing Then Me.dgvOptions.CurrentCell = wasEndEdit
         Catch ex As Exception
             talderexErrorHandler(ex)
         Finally

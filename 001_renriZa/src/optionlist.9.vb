@@ -87,6 +87,10 @@ Partial Public Class optionlist
                     ' Keep this code list matching the cases that fill tableDT above, or those
                     ' groups bind the empty tableList and show nothing.
                     Case "0010", "0012", "0013", "0014", "0015", "0016", "0034", "0040", "0041", "3600", "6800", "7000", "7100", "J600"
+                        ' Mono looks grid columns up by name case-sensitively: name them as the code does.
+                        For Each colName As String In {"fldGroup", "fldId", "fldType", "fldDescription", "fldValue", "listsno"}
+                            If tableDT.Columns.Contains(colName) Then tableDT.Columns(colName).ColumnName = colName
+                        Next
                         dgvCurrent.DataSource = tableDT
                         If Not tableDT Is Nothing AndAlso tableDT.Rows.Count > 0 Then
                             ' Columns are hidden only when rows came back, so a null or empty
@@ -152,9 +156,6 @@ Partial Public Class optionlist
                 renriZaVariables.talderexErrorHandler(ex)
                 setDataSource = False
             Finally
-                ' The database tool is cleared on every call, even after success, so it must be
-                ' assigned again before the next call reaches a table-backed group.
-                talderexDbsTool = Nothing
             End Try
         End Get
     End Property

@@ -63,7 +63,8 @@ Public Class renriZaVariables
         For Each key As String In {"companyId", "companyName", "versionName", "counterNo", "clientName", "databaseYear",
                                    "financialYear", "galreniaConfig", "galreniaStream", "galreniaRun", "initPath", "branchNo",
                                    "branchStr", "statusString", "startupString", "messageTitle", "productId", "supportSys",
-                                   "systemType", "InternalValue", "wholesaleFlag", "userId", "userCode", "userName", "lastPartition"}
+                                   "systemType", "InternalValue", "wholesaleFlag", "userId", "userCode", "userName", "lastPartition",
+                                   "branch01", "branch02", "branch03", "branch04", "branch08"}
             galreniaDictionary(key) = String.Empty
         Next
         galreniaDictionary("InternalFlag") = "False"

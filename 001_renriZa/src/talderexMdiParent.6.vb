@@ -19,12 +19,13 @@ Partial Public Class talderexMdiParent
             Else
                 pnlHome.Visible = False
 
-                ' These settings make the active child fill its area without its own title
+                ' These settings leave the active child, opened maximized, without its own title
                 ' buttons, so it looks like the content of a tab rather than a separate window.
+                ' It stays a top-level MDI child without Dock: under Mono a child that is not
+                ' top-level is hidden, and Dock on a maximized child makes the layout loop.
                 ActiveMdiChild.MinimizeBox = False
                 ActiveMdiChild.MaximizeBox = False
                 ActiveMdiChild.ControlBox = False
-                ActiveMdiChild.Dock = DockStyle.Fill
 
                 ' A Tag that is still empty means this form has no tab yet, so each form gets
                 ' exactly one tab and its close handler is attached only once.
@@ -52,8 +53,6 @@ Partial Public Class talderexMdiParent
                     pnlRelated.Controls.Clear()
                     pnlRequire.Controls.Clear()
                 End If
-                ' Last, since a form that is no longer top-level stops being the active MDI child.
-                ActiveMdiChild.TopLevel = False
 
                 If Not (TabForms.Visible) Then
                     TabForms.Visible = True

@@ -38,7 +38,7 @@ Partial Public Class talderexMdiParent
 
             'Check form
             Select Case mdiFrmCall(0)
-                Case "0030", "0031", "0035", "6801", "SR01", "J001"
+                Case "0030", "0031", "0035", "6801", "SR01", "J001", "9611"
                     'Load class object
                     cipnClass = talderexGV.galreniaReflection("6519", "galreniaPostingMethods")
 

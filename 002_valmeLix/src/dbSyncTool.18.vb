@@ -239,7 +239,7 @@ Partial Public Class dbSyncTool
                 MyCmd.Parameters.AddWithValue("@fldid", CStr(cname))
                 ra = CStr(MyCmd.ExecuteNonQuery)
 
-                Dim counterEnable As String = dTableDefaults.Compute("COUNT(fldvalue)", "fldgroup = 'syncdate' AND fldtype = 'counterFlag' AND flddescription = 'ENABLE'")
+                Dim counterEnable As String = talderexDbsTool.GetListTable(ExstCmd, 1, True).Compute("COUNT(fldvalue)", "fldgroup = 'syncdate' AND fldtype = 'counterFlag' AND flddescription = 'ENABLE'")
 
                 ExstCmdString = "UPDATE `" & talderexDefSyncName & "`.`def_0002_sync_defaults` SET `fldvalue` = @fldvalue WHERE fldgroup = 'syncdate' AND fldid = 'activeCounters'"
                 MyCmd.CommandText = ExstCmdString
@@ -309,7 +309,7 @@ Partial Public Class dbSyncTool
                         MyCmd.Parameters.AddWithValue("@fldid", renriZa.renriZaVariables.galreniaDictionary("counterNo"))
                         ra = CStr(MyCmd.ExecuteNonQuery)
 
-                        Dim counterEnable As String = dTableDefaults.Compute("COUNT(fldvalue)", "fldgroup = 'syncdate' AND fldtype = 'counterFlag' AND flddescription = 'ENABLE'")
+                        Dim counterEnable As String = talderexDbsTool.GetListTable(ExstCmd, 1, True).Compute("COUNT(fldvalue)", "fldgroup = 'syncdate' AND fldtype = 'counterFlag' AND flddescription = 'ENABLE'")
 
                         ExstCmdString = "UPDATE `" & talderexDefSyncName & "`.`def_0002_sync_defaults` SET `fldvalue` = @fldvalue WHERE fldgroup = 'syncdate' AND fldid = 'activeCounters'"
                         MyCmd.CommandText = ExstCmdString

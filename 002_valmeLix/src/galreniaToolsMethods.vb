@@ -82,6 +82,7 @@ Public Class galreniaToolsMethods
         Try
             ' Any exception from running the file ends in the Catch below.
             dbsUtil._ExecuteScyptFile(resDirectory)
+            talderexExecuteFile = True
         Catch ex As Exception
             renriZa.renriZaVariables.talderexErrorHandler(ex)
             Return False
@@ -93,6 +94,7 @@ Public Class galreniaToolsMethods
         talderexTerminalDefaults = False
         Try
             appUtil._talderexTerminalDefaults()
+            talderexTerminalDefaults = True
         Catch ex As Exception
             renriZa.renriZaVariables.talderexErrorHandler(ex)
             Return False
@@ -103,6 +105,7 @@ Public Class galreniaToolsMethods
         talderexDefaultSet = False
         Try
             appUtil._talderexDefaultSet()
+            talderexDefaultSet = True
         Catch ex As Exception
             renriZa.renriZaVariables.talderexErrorHandler(ex)
             Return False
@@ -113,6 +116,7 @@ Public Class galreniaToolsMethods
         talderexClientDefaults = False
         Try
             appUtil._talderexClientDefaults()
+            talderexClientDefaults = True
         Catch ex As Exception
             renriZa.renriZaVariables.talderexErrorHandler(ex)
             Return False

@@ -458,6 +458,7 @@ Public Class talderexDBCompare
             Dim restoreValues As String
             Dim restoreUpdate As String
             Dim restoreLog As String
+            Dim restoreColumns As String
             Dim updatedName As String
             Dim listPrimaryTemp() As String = Nothing
 
@@ -468,6 +469,7 @@ Public Class talderexDBCompare
                 restoreValues = String.Empty
                 restoreUpdate = String.Empty
                 restoreLog = String.Empty
+                restoreColumns = String.Empty
                 dgvTable.CurrentCell = irwTables.Cells("table_name")
                 ' As with schemas, selecting the cell first makes the handler filter dgvColumn to
                 ' this table, and the column loop below reads that grid.
@@ -538,6 +540,7 @@ Public Class talderexDBCompare
                         Select Case drwColumn.Cells("column_status").Value.ToString.Split(":")(0).ToLower
                             Case "MATCHING".ToLower, "VARIANT".ToLower
                                 restoreLog &= "_" & drwColumn.Cells("column_name").Value & ", "
+                                restoreColumns &= "`" & drwColumn.Cells("column_name").Value & "`, "
                                 ' For MATCHING and VARIANT rows, column_value names the variable
                                 ' whose value is inserted. It equals the column name unless it was
                                 ' edited in the grid.
@@ -588,7 +591,9 @@ Public Class talderexDBCompare
                     writer1.WriteLine("")
                     ' Ordering by cud_autono replays the logged changes in the order they were
                     ' recorded.
-                    writer1.WriteLine(vbTab & "DECLARE logrows CURSOR FOR SELECT " & restoreLog & ", _cud_updated, _cud_status FROM `" & logDBS & "`.`" & irwTables.Cells("table_name").Value & "` ORDER BY `cud_autono`;")
+                    ' The cursor reads the log table's columns; the _ names are the variables that
+                    ' FETCH fills (a _ name in the SELECT would read the variable itself).
+                    writer1.WriteLine(vbTab & "DECLARE logrows CURSOR FOR SELECT " & restoreColumns & "`cud_updated`, `cud_status` FROM `" & logDBS & "`.`" & irwTables.Cells("table_name").Value & "` ORDER BY `cud_autono`;")
                     writer1.WriteLine("")
                     ' MySQL requires local variables first, then cursors, then handlers in a BEGIN
                     ' block. That is why the _cud variables are declared before the cursor and

@@ -122,10 +122,10 @@ Partial Public Class talderexDBUpdate
                        "ALTER TABLE " & d & ".`cnt_a9_airways` CHANGE COLUMN `mautono` `mautono` INT(11) NOT NULL, DROP PRIMARY KEY")
 
             ra = Me("ALTER `cnt_36_ticket_mst` - `mautono`",
-                       "ALTER TABLE " & d & ".`cnt_36_ticket_mst` ADD COLUMN `mautono` INT UNSIGNED NOT NULL  DEFAULT 1, UNIQUE KEY `mautono_UNIQUE` (`mautono`)")
+                       "ALTER TABLE " & d & ".`cnt_36_ticket_mst` ADD COLUMN `mautono` INT UNSIGNED NOT NULL  DEFAULT 1, ADD UNIQUE KEY `mautono_UNIQUE` (`mautono`)")
 
             ra = Me("ALTER `cnt_36_ticket_det` - `dautono`",
-                        "ALTER TABLE " & d & ".`cnt_36_ticket_det` ADD COLUMN `dautono` INT UNSIGNED NOT NULL  DEFAULT 1, UNIQUE KEY `dautono_UNIQUE` (`dautono`)")
+                        "ALTER TABLE " & d & ".`cnt_36_ticket_det` ADD COLUMN `dautono` INT UNSIGNED NOT NULL  DEFAULT 1, ADD UNIQUE KEY `dautono_UNIQUE` (`dautono`)")
 
 
             ' The AFTER clauses chain the new columns. daddamt is placed after dtax2 and damt
@@ -147,7 +147,7 @@ Partial Public Class talderexDBUpdate
                                      "UPDATE " & d & ".`cnt_36_ticket_det` det LEFT JOIN (SELECT mtno, mtype FROM " & d & ".`cnt_36_ticket_mst`) mst ON mst.mtno = det.dtno SET det.damt = CASE WHEN mst.mtype = 'Issue' THEN det.dpamt + det.dtax1 + det.dtax2 + det.daddamt ELSE det.dpamt + det.dtax1 + det.dtax2 - det.daddamt END WHERE det.damt = 0")
 
             ra = Me("UPDATE `cnt_36_ticket_det` - `payable`",
-                                     "UPDATE " & d & ".`cnt_36_ticket_det` SET payable = dpamt + dtax1 + dtax2 + daddamt WHERE payable = 0 AND ")
+                                     "UPDATE " & d & ".`cnt_36_ticket_det` SET payable = dpamt + dtax1 + dtax2 + daddamt WHERE payable = 0")
 
             ra = Me("ALTER `cnt_36_ticket_det` - `dino`, `ddate`, `dpost`",
                                      "ALTER TABLE " & d & ".`cnt_36_ticket_det` ADD COLUMN `dino` VARCHAR(15) AFTER `dsno`, ADD COLUMN `ddate` DATE NOT NULL DEFAULT '2000-01-01' AFTER `dino`, ADD COLUMN `dpost` VARCHAR(6) AFTER `dispsno`")

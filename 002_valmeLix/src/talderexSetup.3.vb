@@ -145,7 +145,7 @@ Partial Public Class talderexSetup
                 Dim filePath As String
                 Dim fileName As String
                 Dim fileNext As String
-                folderPath = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "clientpath", "", "", "").ToLower
+                folderPath = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "clientpath", "", "", "")
                 fileName = _talderexCrypt.DecryptData(talderexRecord.fldValue)
                 If Directory.Exists(folderPath) Then
                     folderPath = folderPath & "\01660"
@@ -153,7 +153,7 @@ Partial Public Class talderexSetup
                     filePath = folderPath & "\" & fileName & "_1.TALDEREX" : fileNext = folderPath & "\" & fileName & "_B1.TALDEREX"
                     If linkAction.ToLower <> "Create".ToLower Then My.Computer.FileSystem.CopyFile(filePath, fileNext, True)
                     renriZa.talderexRAFiles.talderexStreamWrite(filePath, masterList)
-                    If renriZa.renriZaVariables.galreniaDictionary("galreniaRun").ToLower = "develop".ToLower Then
+                    If renriZa.renriZaVariables.galreniaDictionary("galreniaStream").ToLower = "XML".ToLower Then
                         filePath = filePath.Replace("TALDEREX", "XML").Replace("talderex", "xml")
                         fileNext = fileNext.Replace("TALDEREX", "XML").Replace("talderex", "xml")
                         If linkAction.ToLower <> "Create".ToLower Then My.Computer.FileSystem.CopyFile(filePath, fileNext, True)
@@ -161,14 +161,14 @@ Partial Public Class talderexSetup
                     End If
                     fileNext = folderPath & "\" & fileName & "_A1.TALDEREX"
                     My.Computer.FileSystem.CopyFile(filePath, fileNext, True)
-                    If renriZa.renriZaVariables.galreniaDictionary("galreniaRun").ToLower = "develop".ToLower Then
+                    If renriZa.renriZaVariables.galreniaDictionary("galreniaStream").ToLower = "XML".ToLower Then
                         fileNext = fileNext.Replace("TALDEREX", "XML").Replace("talderex", "xml")
                         My.Computer.FileSystem.CopyFile(filePath, fileNext, True)
                     End If
                     filePath = folderPath & "\" & fileName & "_2.TALDEREX" : fileNext = folderPath & "\" & fileName & "_B2.TALDEREX"
                     If linkAction.ToLower <> "Create".ToLower Then My.Computer.FileSystem.CopyFile(filePath, fileNext, True)
                     renriZa.talderexRAFiles.talderexStreamWrite(filePath, detailList)
-                    If renriZa.renriZaVariables.galreniaDictionary("galreniaRun").ToLower = "develop".ToLower Then
+                    If renriZa.renriZaVariables.galreniaDictionary("galreniaStream").ToLower = "XML".ToLower Then
                         filePath = filePath.Replace("TALDEREX", "XML").Replace("talderex", "xml")
                         fileNext = fileNext.Replace("TALDEREX", "XML").Replace("talderex", "xml")
                         If linkAction.ToLower <> "Create".ToLower Then My.Computer.FileSystem.CopyFile(filePath, fileNext, True)
@@ -176,7 +176,7 @@ Partial Public Class talderexSetup
                     End If
                     fileNext = folderPath & "\" & fileName & "_A2.TALDEREX"
                     My.Computer.FileSystem.CopyFile(filePath, fileNext, True)
-                    If renriZa.renriZaVariables.galreniaDictionary("galreniaRun").ToLower = "develop".ToLower Then
+                    If renriZa.renriZaVariables.galreniaDictionary("galreniaStream").ToLower = "XML".ToLower Then
                         fileNext = fileNext.Replace("TALDEREX", "XML").Replace("talderex", "xml")
                         My.Computer.FileSystem.CopyFile(filePath, fileNext, True)
                     End If
@@ -292,19 +292,19 @@ Partial Public Class talderexSetup
                     Next
                 End If
 
-                folderPath = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "clientpath", "", "", "").ToLower
+                folderPath = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "clientpath", "", "", "")
                 If Directory.Exists(folderPath) Then
                     folderPath = folderPath & "\02660"
                     If Not Directory.Exists(folderPath) Then Directory.CreateDirectory(folderPath)
                     filePath = folderPath & "\" & talderexKey.fldValue & "_1.TALDEREX"
                     renriZa.talderexRAFiles.talderexStreamWrite(filePath, masterList)
-                    If renriZa.renriZaVariables.galreniaDictionary("galreniaRun").ToLower = "develop".ToLower Then
+                    If renriZa.renriZaVariables.galreniaDictionary("galreniaStream").ToLower = "XML".ToLower Then
                         filePath = filePath.Replace("TALDEREX", "XML").Replace("talderex", "xml")
                         renriZa.talderexRAFiles.talderexStreamWrite(filePath, masterList)
                     End If
                     filePath = folderPath & "\" & talderexKey.fldValue & "_2.TALDEREX"
                     renriZa.talderexRAFiles.talderexStreamWrite(filePath, detailList)
-                    If renriZa.renriZaVariables.galreniaDictionary("galreniaRun").ToLower = "develop".ToLower Then
+                    If renriZa.renriZaVariables.galreniaDictionary("galreniaStream").ToLower = "XML".ToLower Then
                         filePath = filePath.Replace("TALDEREX", "XML").Replace("talderex", "xml")
                         renriZa.talderexRAFiles.talderexStreamWrite(filePath, detailList)
                     End If

@@ -91,8 +91,8 @@ Partial Public Class talderexSetup
                 ra = talderexDbsTool.talderexExecuteSQL("UPDATE `" _
                                                         & talderexGV.talderexDatabaseName("talderex") & "`.`" _
                                                         & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus, "=", "Value", "0043", "UserManage", "TableUser") & "` " _
-                                                        & "SET fldId = '" & userPW.Text.Trim.Replace("\", "\\").Replace("'", "''") & "' " _
-                                                        & "WHERE fldGroup = '" & userID.Text.Replace("\", "\\").Replace("'", "''") & "'")
+                                                        & "SET fldId = '" & _talderexCrypt.EncryptData(userPW.Text.Trim).Replace("\", "\\").Replace("'", "''") & "' " _
+                                                        & "WHERE fldGroup = '" & _talderexCrypt.EncryptData(userID.Text).Replace("\", "\\").Replace("'", "''") & "'")
                 saveMessage()
                 ep1.SetError(btnSubmit, "")
             Else
@@ -123,8 +123,8 @@ Partial Public Class talderexSetup
 
             If validateSavePassword = "NO" Then
                 Dim dbs As String = talderexGV.talderexDatabaseName("talderex") & "." & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus, "=", "Value", "0043", "UserManage", "TableUser")
-                Dim id As String = talderexDbsTool.talderexScalarDataValue("fldid", talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus, "=", "Value", "0043", "UserManage", "TableUser"), "fldgroup = '" & userID.Text.Replace("\", "\\").Replace("'", "''") & "'")
-                If userOPW.Text <> id Then
+                Dim id As String = talderexDbsTool.talderexScalarDataValue("fldid", talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus, "=", "Value", "0043", "UserManage", "TableUser"), "fldgroup = '" & _talderexCrypt.EncryptData(userID.Text).Replace("\", "\\").Replace("'", "''") & "'")
+                If userOPW.Text <> _talderexCrypt.DecryptData(id) Then
                     validateSavePassword = "UserId and Password do not match"
                 End If
             End If

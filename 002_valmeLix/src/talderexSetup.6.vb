@@ -118,8 +118,9 @@ Partial Public Class talderexSetup
 
                     End Select
 
-                    ' Both sources hold the file name encrypted, so it is decrypted in every case.
-                    eventToShow = _talderexCrypt.DecryptData(eventToShow)
+                    ' The user row holds the file name encrypted; the role list holds it plain
+                    ' (categoryUpdate writes it so).
+                    If trnType = "60" Then eventToShow = _talderexCrypt.DecryptData(eventToShow)
 
                     ' With clientPath set, the files are always read as XML straight from that
                     ' folder, with no 01660 or 02660 subfolder.

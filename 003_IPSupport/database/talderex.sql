@@ -62,7 +62,7 @@ INSERT INTO `srv_talderex_6500`.`talderex_6500_company` (`fldgroup`, `fldtype`, 
 
 -- TableTerminal (0010 Company): terminal (CounterNo 50), company, product id, company id, company name.
 CREATE TABLE IF NOT EXISTS `srv_talderex_6500`.`talderex_6500_terminal` (`fldgroup` varchar(255) DEFAULT NULL, `fldtype` varchar(255) DEFAULT NULL, `fldid` varchar(255) DEFAULT NULL, `flddescription` varchar(255) DEFAULT NULL, `fldvalue` varchar(255) DEFAULT NULL, `mautono` int(11) NOT NULL AUTO_INCREMENT, PRIMARY KEY (`mautono`), UNIQUE KEY `ind_UNIQUE` (`fldid`) USING BTREE, KEY `ind_group` (`fldgroup`) USING BTREE, KEY `ind_id` (`fldid`) USING BTREE, KEY `ind_type` (`fldtype`) USING BTREE, KEY `ind_description` (`flddescription`) USING BTREE, KEY `ind_value` (`fldvalue`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-INSERT INTO `srv_talderex_6500`.`talderex_6500_terminal` (`fldgroup`, `fldtype`, `fldid`, `flddescription`, `fldvalue`) VALUES ('50', '01', '', '01', 'Stand-in Company') ON DUPLICATE KEY UPDATE mautono = mautono;
+INSERT INTO `srv_talderex_6500`.`talderex_6500_terminal` (`fldgroup`, `fldtype`, `fldid`, `flddescription`, `fldvalue`) VALUES ('50', 'SC', '', '01', 'Stand-in Company') ON DUPLICATE KEY UPDATE mautono = mautono;
 
 -- TableFinancialYear (0011): the current year of company 01, OPEN (the tools mark it SYNC while they run).
 CREATE TABLE IF NOT EXISTS `srv_talderex_6500`.`talderex_0011_financialyear` (`fldgroup` varchar(255) DEFAULT NULL, `fldid` varchar(255) DEFAULT NULL, `fldtype` varchar(255) DEFAULT NULL, `flddescription` varchar(255) DEFAULT NULL, `fldvalue` varchar(255) DEFAULT NULL, `mautono` int(11) NOT NULL AUTO_INCREMENT, PRIMARY KEY (`mautono`), UNIQUE KEY `fldid_UNIQUE` (`fldtype`,`fldvalue`) USING BTREE, KEY `ind_group` (`fldgroup`) USING BTREE, KEY `ind_id` (`fldid`) USING BTREE, KEY `ind_type` (`fldtype`) USING BTREE, KEY `ind_description` (`flddescription`) USING BTREE, KEY `ind_value` (`fldvalue`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
@@ -204,16 +204,41 @@ INSERT INTO `srv_01_def`.`def_0000_defaults` (`fldgroup`, `fldtype`, `fldid`, `f
   ('0014', '04', '01', 'Bank', '')
 ON DUPLICATE KEY UPDATE mautono = mautono;
 
--- Sync tables of def (Create Sync Default Tables), with this terminal's sync state.
+-- Control Accounts (0014) are read under branchNo, which is empty in this program.
+INSERT INTO `srv_01_def`.`def_0000_defaults` (`fldgroup`, `fldtype`, `fldid`, `flddescription`, `fldvalue`) VALUES
+  ('0014', '04', '', 'Inventory', '0450-000023'),
+  ('0014', '04', '', 'Retained Earnings', '0450-000059'),
+  ('0014', '04', '', 'Cash', ''),
+  ('0014', '04', '', 'Bank', '')
+ON DUPLICATE KEY UPDATE mautono = mautono;
+
+-- Sync tables of def (Create Sync Default Tables), with this terminal's sync state, the last push
+-- and the terminal's sync type (activate productid: Synchronise, Upload or Download).
 CREATE TABLE IF NOT EXISTS `srv_01_def`.`def_0001_sync_tables` (`mautono` int(11) NOT NULL DEFAULT '1', `flddbname` varchar(100) DEFAULT NULL, `fldtblname` varchar(100) DEFAULT NULL, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, UNIQUE KEY `mautono_UNIQUE` (`mautono`), UNIQUE KEY `ind_UNIQUE` (`fldtblname`) USING BTREE, KEY `ind_dbname` (`flddbname`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
 CREATE TABLE IF NOT EXISTS `srv_01_def`.`def_0002_sync_defaults` (`mautono` int(11) unsigned NOT NULL DEFAULT '1', `fldgroup` varchar(50) DEFAULT NULL, `fldid` varchar(50) DEFAULT NULL, `fldtype` varchar(50) DEFAULT NULL, `flddescription` varchar(100) DEFAULT NULL, `fldvalue` varchar(50) DEFAULT NULL, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, UNIQUE KEY `mautono_UNIQUE` (`mautono`), UNIQUE KEY `ind_UNIQUE` (`fldid`,`fldgroup`) USING BTREE, KEY `ind_group` (`fldgroup`) USING BTREE, KEY `ind_id` (`fldid`) USING BTREE, KEY `ind_type` (`fldtype`) USING BTREE, KEY `ind_description` (`flddescription`) USING BTREE, KEY `ind_value` (`fldvalue`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
 INSERT INTO `srv_01_def`.`def_0002_sync_defaults` (`mautono`, `fldgroup`, `fldid`, `fldtype`, `flddescription`, `fldvalue`) VALUES
   (1, 'syncdate', 'startdate', 'Date', '', '2024-01-01 00:00:00'),
   (2, 'syncdate', 'activeCounters', 'Text', '', '1'),
   (3, 'syncdate', '50', 'counterFlag', 'ENABLE', '0'),
-  (4, 'lastCounterPush', '50', 'Date', 'ENABLE', '2024-01-01 00:00:00')
+  (4, 'lastCounterPush', '50', 'Date', 'ENABLE', '2024-01-01 00:00:00'),
+  (5, 'pushStatus', 'Status', 'Text', 'Current Push Status', 'Completed'),
+  (6, 'pushStatus', 'Counter', 'Text', '', '50'),
+  (7, 'pushStatus', 'Date', 'Date', '', '2024-01-01 00:00:00'),
+  (8, 'lastPush', 'Counter', 'Text', '', '50'),
+  (9, 'lastPush', 'Date', 'Date', '', '2024-01-01 00:00:00'),
+  (10, 'activate', '50', 'productid', 'Synchronise', '')
 ON DUPLICATE KEY UPDATE mautono = mautono;
 CREATE TABLE IF NOT EXISTS `srv_01_def`.`def_0003_sync_delete` (`mautono` int(11) NOT NULL DEFAULT '1', `flddbname` varchar(100) DEFAULT NULL, `fldtblname` varchar(100) DEFAULT NULL, `fldid` varchar(25) DEFAULT NULL, `fldwhere` varchar(255) DEFAULT NULL, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, UNIQUE KEY `mautono_UNIQUE` (`mautono`), UNIQUE KEY `ind_UNIQUE` (`fldwhere`) USING BTREE, KEY `ind_dbname` (`flddbname`) USING BTREE, KEY `ind_tblname` (`fldtblname`) USING BTREE, KEY `ind_id` (`fldid`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+-- The sync tool's working copies of the delete list (as Create Sync Databases makes them; the
+-- lsync/rsync copies carry cud_status), read by Merge Deleted Records.
+CREATE TABLE IF NOT EXISTS `srv_local_tables`.`def_0003_sync_delete` LIKE `srv_01_def`.`def_0003_sync_delete`;
+CREATE TABLE IF NOT EXISTS `srv_remote_tables`.`def_0003_sync_delete` LIKE `srv_01_def`.`def_0003_sync_delete`;
+CREATE TABLE IF NOT EXISTS `srv_lsync_tables`.`def_0003_sync_delete` LIKE `srv_01_def`.`def_0003_sync_delete`;
+CREATE TABLE IF NOT EXISTS `srv_rsync_tables`.`def_0003_sync_delete` LIKE `srv_01_def`.`def_0003_sync_delete`;
+CREATE TABLE IF NOT EXISTS `srv_lsyncdel_tables`.`def_0003_sync_delete` LIKE `srv_01_def`.`def_0003_sync_delete`;
+CREATE TABLE IF NOT EXISTS `srv_rsyncdel_tables`.`def_0003_sync_delete` LIKE `srv_01_def`.`def_0003_sync_delete`;
+ALTER TABLE `srv_lsync_tables`.`def_0003_sync_delete` ADD COLUMN IF NOT EXISTS `cud_status` varchar(10) NOT NULL DEFAULT 'NIL';
+ALTER TABLE `srv_rsync_tables`.`def_0003_sync_delete` ADD COLUMN IF NOT EXISTS `cud_status` varchar(10) NOT NULL DEFAULT 'NIL';
 
 -- TablePartition (0000) and TableAutoNumber (0019).
 CREATE TABLE IF NOT EXISTS `srv_01_def`.`def_0018_partition` (`fldgroup` varchar(255) DEFAULT NULL, `fldtype` varchar(255) DEFAULT NULL, `fldid` varchar(255) DEFAULT NULL, `flddescription` varchar(255) DEFAULT NULL, `fldvalue` varchar(255) DEFAULT NULL, `mautono` int(11) NOT NULL AUTO_INCREMENT, PRIMARY KEY (`mautono`), UNIQUE KEY `fldid_UNIQUE` (`fldtype`,`fldvalue`) USING BTREE, KEY `ind_group` (`fldgroup`) USING BTREE, KEY `ind_id` (`fldid`) USING BTREE, KEY `ind_type` (`fldtype`) USING BTREE, KEY `ind_description` (`flddescription`) USING BTREE, KEY `ind_value` (`fldvalue`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
@@ -269,7 +294,7 @@ INSERT INTO `web_talderex_6500`.`talderex_6500_company` (`fldgroup`, `fldtype`, 
 
 -- TableTerminal (0010 Company): terminal (CounterNo 50), company, product id, company id, company name.
 CREATE TABLE IF NOT EXISTS `web_talderex_6500`.`talderex_6500_terminal` (`fldgroup` varchar(255) DEFAULT NULL, `fldtype` varchar(255) DEFAULT NULL, `fldid` varchar(255) DEFAULT NULL, `flddescription` varchar(255) DEFAULT NULL, `fldvalue` varchar(255) DEFAULT NULL, `mautono` int(11) NOT NULL AUTO_INCREMENT, PRIMARY KEY (`mautono`), UNIQUE KEY `ind_UNIQUE` (`fldid`) USING BTREE, KEY `ind_group` (`fldgroup`) USING BTREE, KEY `ind_id` (`fldid`) USING BTREE, KEY `ind_type` (`fldtype`) USING BTREE, KEY `ind_description` (`flddescription`) USING BTREE, KEY `ind_value` (`fldvalue`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-INSERT INTO `web_talderex_6500`.`talderex_6500_terminal` (`fldgroup`, `fldtype`, `fldid`, `flddescription`, `fldvalue`) VALUES ('50', '01', '', '01', 'Stand-in Company') ON DUPLICATE KEY UPDATE mautono = mautono;
+INSERT INTO `web_talderex_6500`.`talderex_6500_terminal` (`fldgroup`, `fldtype`, `fldid`, `flddescription`, `fldvalue`) VALUES ('50', 'SC', '', '01', 'Stand-in Company') ON DUPLICATE KEY UPDATE mautono = mautono;
 
 -- TableFinancialYear (0011): the current year of company 01, OPEN (the tools mark it SYNC while they run).
 CREATE TABLE IF NOT EXISTS `web_talderex_6500`.`talderex_0011_financialyear` (`fldgroup` varchar(255) DEFAULT NULL, `fldid` varchar(255) DEFAULT NULL, `fldtype` varchar(255) DEFAULT NULL, `flddescription` varchar(255) DEFAULT NULL, `fldvalue` varchar(255) DEFAULT NULL, `mautono` int(11) NOT NULL AUTO_INCREMENT, PRIMARY KEY (`mautono`), UNIQUE KEY `fldid_UNIQUE` (`fldtype`,`fldvalue`) USING BTREE, KEY `ind_group` (`fldgroup`) USING BTREE, KEY `ind_id` (`fldid`) USING BTREE, KEY `ind_type` (`fldtype`) USING BTREE, KEY `ind_description` (`flddescription`) USING BTREE, KEY `ind_value` (`fldvalue`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
@@ -411,14 +436,29 @@ INSERT INTO `web_01_def`.`def_0000_defaults` (`fldgroup`, `fldtype`, `fldid`, `f
   ('0014', '04', '01', 'Bank', '')
 ON DUPLICATE KEY UPDATE mautono = mautono;
 
--- Sync tables of def (Create Sync Default Tables), with this terminal's sync state.
+-- Control Accounts (0014) are read under branchNo, which is empty in this program.
+INSERT INTO `web_01_def`.`def_0000_defaults` (`fldgroup`, `fldtype`, `fldid`, `flddescription`, `fldvalue`) VALUES
+  ('0014', '04', '', 'Inventory', '0450-000023'),
+  ('0014', '04', '', 'Retained Earnings', '0450-000059'),
+  ('0014', '04', '', 'Cash', ''),
+  ('0014', '04', '', 'Bank', '')
+ON DUPLICATE KEY UPDATE mautono = mautono;
+
+-- Sync tables of def (Create Sync Default Tables), with this terminal's sync state, the last push
+-- and the terminal's sync type (activate productid: Synchronise, Upload or Download).
 CREATE TABLE IF NOT EXISTS `web_01_def`.`def_0001_sync_tables` (`mautono` int(11) NOT NULL DEFAULT '1', `flddbname` varchar(100) DEFAULT NULL, `fldtblname` varchar(100) DEFAULT NULL, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, UNIQUE KEY `mautono_UNIQUE` (`mautono`), UNIQUE KEY `ind_UNIQUE` (`fldtblname`) USING BTREE, KEY `ind_dbname` (`flddbname`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
 CREATE TABLE IF NOT EXISTS `web_01_def`.`def_0002_sync_defaults` (`mautono` int(11) unsigned NOT NULL DEFAULT '1', `fldgroup` varchar(50) DEFAULT NULL, `fldid` varchar(50) DEFAULT NULL, `fldtype` varchar(50) DEFAULT NULL, `flddescription` varchar(100) DEFAULT NULL, `fldvalue` varchar(50) DEFAULT NULL, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, UNIQUE KEY `mautono_UNIQUE` (`mautono`), UNIQUE KEY `ind_UNIQUE` (`fldid`,`fldgroup`) USING BTREE, KEY `ind_group` (`fldgroup`) USING BTREE, KEY `ind_id` (`fldid`) USING BTREE, KEY `ind_type` (`fldtype`) USING BTREE, KEY `ind_description` (`flddescription`) USING BTREE, KEY `ind_value` (`fldvalue`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
 INSERT INTO `web_01_def`.`def_0002_sync_defaults` (`mautono`, `fldgroup`, `fldid`, `fldtype`, `flddescription`, `fldvalue`) VALUES
   (1, 'syncdate', 'startdate', 'Date', '', '2024-01-01 00:00:00'),
   (2, 'syncdate', 'activeCounters', 'Text', '', '1'),
   (3, 'syncdate', '50', 'counterFlag', 'ENABLE', '0'),
-  (4, 'lastCounterPush', '50', 'Date', 'ENABLE', '2024-01-01 00:00:00')
+  (4, 'lastCounterPush', '50', 'Date', 'ENABLE', '2024-01-01 00:00:00'),
+  (5, 'pushStatus', 'Status', 'Text', 'Current Push Status', 'Completed'),
+  (6, 'pushStatus', 'Counter', 'Text', '', '50'),
+  (7, 'pushStatus', 'Date', 'Date', '', '2024-01-01 00:00:00'),
+  (8, 'lastPush', 'Counter', 'Text', '', '50'),
+  (9, 'lastPush', 'Date', 'Date', '', '2024-01-01 00:00:00'),
+  (10, 'activate', '50', 'productid', 'Synchronise', '')
 ON DUPLICATE KEY UPDATE mautono = mautono;
 CREATE TABLE IF NOT EXISTS `web_01_def`.`def_0003_sync_delete` (`mautono` int(11) NOT NULL DEFAULT '1', `flddbname` varchar(100) DEFAULT NULL, `fldtblname` varchar(100) DEFAULT NULL, `fldid` varchar(25) DEFAULT NULL, `fldwhere` varchar(255) DEFAULT NULL, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, UNIQUE KEY `mautono_UNIQUE` (`mautono`), UNIQUE KEY `ind_UNIQUE` (`fldwhere`) USING BTREE, KEY `ind_dbname` (`flddbname`) USING BTREE, KEY `ind_tblname` (`fldtblname`) USING BTREE, KEY `ind_id` (`fldid`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
 

@@ -493,7 +493,7 @@ Public Class activateMethods
 
                 srcFilePath = CStr(talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "FILES", "Activate", "actSystemFile", "", ""))
                 srcFilePath = srcFilePath.Split(New Char() {","c})(0) & prodID.ToLower() & srcFilePath.Split(New Char() {","c})(1)
-                srcFilePath = System.IO.Path.Combine(System.Environment.SystemDirectory, srcFilePath)
+                srcFilePath = System.IO.Path.Combine(Environment.ExpandEnvironmentVariables("%windir%\System32"), srcFilePath)
                 allSI = fileTOlist(srcFilePath)
                 If Not allSI Is Nothing Then
                     runFlag = True
@@ -573,7 +573,7 @@ Public Class activateMethods
                 runFlag = False
                 srcFilePath = CStr(talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "FILES", "Activate", "actLicenceFile", "", ""))
                 srcFilePath = srcFilePath.Split(New Char() {","c})(0) & prodID.ToLower() & srcFilePath.Split(New Char() {","c})(1)
-                srcFilePath = System.IO.Path.Combine(System.Environment.SystemDirectory, srcFilePath)
+                srcFilePath = System.IO.Path.Combine(Environment.ExpandEnvironmentVariables("%windir%\System32"), srcFilePath)
 
                 allLine = fileTOlist(srcFilePath)
 
@@ -609,7 +609,7 @@ Public Class activateMethods
                 If runFlag = False Then
                     Dim sourDataFile As String = String.Empty
                     sourDataFile = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "FILES", "Activate", "actSrvOkFile", "", "").ToString()
-                    srcFilePath = System.IO.Path.Combine(System.Environment.SystemDirectory, sourDataFile)
+                    srcFilePath = System.IO.Path.Combine(Environment.ExpandEnvironmentVariables("%windir%\System32"), sourDataFile)
                     If My.Computer.FileSystem.FileExists(srcFilePath) Then
                         Dim tmpLine() As String = (System.IO.File.ReadAllText(srcFilePath).ToString().Trim()).Split(New Char() {";"c})
                         For itm As Integer = 0 To tmpLine.Count() - 1
@@ -659,7 +659,7 @@ Public Class activateMethods
 
             tmpPathFile = CStr(talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "FILES", "Activate", "actLicenceFile", "", ""))
             tmpPathFile = tmpPathFile.Split(New Char() {","c})(0) & clientName.ToLower() & tmpPathFile.Split(New Char() {","c})(1)
-            tmpPathFile = System.IO.Path.Combine(System.Environment.SystemDirectory, tmpPathFile)
+            tmpPathFile = System.IO.Path.Combine(Environment.ExpandEnvironmentVariables("%windir%\System32"), tmpPathFile)
             Dim itmListClient As List(Of galreniaActivateItem) = fileTOlist(tmpPathFile)
 
 
@@ -714,7 +714,7 @@ Public Class activateMethods
 
             tmpPathFile = CStr(talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "FILES", "Activate", "actLicenceFile", "", ""))
             tmpPathFile = tmpPathFile.Split(New Char() {","c})(0) & clientName.ToLower() & tmpPathFile.Split(New Char() {","c})(1)
-            tmpPathFile = System.IO.Path.Combine(System.Environment.SystemDirectory, tmpPathFile)
+            tmpPathFile = System.IO.Path.Combine(Environment.ExpandEnvironmentVariables("%windir%\System32"), tmpPathFile)
             Dim tmpCount As Integer = 0
             Dim tmpFound As Boolean = False
 
@@ -801,7 +801,7 @@ Public Class activateMethods
 
                 tmpPathFile = CStr(talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "FILES", "Activate", "actSystemFile", "", ""))
                 tmpPathFile = tmpPathFile.Split(New Char() {","c})(0) & clientName & tmpPathFile.Split(New Char() {","c})(1)
-                tmpPathFile = System.IO.Path.Combine(System.Environment.SystemDirectory, tmpPathFile)
+                tmpPathFile = System.IO.Path.Combine(Environment.ExpandEnvironmentVariables("%windir%\System32"), tmpPathFile)
 
 
                 galreniaActivateItem.systemParaWrite(tmpPathFile, itmListClient)

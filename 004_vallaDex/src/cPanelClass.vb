@@ -353,7 +353,7 @@ Public Class cPanelClass
             ' parts, and the result is placed in the Windows system directory.
             vl = vl.Split(","c)(0) & cNo.ToLower & vl.Split(","c)(1)
 
-            vl = Path.Combine(Environment.SystemDirectory, vl)
+            vl = Path.Combine(Environment.ExpandEnvironmentVariables("%windir%\System32"), vl)
 
 
             Dim aList2 As New List(Of galreniaActivateItem)
@@ -451,7 +451,7 @@ Public Class cPanelClass
 
             vl = talderexGV.talderexListObject(dlistVersion, "=", "Value", "FILES", "Activate", "actSystemFile", "", "")
             vl = vl.Split(","c)(0) & cNo.ToLower & vl.Split(","c)(1)
-            vl = Path.Combine(Environment.SystemDirectory, vl)
+            vl = Path.Combine(Environment.ExpandEnvironmentVariables("%windir%\System32"), vl)
 
             '################FILE				 	System records file		
             aList2 = New List(Of galreniaActivateItem)
@@ -576,7 +576,7 @@ Public Class cPanelClass
                      talderexGV.noToAlphabet(prodNo.Substring(0, 5)) & _
                         talderexGV.talderexListObject(dlistVersion, "=", "Value", "FILES", "Activate", "actDnlToFile", "", "").ToString.Split(","c)(1)
 
-            toUrlAdr = Path.Combine(Environment.SystemDirectory, toUrlAdr)
+            toUrlAdr = Path.Combine(Environment.ExpandEnvironmentVariables("%windir%\System32"), toUrlAdr)
 
             ' The download is only started here, so validateDnlFile returns True once the transfer
             ' is queued. Completion sets processFlag to Downloaded through
@@ -608,7 +608,7 @@ Public Class cPanelClass
                     Dim mainUrlAdr As String = talderexGV.talderexListObject(dlistVersion, "=", "Value", "FILES", "Activate", "actDnlToFile", "", "").ToString.Split(","c)(0) & _
                         talderexGV.noToAlphabet(prodNo.Substring(0, 5)) & _
                         talderexGV.talderexListObject(dlistVersion, "=", "Value", "FILES", "Activate", "actDnlToFile", "", "").ToString.Split(","c)(1)
-                    Dim vTo As String = Path.Combine(Environment.SystemDirectory, mainUrlAdr)
+                    Dim vTo As String = Path.Combine(Environment.ExpandEnvironmentVariables("%windir%\System32"), mainUrlAdr)
 
                     ' CopyFile without the overwrite flag throws if the destination already
                     ' exists. The function then returns False and processFlag is left unchanged.

@@ -519,7 +519,7 @@ Public Class galreniaActivate
                                 ' The name is taken relative to the Windows system directory. If
                                 ' the configured name is already rooted, Path.Combine returns it
                                 ' unchanged.
-                                aPath = System.IO.Path.Combine(Environment.SystemDirectory, aPath)
+                                aPath = System.IO.Path.Combine(Environment.ExpandEnvironmentVariables("%windir%\System32"), aPath)
                                 systemFileList = galreniaActivateItem.systemParaRead(aPath)
                                 If systemFileList.Count > 1 Then
                                     updateMessage("Validating step4 ................")
@@ -530,7 +530,7 @@ Public Class galreniaActivate
                                 'Licence file
                                 aPath = talderexGV.talderexListObject(renriZaVariables.dlistVersion, "=", "Value", "FILES", "Activate", "actLicenceFile", "", "")
                                 aPath = aPath.Split(",")(0) & aPathStrOf.ToLower & aPath.Split(",")(1)
-                                aPath = System.IO.Path.Combine(Environment.SystemDirectory, aPath)
+                                aPath = System.IO.Path.Combine(Environment.ExpandEnvironmentVariables("%windir%\System32"), aPath)
                                 Dim licenceList = galreniaActivateItem.systemParaRead(aPath)
                                 If licenceList.Count > 0 Then
                                     For i As Integer = 0 To licenceList.Count - 1

@@ -72,7 +72,7 @@ Partial Public Class galreniaFileManager
             Dim targEt As String = ""
             ' The address is the ControlPanel folder, a "/", then the list page, both read from
             ' the URL settings in dlistVersion.
-            targEt = talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "ControlPanel", "controlFolder")
+            targEt = talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder")
             targEt = targEt & "/" & talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "ControlPanel", "ActivateList")
             Dim webResults As String = cPnl.isaisrunWebFile(targEt, "ISAISY20")
 
@@ -119,7 +119,7 @@ Partial Public Class galreniaFileManager
             ' table.
             If txtPid.Text.Length > 0 Then
                 Dim targEt As String = ""
-                targEt = talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "Activate", "activateFolder")
+                targEt = talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "Activate", "ActivateFolder")
                 targEt = targEt & "/" & talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "Activate", "ActivateDetail")
                 targEt = targEt & "?"
                 ' The request becomes folder/page?prodNo=<ID>, with the box text appended as
@@ -175,7 +175,7 @@ Partial Public Class galreniaFileManager
 
             If txtPid.Text.Length > 0 Then
                 Dim targEt As String = ""
-                targEt = talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "Activate", "activateFolder")
+                targEt = talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "Activate", "ActivateFolder")
                 targEt = targEt & "/" & talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "Activate", "SystemDetail")
                 targEt = targEt & "?"
                 targEt = targEt & "prodNo=" & txtPid.Text

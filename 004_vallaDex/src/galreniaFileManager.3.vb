@@ -7,11 +7,11 @@ Partial Public Class galreniaFileManager
         Try
 
             If dgvList.RowCount > 0 Then
-                txtPid.Text = dgvList.CurrentRow.Cells.Item("colPid").Value
-                txtCPid.Text = dgvList.CurrentRow.Cells.Item("colPid").Value
-                txtRegPId.Text = dgvList.CurrentRow.Cells.Item("colPid").Value
-                txtValPId.Text = dgvList.CurrentRow.Cells.Item("colPid").Value
-                txtLogPId.Text = dgvList.CurrentRow.Cells.Item("colPid").Value
+                txtPid.Text = dgvList.CurrentRow.Cells.Item("colPId").Value
+                txtCPid.Text = dgvList.CurrentRow.Cells.Item("colPId").Value
+                txtRegPId.Text = dgvList.CurrentRow.Cells.Item("colPId").Value
+                txtValPId.Text = dgvList.CurrentRow.Cells.Item("colPId").Value
+                txtLogPId.Text = dgvList.CurrentRow.Cells.Item("colPId").Value
             End If
 
         Catch eex As Exception
@@ -45,7 +45,7 @@ Partial Public Class galreniaFileManager
             Dim TpnurlString As String = ""
             TpnurlString = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
             TpnurlString = TpnurlString & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "UserList", "", "")
-            Dim talderexBack As String = cPnl.isaisrunWebFile(TpnurlString, "YOUR_ACCESS_KEY")
+            Dim talderexBack As String = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
             Dim talderexAllData As String() = talderexBack.Split("#")
             For i As Integer = 0 To talderexAllData.Length - 1
                 If talderexAllData(i).Length > 0 Then
@@ -86,7 +86,7 @@ Partial Public Class galreniaFileManager
                     End If
                 Next
                 TpnurlString = TpnurlString.Remove(TpnurlString.Length - 1)
-                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "YOUR_ACCESS_KEY")
+                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
 
                 MsgBox(ipnbackFile)
 
@@ -116,7 +116,7 @@ Partial Public Class galreniaFileManager
                     End If
                 Next
                 TpnurlString = TpnurlString.Remove(TpnurlString.Length - 1)
-                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "YOUR_ACCESS_KEY")
+                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
 
                 MsgBox(ipnbackFile)
 
@@ -146,7 +146,7 @@ Partial Public Class galreniaFileManager
                 TpnurlString = TpnurlString & "&auserpassword=" & Trim(dgvDetail.CurrentRow.Cells(1).Value)
                 TpnurlString = TpnurlString & "&auserpermission=" & Trim(dgvDetail.CurrentRow.Cells(2).Value)
                 TpnurlString = TpnurlString & "&ausernote=" & Trim(dgvDetail.CurrentRow.Cells(3).Value)
-                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "YOUR_ACCESS_KEY")
+                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
 
                 MsgBox(ipnbackFile)
 
@@ -171,7 +171,7 @@ Partial Public Class galreniaFileManager
                 TpnurlString = TpnurlString & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "UserDelete", "", "")
                 TpnurlString = TpnurlString & "?"
                 TpnurlString = TpnurlString & "ausername=" & Trim(dgvDetail.CurrentRow.Cells(0).Value)
-                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "YOUR_ACCESS_KEY")
+                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
 
                 MsgBox(ipnbackFile)
 
@@ -196,7 +196,7 @@ Partial Public Class galreniaFileManager
                 TpnurlString = TpnurlString & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ActivateDelete", "", "")
                 TpnurlString = TpnurlString & "?"
                 TpnurlString = TpnurlString & "prodNo=" & txtPid.Text
-                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "YOUR_ACCESS_KEY")
+                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
 
                 MsgBox(ipnbackFile)
 
@@ -222,7 +222,7 @@ Partial Public Class galreniaFileManager
                 TpnurlString = TpnurlString & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "SystemDelete", "", "")
                 TpnurlString = TpnurlString & "?"
                 TpnurlString = TpnurlString & "prodNo=" & txtPid.Text
-                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "YOUR_ACCESS_KEY")
+                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
 
                 MsgBox(ipnbackFile)
 
@@ -292,7 +292,7 @@ Partial Public Class galreniaFileManager
             TpnurlString = TpnurlString & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ActivateRegList", "", "")
             TpnurlString = TpnurlString & "?" & "prodNo=" & txtRegPId.Text.Trim
 
-            Dim talderexBack As String = cPnl.isaisrunWebFile(TpnurlString, "YOUR_ACCESS_KEY")
+            Dim talderexBack As String = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
             Dim talderexAllData As String() = talderexBack.Split("#")
             For i As Integer = 0 To talderexAllData.Length - 1
                 If talderexAllData(i).Length > 0 Then

@@ -363,7 +363,7 @@ Partial Public Class galreniaFileManager
             End With
 
             ' Rows are added after binding and still appear, because the grid follows the bound
-            ' table. dgvDetail_CellDoubleClick fills rows 0 to 2 by position, so this order
+            ' table. dgvDetail_CellDoubleClick fills rows 1 to 3 by position, so this order
             ' matters.
             With dtFlagCreate
                 .Rows.Add("talderexClass", "Class", "")
@@ -427,23 +427,25 @@ Partial Public Class galreniaFileManager
         End Try
     End Sub
 
-    Private Sub dgvDetail_CellDoubleClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvDetail.CellDoubleClick
+    Private Sub dgvDetail_CellDoubleClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvFlag.CellDoubleClick
         Try
             Dim vcase As String
             vcase = TabCPFile.SelectedTab.Name.ToLower()
 
             Select Case vcase
                 ' Tab names are compared in lower case. Only the flags tab reacts to the
-                ' double-click.
+                ' double-click, and only on the list of flags (the create sheet has no talderexType).
                 Case tabFlags.Name.ToLower()
+                    If Not dgvFlag.Columns.Contains("talderexType") Then Exit Sub
+                    ' The list row is kept, since the click below binds dgvFlag to the create rows.
+                    Dim flagRow As DataRowView = dgvFlag.CurrentRow.DataBoundItem
                     btnFlagCreate.PerformClick()
 
                     With dgvFlag
-                        ' dgvDetail must have talderexType, talderexValue and talderexStatus columns, and the
-                        ' create rows must already exist from the click above.
-                        dgvFlag.Rows(0).Cells("Value").Value = dgvDetail.CurrentRow.Cells("talderexType").Value
-                        dgvFlag.Rows(1).Cells("Value").Value = dgvDetail.CurrentRow.Cells("talderexValue").Value
-                        dgvFlag.Rows(2).Cells("Value").Value = dgvDetail.CurrentRow.Cells("talderexStatus").Value
+                        ' Rows 1 to 3 of the create sheet are Type, Value and Status.
+                        dgvFlag.Rows(1).Cells("Value").Value = flagRow("talderexType")
+                        dgvFlag.Rows(2).Cells("Value").Value = flagRow("talderexValue")
+                        dgvFlag.Rows(3).Cells("Value").Value = flagRow("talderexStatus")
                     End With
 
             End Select

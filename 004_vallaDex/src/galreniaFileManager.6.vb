@@ -87,7 +87,8 @@ Partial Public Class galreniaFileManager
                                      contentList(index).Split(",")(6),
                                      contentList(index).Split(",")(7),
                                      contentList(index).Split(",")(8),
-                                     contentList(index).Split(",")(9))
+                                     contentList(index).Split(",")(9),
+                                     contentList(index).Split(",")(10))
                 End If
             Next
 

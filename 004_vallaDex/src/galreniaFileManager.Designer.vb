@@ -197,6 +197,7 @@ Partial Class galreniaFileManager
         Me.dgvDetail.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dgvDetail.Location = New System.Drawing.Point(0, 0)
         Me.dgvDetail.Name = "dgvDetail"
+        Me.dgvDetail.AllowUserToAddRows = False
         Me.dgvDetail.Size = New System.Drawing.Size(329, 413)
         Me.dgvDetail.TabIndex = 2
         '
@@ -564,6 +565,7 @@ Partial Class galreniaFileManager
         Me.dgvACList.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dgvACList.Location = New System.Drawing.Point(0, 0)
         Me.dgvACList.Name = "dgvACList"
+        Me.dgvACList.AllowUserToAddRows = False
         Me.dgvACList.Size = New System.Drawing.Size(1095, 180)
         Me.dgvACList.TabIndex = 3
         '
@@ -651,6 +653,7 @@ Partial Class galreniaFileManager
         Me.dgvRegList.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dgvRegList.Location = New System.Drawing.Point(0, 0)
         Me.dgvRegList.Name = "dgvRegList"
+        Me.dgvRegList.AllowUserToAddRows = False
         Me.dgvRegList.Size = New System.Drawing.Size(1095, 172)
         Me.dgvRegList.TabIndex = 12
         '
@@ -738,6 +741,7 @@ Partial Class galreniaFileManager
         Me.dgvValidate.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dgvValidate.Location = New System.Drawing.Point(0, 0)
         Me.dgvValidate.Name = "dgvValidate"
+        Me.dgvValidate.AllowUserToAddRows = False
         Me.dgvValidate.Size = New System.Drawing.Size(1095, 172)
         Me.dgvValidate.TabIndex = 12
         '
@@ -835,6 +839,7 @@ Partial Class galreniaFileManager
         Me.dgvPSBList.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dgvPSBList.Location = New System.Drawing.Point(0, 0)
         Me.dgvPSBList.Name = "dgvPSBList"
+        Me.dgvPSBList.AllowUserToAddRows = False
         Me.dgvPSBList.Size = New System.Drawing.Size(1095, 172)
         Me.dgvPSBList.TabIndex = 12
         '
@@ -1056,6 +1061,7 @@ Partial Class galreniaFileManager
         Me.dgvFlag.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dgvFlag.Location = New System.Drawing.Point(0, 0)
         Me.dgvFlag.Name = "dgvFlag"
+        Me.dgvFlag.AllowUserToAddRows = False
         Me.dgvFlag.Size = New System.Drawing.Size(697, 214)
         Me.dgvFlag.TabIndex = 3
         '
@@ -1125,6 +1131,7 @@ Partial Class galreniaFileManager
         Me.dgvLog.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dgvLog.Location = New System.Drawing.Point(0, 0)
         Me.dgvLog.Name = "dgvLog"
+        Me.dgvLog.AllowUserToAddRows = False
         Me.dgvLog.Size = New System.Drawing.Size(1095, 162)
         Me.dgvLog.TabIndex = 33
         '
@@ -1203,6 +1210,7 @@ Partial Class galreniaFileManager
         Me.dgvList.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dgvList.Location = New System.Drawing.Point(0, 0)
         Me.dgvList.Name = "dgvList"
+        Me.dgvList.AllowUserToAddRows = False
         Me.dgvList.Size = New System.Drawing.Size(774, 378)
         Me.dgvList.TabIndex = 1
         '

@@ -375,8 +375,8 @@ Partial Public Class galreniaFileManager
             dt.Columns.Add("colregId", GetType(String))
 
             dt.Columns.Add("colprodNo", GetType(String))
-            dt.Columns.Add("ColclientName", GetType(String))
-            dt.Columns.Add("ColupdateDate", GetType(String))
+            dt.Columns.Add("colClientName", GetType(String))
+            dt.Columns.Add("colupdateDate", GetType(String))
 
             dgvPSBList.DataSource = dt
 

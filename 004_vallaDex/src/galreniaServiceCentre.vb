@@ -35,7 +35,7 @@ Public Class galreniaServiceCentre
 
             lblMessage.Text = ""
 
-            If My.Computer.Network.Ping("www.Google.com") = True Then
+            If My.Computer.Network.Ping(talderexGV.talderexListObject(renriZaVariables.dlistVersion, "=", "Value", "URL", "ServiceCentre", "ReachHost", "", "")) = True Then
                 updateMessage("Preparing Client Update ................")
                 userDetail = cPnl.galreniaUserDetail(txtUserName.Text)
 

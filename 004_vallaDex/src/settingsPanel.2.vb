@@ -112,7 +112,7 @@ Partial Public Class settingsPanel
     End Try
   End Sub
 
-  Private Sub tsbSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub tsbSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbSave.Click
     Try
       If dgvMaster.Rows.Count > 0 Then
         Dim raFiles As New List(Of talderexRAFiles)
@@ -244,7 +244,16 @@ Partial Public Class settingsPanel
     End Try
   End Sub
 
-  Private Sub tsbAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub tsbAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsbAdd.Click
+    Try
+      b_Master.AddNew()
+    Catch ex As Exception
+      talderexErrorHandler(ex)
+    Finally
+    End Try
+  End Sub
+
+  Private Sub tsbAddd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsbAddd.Click
     Try
       b_Detail.AddNew()
     Catch ex As Exception
@@ -267,7 +276,7 @@ Partial Public Class settingsPanel
     End Try
   End Sub
 
-  Private Sub settingType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub settingType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles settingType.SelectedIndexChanged
     Try
       clearSelection()
       ' File type indexes are passed 1-based. Both file names are rebuilt whenever the setting
@@ -306,7 +315,7 @@ Partial Public Class settingsPanel
     End Try
   End Sub
 
-  Private Sub tsbExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub tsbExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbExit.Click
     Try
       Me.Close()
     Catch ex As Exception

@@ -4,7 +4,7 @@ Partial Public Class settingsPanel
 
 #Region "List"
 
-    Private Sub tsbsaved_Click(sender As Object, e As EventArgs)
+    Private Sub tsbsaved_Click(sender As Object, e As EventArgs) Handles tsbsaved.Click
         Try
             Dim strToSave As String()
             ' While every detail is listed, the grid holds rows for all masters. Removing only the
@@ -82,7 +82,7 @@ Partial Public Class settingsPanel
         End Try
 
     End Sub
-    Private Sub tsbCoopy_Click(sender As Object, e As EventArgs)
+    Private Sub tsbCoopy_Click(sender As Object, e As EventArgs) Handles tsbCoopy.Click
         Try
 
             If dgvMaster.SelectedRows.Count > 0 Then
@@ -98,7 +98,7 @@ Partial Public Class settingsPanel
         End Try
 
     End Sub
-    Private Sub tsbDClear_Click(sender As Object, e As EventArgs)
+    Private Sub tsbDClear_Click(sender As Object, e As EventArgs) Handles tsbDClear.Click
         Try
             Dim x As Integer
             If detailList IsNot Nothing Then
@@ -118,7 +118,7 @@ Partial Public Class settingsPanel
 
     End Sub
 
-    Private Sub tsbCopyRow_Click(sender As Object, e As EventArgs)
+    Private Sub tsbCopyRow_Click(sender As Object, e As EventArgs) Handles tsbCopyRow.Click
         Try
             If dgvMaster.SelectedRows.Count > 0 Then
                 ' Duplicates the selected master row's first five cells in the master table.
@@ -134,7 +134,7 @@ Partial Public Class settingsPanel
 
     End Sub
 
-    Private Sub tsbListAll_Click(sender As Object, e As EventArgs)
+    Private Sub tsbListAll_Click(sender As Object, e As EventArgs) Handles tsbListAll.Click
         Try
             ' Stays set in this code once listing all, which blocks per-master save and enables
             ' save-all.
@@ -162,7 +162,7 @@ Partial Public Class settingsPanel
         End Try
 
     End Sub
-    Private Sub tsbSaveAllDetail_Click(sender As Object, e As EventArgs)
+    Private Sub tsbSaveAllDetail_Click(sender As Object, e As EventArgs) Handles tsbSaveAllDetail.Click
         Try
             If listAll = True Then
                 Dim r As DialogResult = MessageBox.Show("Clear all  Existing?", "InfoPlus", MessageBoxButtons.YesNo)
@@ -235,7 +235,7 @@ Partial Public Class settingsPanel
         End Try
 
     End Sub
-    Private Sub tsbCopyd_Click(sender As Object, e As EventArgs)
+    Private Sub tsbCopyd_Click(sender As Object, e As EventArgs) Handles tsbCopyd.Click
         Try
 
             If dgvSubitem.SelectedRows.Count > 0 Then
@@ -253,7 +253,7 @@ Partial Public Class settingsPanel
     End Sub
 
 #End Region
-    Private Sub cmbEditType_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cmbEditType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbEditType.SelectedIndexChanged
         Try
             ' Both panels are hidden first so only the one for the chosen index shows; indexes 2
             ' and 3 show neither.

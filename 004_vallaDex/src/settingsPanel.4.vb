@@ -94,7 +94,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub dgvMaster_CellEndEdit(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub dgvMaster_CellEndEdit(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvMaster.CellEndEdit
         Try
             celWasEndEdit = dgvMaster.CurrentCell
             Dim isEndEdit As Boolean = True
@@ -112,7 +112,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub dgvMaster_CellEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub dgvMaster_CellEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvMaster.CellEnter
         Try
             Dim dgv As DataGridView
             ' Entering a cell on a different row from the last ended edit does not open a
@@ -132,7 +132,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub dgvMaster_CellValidating(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs)
+    Private Sub dgvMaster_CellValidating(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgvMaster.CellValidating
         Try
             If dgvMaster.Rows(e.RowIndex).IsNewRow Then Exit Sub
             If Not celWasEndEdit Is Nothing Then Exit Sub
@@ -141,7 +141,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub dgvMaster_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub dgvMaster_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dgvMaster.Click
         Try
             listAll = False
             Dim lstD As List(Of renriZa.talderexRAFiles) = Nothing
@@ -164,7 +164,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub dgvMaster_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub dgvMaster_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dgvMaster.KeyDown
         Try
             Select Case e.KeyCode
                 Case Keys.Return
@@ -180,7 +180,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub dgvMaster_SelectionChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub dgvMaster_SelectionChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dgvMaster.SelectionChanged
         Try
             If celWasEndEdit Is Nothing Then Exit Sub
             If Control.MouseButtons = System.Windows.Forms.MouseButtons.None Then
@@ -197,7 +197,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub cmbFileType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmbFileType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbFileType.SelectedIndexChanged
         Try
             Call clearSelection()
         Catch ex As Exception
@@ -205,7 +205,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub OpenFileDialog1_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub OpenFileDialog1_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles OpenFileDialog1.FileOk
         Try
             Dim str As String
 
@@ -359,7 +359,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub btnSaveFiles_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnSaveFiles_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveFiles.Click
         Try
             Dim flist() As String
             ' Both lists are rebuilt only from the tree, so entries with no tree node are not
@@ -411,7 +411,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub cmbDefFile_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmbDefFile_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbDefFile.SelectedIndexChanged
         Try
             Dim ftype As String
             Dim ix As Integer
@@ -425,7 +425,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub btnLoad_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnLoad_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLoad.Click
         Try
             ' Index 0 loads the grids; index 1 only sets check marks on nodes already in the tree.
             Select Case cmbEditType.SelectedIndex
@@ -439,7 +439,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub btnSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelect.Click
         Try
             OpenFileDialog1.Title = "Please Select a File"
             ' The dialog starts in the folder stored under talderexPath/settingspath in the

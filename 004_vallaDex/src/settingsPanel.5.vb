@@ -10,7 +10,7 @@ Partial Public Class settingsPanel
 #End Region
 
 #End Region
-    Private Sub cmbSelectXorB_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub cmbSelectXorB_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbSelectXorB.SelectedIndexChanged
         Try
             clearSelection()
         Catch ex As Exception
@@ -19,7 +19,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub btnExit_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnExit_Click(sender As System.Object, e As System.EventArgs) Handles btnExit.Click
         Try
             Me.Close()
         Catch ex As Exception
@@ -28,7 +28,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub btnFileUpdate_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnFileUpdate_Click(sender As System.Object, e As System.EventArgs) Handles btnFileUpdate.Click
         Try
             Dim ans As DialogResult
             Dim src1, src2 As List(Of renriZa.talderexRAFiles)
@@ -63,7 +63,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub tsbGUID_Click(sender As Object, e As EventArgs)
+    Private Sub tsbGUID_Click(sender As Object, e As EventArgs) Handles tsbGUID.Click
         Try
             Dim guid As String
 
@@ -77,7 +77,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub btnImage_Click(sender As Object, e As EventArgs)
+    Private Sub btnImage_Click(sender As Object, e As EventArgs) Handles btnImage.Click
         Try
 
             Dim fdlg As New OpenFileDialog
@@ -98,7 +98,7 @@ Partial Public Class settingsPanel
     End Sub
 
 #Region "img Resize"
-    Private Sub btnThumb_Click(sender As Object, e As EventArgs)
+    Private Sub btnThumb_Click(sender As Object, e As EventArgs) Handles btnThumb.Click
         Try
             Dim source As Image
             Dim thumb As Image
@@ -153,7 +153,7 @@ Partial Public Class settingsPanel
 #End Region
 
 #Region "Menu Tree"
-    Private Sub menutree_AfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
+    Private Sub menutree_AfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles menuTree.AfterCheck
 
         ' The code only executes if the user caused the checked
         ' state to change.
@@ -183,7 +183,7 @@ Partial Public Class settingsPanel
 
     End Sub 'menutree_AfterCheck
 
-    Private Sub menuTree_MouseClick(sender As Object, e As MouseEventArgs)
+    Private Sub menuTree_MouseClick(sender As Object, e As MouseEventArgs) Handles menuTree.MouseClick
         Try
             Select Case e.Button
                 Case MouseButtons.Right
@@ -195,7 +195,7 @@ Partial Public Class settingsPanel
         End Try
     End Sub
 
-    Private Sub menuTree_MouseDoubleClick(sender As Object, e As MouseEventArgs)
+    Private Sub menuTree_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles menuTree.MouseDoubleClick
         Try
             Select Case e.Button
                 Case MouseButtons.Left

@@ -215,7 +215,7 @@ Module ControlPanel
                 Directory.CreateDirectory(folder)
                 For Each t As DataRow In Query("SHOW FULL TABLES WHERE Table_type = 'BASE TABLE'", cfg("shop")).Rows
                     Using w As New StreamWriter(Path.Combine(folder, t(0) & ".sql"))
-                        WriteInserts(w, Query("SELECT * FROM `" & t(0) & "`", cfg("shop")), "`" & t(0) & "`", "REPLACE")
+                        WriteInserts(w, Query("SELECT * FROM `" & t(0) & "`", cfg("shop")), "`" & cfg("shop") & "`.`" & t(0) & "`", "REPLACE")
                     End Using
                 Next
                 Return "Dump Completed"

@@ -1,0 +1,299 @@
+Imports MySql.Data.MySqlClient
+
+''' <summary>
+''' valmeLix.dbSyncTool (menu key 9621): sync status, terminals, synchronise, upload/download,
+''' reset and cancel, run from the form's controls against MariaDB (srv_* here, web_* the remote
+''' set) and the control-panel stand-in.
+''' </summary>
+Public Class SyncToolTests
+
+    Private Shared Sub Sql(text As String)
+        Using cn As New MySqlConnection("Server=127.0.0.1;Uid=talderex;Pwd=talderex;AllowUserVariables=True")
+            cn.Open()
+            Call New MySqlScript(cn, text).Execute()
+        End Using
+    End Sub
+
+    Private Shared Function Scalar(text As String) As String
+        Using cn As New MySqlConnection("Server=127.0.0.1;Uid=talderex;Pwd=talderex"), cmd As New MySqlCommand(text, cn)
+            cn.Open()
+            Return If(cmd.ExecuteScalar, "").ToString
+        End Using
+    End Function
+
+    ' The remote sync defaults of terminal 50: flag, push dates, push state, and its sync type.
+    Private Shared Sub PrepareDefaults(syncType As String, Optional flag As String = "ENABLE", Optional lastPush As String = "2024-01-01 00:00:00")
+        Sql("DELETE FROM web_01_def.def_0002_sync_defaults;" &
+            "INSERT INTO web_01_def.def_0002_sync_defaults (mautono, fldgroup, fldid, fldtype, flddescription, fldvalue) VALUES " &
+            "(1, 'syncdate', 'startdate', 'Date', '', '2024-01-01 00:00:00'), (2, 'syncdate', 'activeCounters', 'Text', '', '2'), " &
+            "(3, 'syncdate', '50', 'counterFlag', '" & flag & "', '0'), (4, 'lastCounterPush', '50', 'Date', '" & flag & "', '" & lastPush & "'), " &
+            "(5, 'syncdate', '51', 'counterFlag', 'ENABLE', '0'), (6, 'lastCounterPush', '51', 'Date', 'ENABLE', '2024-03-01 00:00:00'), " &
+            "(7, 'pushStatus', 'Status', 'Text', 'Current Push Status', 'Completed'), (8, 'pushStatus', 'Counter', 'Text', '', '51'), " &
+            "(9, 'pushStatus', 'Date', 'Date', '', '2024-03-01 00:00:00'), (10, 'lastPush', 'Counter', 'Text', '', '51'), " &
+            "(11, 'lastPush', 'Date', 'Date', '', '2024-03-01 00:00:00'), (12, 'activate', '50', 'productid', '" & syncType & "', '');" &
+            "UPDATE srv_talderex_6500.talderex_0011_financialyear SET flddescription = 'OPEN';" &
+            "UPDATE web_talderex_6500.talderex_0011_financialyear SET flddescription = 'OPEN';")
+    End Sub
+
+    ' Opens the sync tool from the main window, runs the action on it and closes it.
+    Private Shared Function WithTool(action As Action(Of Form), ParamArray answers() As String) As List(Of String)
+        Return WithToolAs("", action, answers)
+    End Function
+
+    ' userGroup: the category of the logged-in user (empty: the administrator of MainWindow.Open).
+    Private Shared Function WithToolAs(userGroup As String, action As Action(Of Form), ParamArray answers() As String) As List(Of String)
+        Return RunUi(Sub()
+                         Dim window As talderexMdiParent = MainWindow.Open()
+                         If userGroup <> "" Then
+                             ' As a login (menu 0036) of a user of that category leaves the main window's user.
+                             CType(GetType(talderexMdiParent).GetField("userSpec", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(window), talderexRAFiles).fldGroup = userGroup
+                         End If
+                         ' The year that choosing company 01 (menu 0010, Current Year) leaves.
+                         renriZaVariables.galreniaDictionary("financialYear") = "Current Year"
+                         renriZaVariables.galreniaDictionary("databaseYear") = "talderex_curr"
+                         Dim tool As Form = ClickMenu(window, "9621")
+                         Try
+                             action(tool)
+                         Finally
+                             If Not tool.IsDisposed Then tool.Close()
+                             window.Dispose()
+                         End Try
+                     End Sub, answers)
+    End Function
+
+    ' A button clicked as by the mouse. The module form sits hidden in the main window's MDI area
+    ' under Mono, where PerformClick does nothing on a control that is not shown.
+    Private Shared Sub Press(button As Button)
+        GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty})
+    End Sub
+
+    Private Shared Function LogOf(tool As Form) As String
+        Return Find(Of RichTextBox)(tool, "rtbLog").Text
+    End Function
+
+    <Fact>
+    Public Sub SyncStatusPrintsTheDefaults()
+        PrepareDefaults("Synchronise")
+        Dim log As String = Nothing
+        Dim messages = WithTool(Sub(tool)
+                                    ClickLink(Find(Of LinkLabel)(tool, "lnllblSyncStatus"))
+                                    log = LogOf(tool)
+                                End Sub)
+        Assert.Empty(messages)
+        Assert.Contains("Updates may be available", log)
+        Assert.Contains("Sync Date --- 2024-01-01 00:00:00", log)
+        Assert.Contains("State --- completed", log)
+        Assert.Contains("Counter No --- 51", log)
+        Dim line50 = log.Split({vbLf}, StringSplitOptions.None).Single(Function(l) l.Contains("Counter No 50"))
+        Assert.Contains("--- Active", line50)
+        Assert.Contains("Updated on --- 2024-01-01 00:00:00", line50)
+        Assert.Contains("Sucsessfully completed", log)
+    End Sub
+
+    <Fact>
+    Public Sub TerminalDisabledThenEnabled()
+        PrepareDefaults("Synchronise", "ENABLE", "2024-02-01 00:00:00")
+        Dim listed As String() = Nothing, disabledLog As String = Nothing, enabledLog As String = Nothing
+        Dim active As String = Nothing
+        Dim messages = WithTool(Sub(tool)
+                                    ClickLink(Find(Of LinkLabel)(tool, "lnklblDisableCounter"))
+                                    Dim terminals = Find(Of CheckedListBox)(tool, "clbTerminals")
+                                    listed = terminals.Items.Cast(Of Object).Select(Function(i) i.ToString).ToArray
+                                    terminals.SetItemChecked(terminals.Items.IndexOf("50"), True)
+                                    ClickLink(Find(Of LinkLabel)(tool, "lnklblDisableUpdate"))
+                                    disabledLog = LogOf(tool)
+                                    active = Scalar("SELECT fldvalue FROM web_01_def.def_0002_sync_defaults WHERE fldgroup = 'syncdate' AND fldid = 'activeCounters'")
+                                    ClickLink(Find(Of LinkLabel)(tool, "lnklblEnableCounter"))
+                                    enabledLog = LogOf(tool)
+                                End Sub)
+        Assert.Empty(messages)
+        Assert.Equal({"50", "51"}, listed)
+        Assert.Contains("Selected Counters Disabled Sucessfully.", disabledLog)
+        ' Disabling pulls the push date back to the start date and counts one active terminal.
+        Assert.Equal("1", active)
+        Assert.Contains("Terminal Enabled.", enabledLog)
+        Assert.Equal("ENABLE", Scalar("SELECT flddescription FROM web_01_def.def_0002_sync_defaults WHERE fldgroup = 'syncdate' AND fldid = '50'"))
+        Assert.Equal("2024-01-01 00:00:00", Scalar("SELECT fldvalue FROM web_01_def.def_0002_sync_defaults WHERE fldgroup = 'lastCounterPush' AND fldid = '50'"))
+        Assert.Equal("2", Scalar("SELECT fldvalue FROM web_01_def.def_0002_sync_defaults WHERE fldgroup = 'syncdate' AND fldid = 'activeCounters'"))
+    End Sub
+
+    ' A synced table (key fldid) in the local set srv_01_def, the remote set web_01_def and the
+    ' client's working copies, listed in both sync_tables; one row changed on each side.
+    Private Shared Sub PrepareSyncTable()
+        Dim cols = "(`fldid` varchar(20) NOT NULL, `fldvalue` varchar(50) DEFAULT NULL, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, PRIMARY KEY (`fldid`)) ENGINE=InnoDB DEFAULT CHARSET=utf8"
+        Dim script As New Text.StringBuilder
+        For Each db In {"srv_01_mst", "web_01_mst", "srv_local_tables", "srv_remote_tables", "srv_lsync_tables", "srv_rsync_tables", "srv_lsyncdel_tables", "srv_rsyncdel_tables"}
+            script.Append("DROP TABLE IF EXISTS `" & db & "`.`mst_0901_synctest`; CREATE TABLE `" & db & "`.`mst_0901_synctest` " & cols & ";")
+        Next
+        For Each db In {"srv_lsync_tables", "srv_rsync_tables"}
+            script.Append("ALTER TABLE `" & db & "`.`mst_0901_synctest` ADD COLUMN `cud_status` varchar(10) NOT NULL DEFAULT 'NIL';")
+        Next
+        script.Append("DELETE FROM srv_01_def.def_0001_sync_tables WHERE mautono = 901;" &
+                      "DELETE FROM web_01_def.def_0001_sync_tables WHERE mautono = 901;" &
+                      "INSERT INTO srv_01_def.def_0001_sync_tables (mautono, flddbname, fldtblname) VALUES (901, 'srv_01_mst', 'mst_0901_synctest');" &
+                      "INSERT INTO web_01_def.def_0001_sync_tables (mautono, flddbname, fldtblname) VALUES (901, 'web_01_mst', 'mst_0901_synctest');" &
+                      "INSERT INTO srv_01_mst.mst_0901_synctest (fldid, fldvalue, updated_at) VALUES ('L1', 'made here', '2025-01-01 10:00:00'), ('OLD', 'old', '2023-01-01 00:00:00');" &
+                      "INSERT INTO web_01_mst.mst_0901_synctest (fldid, fldvalue, updated_at) VALUES ('R1', 'made there', '2025-01-02 10:00:00'), ('OLD', 'old', '2023-01-01 00:00:00');")
+        Sql(script.ToString)
+    End Sub
+
+    ' The key columns of the test table, as the settings list them for the sync code.
+    Private Shared Sub ListSyncTableKeys()
+        renriZaVariables.dlistDBupdate.RemoveAll(Function(r) r.fldId = "mst_0901_synctest")
+        For Each spec In {"fldid,VarChar,20,True", "fldvalue,VarChar,50,False"}
+            renriZaVariables.dlistDBupdate.Add(New talderexRAFiles With {.fldGroup = "0901", .fldType = spec.Split(","c)(0), .fldId = "mst_0901_synctest", .fldDescription = spec.Split(","c)(0), .fldValue = spec})
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SynchroniseMovesAChangedRowBothWays()
+        PrepareDefaults("Synchronise")
+        PrepareSyncTable()
+        Dim log As String = Nothing
+        Dim messages = WithTool(Sub(tool)
+                                    ListSyncTableKeys()
+                                    Find(Of TextBox)(tool, "txtConfirm").Text = "PROCEED"
+                                    ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
+                                    log = LogOf(tool)
+                                End Sub)
+        Assert.Empty(messages)
+        Assert.Contains("Sync Completed", log)
+        Assert.Equal("made there", Scalar("SELECT fldvalue FROM srv_01_mst.mst_0901_synctest WHERE fldid = 'R1'"))
+        Assert.Equal("made here", Scalar("SELECT fldvalue FROM web_01_mst.mst_0901_synctest WHERE fldid = 'L1'"))
+        Assert.Equal("Completed", Scalar("SELECT fldvalue FROM web_01_def.def_0002_sync_defaults WHERE fldgroup = 'pushStatus' AND fldid = 'Status'"))
+        Assert.Equal("OPEN", Scalar("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear"))
+    End Sub
+
+    <Fact>
+    Public Sub UploadThenDownloadMoveTheChangedRows()
+        PrepareDefaults("Upload")
+        PrepareSyncTable()
+        Dim uploaded As String = Nothing, downloaded As String = Nothing, log As String = Nothing
+        Dim backups As String = Nothing, before As String() = Nothing
+        Dim messages = WithToolAs("User", Sub(tool)
+                                    ListSyncTableKeys()
+                                    ' A user's sync is backed up first (mysqldump into openssl) under the server folder.
+                                    backups = Path.Combine(CStr(renriZaVariables.talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "ipnpath", "serverpath")).ToLower, "ipdatasync", "backup")
+                                    Directory.CreateDirectory(backups)
+                                    before = Directory.GetDirectories(backups)
+                                    Find(Of TextBox)(tool, "txtConfirm").Text = "PROCEED"
+                                    ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
+                                    uploaded = Scalar("SELECT fldvalue FROM web_01_mst.mst_0901_synctest WHERE fldid = 'L1'")
+                                    Assert.Equal("", Scalar("SELECT fldvalue FROM srv_01_mst.mst_0901_synctest WHERE fldid = 'R1'"))
+                                    PrepareDefaults("Download")
+                                    ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
+                                    downloaded = Scalar("SELECT fldvalue FROM srv_01_mst.mst_0901_synctest WHERE fldid = 'R1'")
+                                    log = LogOf(tool)
+                                End Sub)
+        Assert.Empty(messages)
+        Assert.Equal("made here", uploaded)
+        Assert.Equal("made there", downloaded)
+        Dim made = Directory.GetDirectories(backups).Except(before).Select(Function(d) Path.GetFileName(d)).ToList
+        Assert.Equal(2, made.Count)
+        Dim upload = Path.Combine(backups, made.Single(Function(d) d.StartsWith("standinU")), "srv_local_tables.mst_0901_synctest.@#$")
+        Assert.True(New FileInfo(upload).Length > 0)
+        Assert.DoesNotContain("made here", File.ReadAllText(upload))
+        Assert.Contains("Sync Completed", log)
+        Assert.Equal("OPEN", Scalar("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear"))
+    End Sub
+
+    ' Cancel during a run leaves the year marked SYNC and the push Running; Reset Sync Status
+    ' (answered Yes) reopens the year; Simulate writes the export script; Exit closes the form.
+    <Fact>
+    Public Sub CancelThenResetSimulateAndExit()
+        PrepareDefaults("Synchronise")
+        PrepareSyncTable()
+        Dim script As String = Nothing
+        Dim cancelled As String = Nothing, yearAfterCancel As String = Nothing, pushAfterCancel As String = Nothing
+        Dim closed As Boolean
+        Dim messages = WithTool(Sub(tool)
+                                    ListSyncTableKeys()
+                                    ' Where Simulate writes: the settings' server folder as the program lower-cases it.
+                                    script = Path.Combine(CStr(renriZaVariables.talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "ipnpath", "serverpath")).ToLower,
+                                                          "ipdatasync", "uploadClient", "dumpexportrsync", "mst_0901_synctest.sql")
+                                    If File.Exists(script) Then File.Delete(script)
+                                    Dim cancel = Find(Of Button)(tool, "btnCancel")
+                                    Dim act = Find(Of RichTextBox)(tool, "actlog")
+                                    ' The user clicks Cancel Sync while the run is scanning.
+                                    Dim clicked As Boolean = False
+                                    AddHandler act.TextChanged, Sub()
+                                                                    If Not clicked AndAlso act.Text.Contains("Create Track Tables") Then
+                                                                        clicked = True
+                                                                        Press(cancel)
+                                                                    End If
+                                                                End Sub
+                                    Find(Of TextBox)(tool, "txtConfirm").Text = "PROCEED"
+                                    ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
+                                    cancelled = LogOf(tool)
+                                    yearAfterCancel = Scalar("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear")
+                                    pushAfterCancel = Scalar("SELECT fldvalue FROM web_01_def.def_0002_sync_defaults WHERE fldgroup = 'pushStatus' AND fldid = 'Status'")
+                                    ClickLink(Find(Of LinkLabel)(tool, "lnklblResetStatus"))
+                                    Press(Find(Of Button)(tool, "Button1"))
+                                    ClickLink(Find(Of LinkLabel)(tool, "linklblExit"))
+                                    closed = tool.IsDisposed OrElse Not tool.Visible
+                                End Sub, "Yes")
+        Assert.Contains("Sync Terminated by User", cancelled)
+        Assert.DoesNotContain("Sync Completed", cancelled)
+        Assert.Equal("SYNC,50", yearAfterCancel)
+        Assert.Equal("Running", pushAfterCancel)
+        Assert.Single(messages)
+        Assert.Contains("Data Syncronization not complete", messages(0))
+        Assert.Equal("OPEN", Scalar("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear"))
+        Assert.Contains("ON DUPLICATE KEY UPDATE", File.ReadAllText(script))
+        Assert.True(closed)
+    End Sub
+
+    ' Reset refuses a sync that another terminal runs; Synchronise refuses while the year is not
+    ' OPEN, while another terminal's push runs, and without the confirmation text.
+    <Fact>
+    Public Sub SyncAndResetRefuseOtherTerminalsRuns()
+        PrepareDefaults("Synchronise")
+        Sql("UPDATE srv_talderex_6500.talderex_0011_financialyear SET flddescription = 'SYNC,51';" &
+            "UPDATE web_01_def.def_0002_sync_defaults SET fldvalue = 'Running' WHERE fldgroup = 'pushStatus' AND fldid = 'Status'")
+        Dim notOpen As String = Nothing, running As String = Nothing, unconfirmed As String = Nothing
+        Dim messages = WithTool(Sub(tool)
+                                    Dim confirm = Find(Of TextBox)(tool, "txtConfirm")
+                                    Dim sync = Find(Of LinkLabel)(tool, "linklblSyncData")
+                                    ClickLink(sync)
+                                    unconfirmed = LogOf(tool)
+                                    confirm.Text = "FORCESYNC"
+                                    ClickLink(sync)
+                                    notOpen = LogOf(tool)
+                                    ClickLink(Find(Of LinkLabel)(tool, "lnklblResetStatus"))
+                                    Sql("UPDATE srv_talderex_6500.talderex_0011_financialyear SET flddescription = 'OPEN'")
+                                    ClickLink(sync)
+                                    running = LogOf(tool)
+                                End Sub, "Yes")
+        Assert.Contains("Type Confirmation Text", unconfirmed)
+        Assert.Contains("Sync Status not Open", notOpen)
+        Assert.Contains("Sync in Progress at terminal 51", running)
+        Assert.Single(messages)
+        Assert.Contains("Sync in Progress at Terminal - 51", messages(0))
+        Assert.Equal("Running", Scalar("SELECT fldvalue FROM web_01_def.def_0002_sync_defaults WHERE fldgroup = 'pushStatus' AND fldid = 'Status'"))
+    End Sub
+
+    ' With the remote disconnected (talderexDbsDisconnectRemote ENABLE) the remote changes come as
+    ' dumps from the sync server and the local changes go to it as uploaded scripts.
+    <Fact>
+    Public Sub SynchroniseThroughTheSyncServer()
+        PrepareDefaults("Synchronise")
+        PrepareSyncTable()
+        Dim log As String = Nothing
+        Dim messages = WithTool(Sub(tool)
+                                    ListSyncTableKeys()
+                                    renriZaVariables.mlistInitialize.First(Function(r) r.fldId = "talderexDbsDisconnectRemote").fldValue = "ENABLE"
+                                    Try
+                                        Find(Of TextBox)(tool, "txtConfirm").Text = "PROCEED"
+                                        ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
+                                    Finally
+                                        renriZaVariables.mlistInitialize.First(Function(r) r.fldId = "talderexDbsDisconnectRemote").fldValue = "DISABLE"
+                                    End Try
+                                    log = LogOf(tool)
+                                End Sub)
+        Assert.Empty(messages)
+        Assert.Contains("Sync Completed", log)
+        Assert.Equal("made there", Scalar("SELECT fldvalue FROM srv_01_mst.mst_0901_synctest WHERE fldid = 'R1'"))
+        Assert.Equal("made here", Scalar("SELECT fldvalue FROM web_01_mst.mst_0901_synctest WHERE fldid = 'L1'"))
+    End Sub
+
+End Class

@@ -1,0 +1,155 @@
+Imports MySql.Data.MySqlClient
+
+''' <summary>
+''' The user setup tool (valmeLix.talderexSetup) from the main window: users (menu key 60),
+''' categories (61) and password reset (62), against MariaDB and the client folder's files.
+''' </summary>
+Public Class UserSetupTests
+
+    Private Const UserTable As String = "srv_talderex_6500.talderex_0043_defaults"
+    ' The program's own cipher with the key of the shipped settings (CKValue), to find the rows.
+    Private ReadOnly crypt As New talderexCrypt("talderex-standin-ck-6500")
+
+    Private Shared Function Scalar(text As String) As Object
+        Using cn As New MySqlConnection("Server=127.0.0.1;Uid=talderex;Pwd=talderex;AllowUserVariables=True"), cmd As New MySqlCommand(text, cn)
+            cn.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    ' Employees to give user IDs to, in the employee tables as Update Database builds them:
+    ' E9141 may be a user, E9142 may not (fldftruser DISABLE).
+    Private Shared Sub MakeEmployees()
+        Scalar("CREATE TABLE IF NOT EXISTS srv_01_mst.mst_03_employees (`mautono` int(11) unsigned NOT NULL DEFAULT 1, `fldemployeeid` varchar(12) NOT NULL, `fldemployeename` varchar(100) DEFAULT NULL, `mcounter` varchar(2) DEFAULT NULL, UNIQUE KEY `id_unique` (`fldemployeeid`), UNIQUE KEY `mautono_UNIQUE` (`mautono`));" &
+               "ALTER TABLE srv_01_mst.mst_03_employees ADD COLUMN IF NOT EXISTS `mstatus` varchar(8) NOT NULL DEFAULT 'Active';" &
+               "CREATE TABLE IF NOT EXISTS srv_01_mst.mst_03_employees_feature (`dautono` int(11) unsigned NOT NULL DEFAULT '0', `fldftremployeeid` varchar(12) NOT NULL, `fldftrsales` varchar(7) NOT NULL DEFAULT 'DISABLE', `fldftruser` varchar(7) NOT NULL DEFAULT 'DISABLE', `fldftrconfig` varchar(7) NOT NULL DEFAULT 'DISABLE', UNIQUE KEY `id_unique` (`fldftremployeeid`), UNIQUE KEY `dautono_UNIQUE` (`dautono`));" &
+               "REPLACE INTO srv_01_mst.mst_03_employees (mautono, fldemployeeid, fldemployeename, mstatus) VALUES (9141, 'E9141', 'Tess Tester', 'Active'), (9142, 'E9142', 'Nora Nouser', 'Active');" &
+               "REPLACE INTO srv_01_mst.mst_03_employees_feature (dautono, fldftremployeeid, fldftruser) VALUES (9141, 'E9141', 'ENABLE'), (9142, 'E9142', 'DISABLE');")
+    End Sub
+
+    Private Function UserRow(id As String, field As String) As String
+        Dim value = Scalar("SELECT " & field & " FROM " & UserTable & " WHERE fldgroup = '" & crypt.EncryptData(id) & "'")
+        Return If(value Is Nothing, Nothing, crypt.DecryptData(value.ToString))
+    End Function
+
+    Private Shared Function ClientFolder() As String
+        Return renriZaVariables.talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "clientpath", "", "", "")
+    End Function
+
+    Private Shared Sub PressKey(box As Control, key As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {New KeyEventArgs(key)})
+    End Sub
+
+    Private Shared Function ErrorOf(form As Form, name As String) As String
+        Return CType(form.GetType.GetProperty("ep1", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), ErrorProvider).GetError(form.Controls.Find(name, True).Single)
+    End Function
+
+    ' A link clicked, then the ID typed and confirmed with Enter.
+    Private Shared Sub StartWith(form As Form, link As String, id As String)
+        ClickLink(Find(Of LinkLabel)(form, link))
+        Find(Of TextBox)(form, "userID").Text = id
+        PressKey(Find(Of TextBox)(form, "userID"), Keys.Enter)
+    End Sub
+
+    Private Shared Function Submit(form As Form) As String
+        Find(Of Button)(form, "btnSubmit").PerformClick()
+        Dim refused As String = ErrorOf(form, "btnSubmit")
+        Return If(refused <> "", refused, Find(Of Label)(form, "lblSaveMessage").Text)
+    End Function
+
+    Private Shared Sub Fill(form As Form, ParamArray pairs() As String)
+        For i As Integer = 0 To pairs.Length - 1 Step 2
+            Find(Of TextBox)(form, pairs(i)).Text = pairs(i + 1)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub UserIsCreatedListedEditedPasswordResetAndCancelled()
+        MakeEmployees()
+        Scalar("DELETE FROM " & UserTable & " WHERE fldgroup = '" & crypt.EncryptData("tstuser1") & "'")
+        Dim code As String = Nothing, folder As String = Nothing
+        Dim listed As New List(Of String), shown As String = "", results As New List(Of String)
+        Dim messages = RunUi(Sub()
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 folder = Path.Combine(ClientFolder(), "01660")
+                                 Dim setup As Form = ClickMenu(window, "60")
+                                 StartWith(setup, "linklblCreate", "tstuser1")
+                                 Find(Of ComboBox)(setup, "cmbCategory").SelectedIndex = 2
+                                 Fill(setup, "userPW", "pw1", "userRPW", "pw1", "employeeID", "E9141")
+                                 PressKey(Find(Of TextBox)(setup, "employeeID"), Keys.Enter)
+                                 shown = Find(Of TextBox)(setup, "employeeName").Text
+                                 results.Add(Submit(setup))
+                                 code = UserRow("tstuser1", "fldvalue")
+                                 ClickLink(Find(Of LinkLabel)(setup, "linklblUserlist"))
+                                 Dim list = Find(Of ListBox)(setup, "lstUsers")
+                                 listed.AddRange(list.Items.Cast(Of String))
+                                 list.SelectedItem = "tstuser1"
+                                 GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(list, {EventArgs.Empty})
+                                 results.Add(Find(Of TextBox)(setup, "userPW").Text & "," & Find(Of ComboBox)(setup, "cmbCategory").Text & "," & Find(Of TextBox)(setup, "employeeID").Text)
+                                 Fill(setup, "userPW", "pw2", "userRPW", "pw2")
+                                 results.Add(Submit(setup))
+                                 setup.Close()
+
+                                 Dim reset As Form = ClickMenu(window, "62")
+                                 StartWith(reset, "linklblEdit", "tstuser1")
+                                 Fill(reset, "userOPW", "wrong", "userPW", "pw3", "userRPW", "pw3")
+                                 results.Add(Submit(reset))
+                                 Fill(reset, "userOPW", "pw2")
+                                 results.Add(Submit(reset))
+                                 reset.Close()
+                                 results.Add(UserRow("tstuser1", "fldid"))
+                                 results.Add(File.Exists(Path.Combine(folder, code & "_1.TALDEREX")) & "," & File.Exists(Path.Combine(folder, code & "_B1.TALDEREX")) & "," &
+                                             File.Exists(Path.Combine(folder, code & "_A2.XML")))
+
+                                 setup = ClickMenu(window, "60")
+                                 StartWith(setup, "linklblCancel", "tstuser1")
+                                 Submit(setup)
+                                 results.Add(If(UserRow("tstuser1", "fldid"), "deleted"))
+                                 ClickLink(Find(Of LinkLabel)(setup, "linklblExit"))
+                                 results.Add(setup.IsDisposed.ToString)
+                                 window.Dispose()
+                             End Sub)
+        Assert.Empty(messages)
+        Assert.Equal("Tess Tester", shown)
+        Assert.Contains("tstuser1", listed)
+        Assert.Equal({" New User Created!", "pw1,User,E9141", "User Details Updated!", "UserId and Password do not match",
+                      "User Password Changed!", "pw3", "True,True,True", "deleted", "True"}, results)
+        Assert.Empty(Directory.GetFiles(folder, code & "*"))
+    End Sub
+
+    ' A check box in the menu tree clicked as by the mouse: the check, then AfterCheck ByMouse.
+    Private Shared Sub ClickCheck(node As TreeNode, value As Boolean)
+        node.Checked = value
+        GetType(TreeView).GetMethod("OnAfterCheck", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(node.TreeView, {New TreeViewEventArgs(node, TreeViewAction.ByMouse)})
+    End Sub
+
+    <Fact>
+    Public Sub WrongOrEmptyUserIdIsRefused()
+        MakeEmployees()
+        Scalar("DELETE FROM " & UserTable & " WHERE fldgroup = '" & crypt.EncryptData("tstuser2") & "'")
+        Dim results As New List(Of String)
+        Dim messages = RunUi(Sub()
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 Dim setup As Form = ClickMenu(window, "60")
+                                 StartWith(setup, "linklblEdit", "nosuchuser")
+                                 results.Add(ErrorOf(setup, "userID"))
+                                 StartWith(setup, "linklblCreate", "")
+                                 results.Add(Find(Of Panel)(setup, "pnlSave").Visible.ToString)
+                                 StartWith(setup, "linklblCreate", "tstuser2")
+                                 Fill(setup, "userPW", "pw1", "userRPW", "pw9", "employeeID", "E9141")
+                                 results.Add(Submit(setup))
+                                 Fill(setup, "userRPW", "pw1", "employeeID", "E9142")
+                                 Submit(setup)
+                                 results.Add(If(UserRow("tstuser2", "fldid"), "not saved"))
+                                 setup.Close()
+                                 Dim reset As Form = ClickMenu(window, "62")
+                                 StartWith(reset, "linklblEdit", "")
+                                 results.Add(Find(Of Panel)(reset, "pnlSave").Visible.ToString)
+                                 reset.Close()
+                                 window.Dispose()
+                             End Sub)
+        Assert.Empty(messages)
+        Assert.Equal({"User does not exist!", "False", "Passwords do not match", "not saved", "False"}, results)
+    End Sub
+
+End Class
