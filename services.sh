@@ -20,8 +20,10 @@ fi
 bash "$here/stubs/mail/start-mail.sh"
 # The program's folders (RootPath is the folder of the running exe): tools, backups, and the
 # database tools under ServerPathDBS\bin with the backup certificate (SSLKey).
+# The program lower-cases some of these paths, so bin/debug names the same folder as bin/Debug.
 for root in "$here/003_IPSupport/src/bin/Debug" "$here/tests/bin/Debug"; do
   mkdir -p "$root"/{tools,backup,server,dbs/bin}
+  [ -L "$root/../debug" ] || { rm -rf "$root/../debug"; ln -s Debug "$root/../debug"; }
   for tool in mysqldump mysql openssl; do ln -sf "$(command -v $tool)" "$root/dbs/bin/$tool.exe"; done
   if [ ! -f "$root/talderexssl.pem" ]; then
     openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=talderex backup" \

@@ -17,6 +17,13 @@ Public Module MainWindow
         Find(Of Panel)(splash, "pnlKeyUpdate").Visible = True
     End Sub
 
+    ' The state that a passed activation leaves: this machine's line (client;...;edition) in the
+    ' activation file of the settings folder.
+    Public Sub PassedActivation()
+        Dim line As New vallaDex.galreniaActivateItem With {.systemName = My.Computer.Name, .clientId = "standin;01;1;SC", .systemType = "SERVER"}
+        Call New vallaDex.activateMethods().listTOfile(renriZaVariables.talderexFileName("activate", 2, 2, "talderex", ""), New List(Of vallaDex.galreniaActivateItem) From {line})
+    End Sub
+
     ' SplashSupport's Submit with ADMIN rights (no update key asked) opens the main window.
     Public Function Open() As talderexMdiParent
         Dim splash As New IPSupport.SplashSupport()

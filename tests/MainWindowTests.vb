@@ -8,6 +8,7 @@ Public Class MainWindowTests
         Dim opened As New List(Of String)
         Dim messages = RunUi(Sub()
                                  Dim window As talderexMdiParent = MainWindow.Open()
+                                 PassedActivation()
                                  For Each key As String In {"9620", "9621", "9622", "9623", "9624", "9625", "9626", "60"}
                                      Dim moduleForm As Form = ClickMenu(window, key)
                                      opened.Add(moduleForm.GetType.FullName)
