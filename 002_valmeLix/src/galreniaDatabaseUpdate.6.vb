@@ -22,12 +22,12 @@ Partial Public Class galreniaDatabaseUpdate
             ' Builds one ALTER per varchar column of at most 50 characters, keeping its
             ' nullability and default. A NOT NULL varchar(20) with default '' becomes "ALTER TABLE
             ' `db`.`t` CHANGE COLUMN `c` `c` CHAR(20) NOT NULL DEFAULT '';". A nullable column
-            ' with no default gets neither clause.
+            ' with no default gets neither clause. MariaDB gives COLUMN_DEFAULT as an SQL literal
+            ' ('' quoted text, NULL), so it is written as it stands.
             dt1 = talderexDbsTool.GetListTable("SELECT CONCAT('ALTER TABLE `', TABLE_SCHEMA, '`.`', TABLE_NAME, '` " & _
                                           "CHANGE COLUMN `', COLUMN_NAME, '` `', COLUMN_NAME, '` CHAR(', CHARACTER_MAXIMUM_LENGTH, ') ', " & _
                                           "CASE WHEN IS_NULLABLE = ""NO"" THEN ""NOT NULL"" ELSE """" END, '', " & _
-                                          "IF (COLUMN_DEFAULT IS NULL, """", "" DEFAULT '""), '', IF (COLUMN_DEFAULT IS NULL, """", COLUMN_DEFAULT), " & _
-                                          "IF (COLUMN_DEFAULT IS NULL, """", ""'""), ';') " & _
+                                          "IF (COLUMN_DEFAULT IS NULL, """", CONCAT("" DEFAULT "", COLUMN_DEFAULT)), ';') " & _
                                           "FROM INFORMATION_SCHEMA.COLUMNS " & _
                                           "WHERE TABLE_SCHEMA = '" & dbsOf & "' AND DATA_TYPE = 'varchar' AND CHARACTER_MAXIMUM_LENGTH <=50;", 1, False)
 

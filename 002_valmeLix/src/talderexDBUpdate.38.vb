@@ -20,6 +20,8 @@ Partial Public Class talderexDBUpdate
             ' "lnklblRefresh_Font_7" gives "lnklblRefresh".
             linkClickedStr = (DirectCast(sender, LinkLabel).Name.Split("_"))(0)
             Call tcSet(linkClickedStr)
+            ' Resolves the edition (for SC, the client's from the activation file) as the other jobs do.
+            If Not defVariables() Then Exit Try
 
             Dim pdbMainName As String = String.Empty
             Dim pdbPrdtName As String = String.Empty

@@ -187,12 +187,10 @@ Partial Public Class talderexDBUpdate
                             Dim productType As Type = talderexGV.galreniaReflection(New String() {"6517", "activateMethods"})
                             Dim productObj As Object = Activator.CreateInstance(productType)
                             Dim productNo As String = CStr(productType.GetMethod("productNo").Invoke(productObj, Nothing))
-                            ' Read before the UPDATE below, so updateDB gets the ipversion as
-                            ' stored before that UPDATE rewrites '20220110' or '01_20220110' to
-                            ' '02_20220201'.
-                            Dim versionNo As String = CStr(talderexDbsTool.talderexScalarDataValue("ipversion", tableName, "", False))
                             Dim dBName As String = talderexGV.talderexDatabaseName("talderex", False, "")
                             ra = Me("UPDATE `talderex_6500_defaults`- `ipversion`", "UPDATE " & dBName & ".`talderex_6500_defaults` SET `ipversion`= '02_20220201' WHERE `ipversion` IN ('20220110', '01_20220110')")
+                            ' Read after the UPDATE above, so updateDB gets the version it has just set.
+                            Dim versionNo As String = CStr(talderexDbsTool.talderexScalarDataValue("ipversion", tableName, "", False))
 
                             Dim dbUpdate As New galreniaDatabaseUpdate
                             dbUpdate.updateDB(versionNo)
