@@ -70,6 +70,14 @@ Public Class DbUpdateSchemaTests
         End Using
     End Function
 
+    ' The state that the Remove AI scripts (issue 11) leave on the def tables that Update I makes
+    ' with an AUTO_INCREMENT key: the builders drop the copies' unique keys on mautono.
+    Private Shared Sub RemovedAutoIncrement()
+        For Each table As String In {"def_0000_defaults", "def_0018_partition", "def_0019_autonumber"}
+            Query("ALTER TABLE srv_01_def." & table & " CHANGE COLUMN mautono mautono INT(11) UNSIGNED NOT NULL DEFAULT 0, DROP PRIMARY KEY")
+        Next
+    End Sub
+
     ' Clicks a job's link label, then types CONFIRM and clicks Proceed.
     Private Shared Sub RunConfirmed(console As Form, link As String)
         ClickLink(Find(Of LinkLabel)(console, link))
@@ -153,6 +161,64 @@ Public Class DbUpdateSchemaTests
         ' no file tells which table holds mtno/ftno/ttno/dtno/jtno/ctno, so those fail as shipped.
         Assert.All(messages, Sub(m) Assert.Contains("mst_00_country", m))
         Assert.Equal("C1|0", left)
+    End Sub
+
+    <Fact>
+    Public Sub CreateSyncDefaultTablesListsTheTablesToSync()
+        Dim listed As String = Nothing
+        Dim messages = WithConsole(Sub(console)
+                                       OnScratchServer(Sub()
+                                                           ' The state that the Trigger Autono script (issue 11) leaves on the table it fills.
+                                                           Query("DELIMITER $$" & vbLf & "CREATE TRIGGER srv_01_def.def_0001_sync_tables_bi_autono BEFORE INSERT ON srv_01_def.def_0001_sync_tables FOR EACH ROW " &
+                                                                 "BEGIN DECLARE newautono INT; SELECT COALESCE(MAX(mautono), 0) + 1 INTO newautono FROM srv_01_def.def_0001_sync_tables; SET NEW.mautono = newautono; END$$")
+                                                           ClickLink(Find(Of LinkLabel)(console, "lnklblSyncDefTbl_Font_7"))
+                                                           listed = Query("SELECT GROUP_CONCAT(CONCAT(flddbname, '.', fldtblname) ORDER BY fldtblname) FROM srv_01_def.def_0001_sync_tables")
+                                                       End Sub)
+                                   End Sub, "SC")
+        Assert.Empty(messages)
+        Assert.Contains("srv_01_def.def_0000_defaults", listed)
+        Assert.DoesNotContain("def_0001_sync_tables", listed)
+    End Sub
+
+    ' Create Single Database builds the typed schema from the edition's schemas (SC: def), without
+    ' rows or partitions; Create Sync Databases then rebuilds the six sync schemas from it.
+    <Fact>
+    Public Sub CreateSingleThenSyncDatabases()
+        Dim built As String = Nothing, sync As String = Nothing, tables As String = Nothing
+        Dim messages = WithConsole(Sub(console)
+                                       OnScratchServer(Sub()
+                                                           RemovedAutoIncrement()
+                                                           Find(Of TextBox)(console, "tbSingleDBName").Text = "t10_single"
+                                                           ClickLink(Find(Of LinkLabel)(console, "lnklblCreateSingleDb_Font_7"))
+                                                           tables = Query("SELECT COUNT(*) FROM information_schema.TABLES WHERE TABLE_SCHEMA = 'srv_01_def'")
+                                                           built = Query("SELECT CONCAT(COUNT(*), '/', SUM(TABLE_NAME = 'def_0018_partition'), '/', SUM(TABLE_ROWS)) FROM information_schema.TABLES WHERE TABLE_SCHEMA = 't10_single'") & "/" &
+                                                                    Query("SELECT COUNT(*) FROM information_schema.PARTITIONS WHERE TABLE_SCHEMA = 't10_single' AND PARTITION_NAME IS NOT NULL")
+                                                           ClickLink(Find(Of LinkLabel)(console, "lnkLblCreateSyncDbs_Font_7"))
+                                                           sync = Query("SELECT GROUP_CONCAT(TABLE_SCHEMA ORDER BY TABLE_SCHEMA) FROM information_schema.COLUMNS WHERE TABLE_NAME = 'def_0018_partition' AND COLUMN_NAME = 'mautono' AND TABLE_SCHEMA LIKE 'srv\_%\_tables'") & "|" &
+                                                                  Query("SELECT GROUP_CONCAT(TABLE_SCHEMA ORDER BY TABLE_SCHEMA) FROM information_schema.COLUMNS WHERE TABLE_NAME = 'def_0018_partition' AND COLUMN_NAME = 'cud_status'")
+                                                       End Sub)
+                                   End Sub, "SC")
+        Assert.Empty(messages)
+        Assert.Equal(tables & "/1/0/0", built)
+        Dim sorted = sync.Split("|"c).Select(Function(list) String.Join(",", list.Split(","c).OrderBy(Function(n) n, StringComparer.Ordinal)))
+        Assert.Equal({"srv_local_tables,srv_lsync_tables,srv_lsyncdel_tables,srv_remote_tables,srv_rsync_tables,srv_rsyncdel_tables", "srv_lsync_tables,srv_rsync_tables"}, sorted)
+    End Sub
+
+    <Fact>
+    Public Sub ExportDataToSingleDatabaseCopiesTheRows()
+        Dim copied As String = Nothing, source As String = Nothing
+        Dim messages = WithConsole(Sub(console)
+                                       OnScratchServer(Sub()
+                                                           RemovedAutoIncrement()
+                                                           Find(Of TextBox)(console, "tbSingleDBName").Text = "t10_export"
+                                                           ClickLink(Find(Of LinkLabel)(console, "lnklblExportDatastoSingledb_Font_7"))
+                                                           source = Query("SELECT COUNT(*) FROM srv_01_def.def_0000_defaults")
+                                                           copied = Query("SELECT COUNT(*) FROM t10_export.def_0000_defaults")
+                                                       End Sub)
+                                   End Sub, "SC")
+        Assert.Empty(messages)
+        Assert.NotEqual("0", source)
+        Assert.Equal(source, copied)
     End Sub
 
 End Class
