@@ -13,15 +13,17 @@ Public Class DbUpdateSchemaTests
     Private Shared Function WithConsole(action As Action(Of Form), edition As String, ParamArray answers() As String) As List(Of String)
         Return RunUi(Sub()
                          Dim window As talderexMdiParent = MainWindow.Open()
+                         Dim activation As String = renriZaVariables.talderexFileName("activate", 2, 2, "talderex", "")
+                         Dim before As Byte() = If(File.Exists(activation), File.ReadAllBytes(activation), Nothing)
                          Dim line As New vallaDex.galreniaActivateItem With {.systemName = My.Computer.Name, .clientId = "standin;01;1;" & edition, .systemType = "SERVER"}
-                         Call New vallaDex.activateMethods().listTOfile(renriZaVariables.talderexFileName("activate", 2, 2, "talderex", ""), New List(Of vallaDex.galreniaActivateItem) From {line})
-                         renriZaVariables.galreniaDictionary("versionName") = "SC"
+                         Call New vallaDex.activateMethods().listTOfile(activation, New List(Of vallaDex.galreniaActivateItem) From {line})
                          Dim console As Form = ClickMenu(window, "9620")
                          Try
                              action(console)
                          Finally
                              console.Close()
                              window.Dispose()
+                             If before Is Nothing Then File.Delete(activation) Else File.WriteAllBytes(activation, before)
                          End Try
                      End Sub, answers)
     End Function
@@ -30,7 +32,7 @@ Public Class DbUpdateSchemaTests
     ' the action ends, then the server is stopped by its process id.
     Private Shared Sub OnScratchServer(action As Action)
         Dim scripts As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "003_IPSupport", "database"))
-        Shell("rm -rf {0} && mkdir -p {0} && mariadb-install-db --user=root --datadir={0}/data --skip-test-db >/dev/null 2>&1 && " &
+        Shell("([ -f {0}/pid ] && kill $(cat {0}/pid) && sleep 2; true) && rm -rf {0} && mkdir -p {0} && mariadb-install-db --user=root --datadir={0}/data --skip-test-db >/dev/null 2>&1 && " &
               "(setsid mariadbd --user=root --datadir={0}/data --port=3410 --bind-address=127.0.0.1 --socket={0}/sock --pid-file={0}/pid >{0}/log 2>&1 &) && " &
               "for i in $(seq 120); do mysqladmin -S {0}/sock ping >/dev/null 2>&1 && break; sleep 0.5; done; " &
               "cat {1}/talderex.sql {1}/talderex_base.sql | mysql -uroot -S {0}/sock", scratch, scripts)
