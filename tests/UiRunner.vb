@@ -14,6 +14,12 @@ Public Module UiRunner
         Dim failure As Exception = Nothing
         Dim ui As New Threading.Thread(
             Sub()
+                ' Worker completions (RunWorkerCompleted) come back to this thread: Mono's WinForms
+                ' context posts them to the process's first UI thread, which a later test's is not.
+                WindowsFormsSynchronizationContext.AutoInstall = False
+                Dim marshal As New Control
+                marshal.CreateControl()
+                Threading.SynchronizationContext.SetSynchronizationContext(New ThreadContext(marshal))
                 Dim closer As New Timer With {.Interval = 200}
                 AddHandler closer.Tick, Sub() AnswerDialogs(messages, pending)
                 closer.Start()
@@ -45,6 +51,22 @@ Public Module UiRunner
                 End If
                 Continue For
             End If
+            ' The main window's own dialog (Index, BackUp, Login), once shown: the next answer's
+            ' "|"-separated parts go into its visible boxes in tab order, then OK is clicked.
+            If TypeOf box Is talderexMessage Then
+                If Not box.Visible Then Continue For
+                If pending.Count = 0 Then
+                    box.DialogResult = DialogResult.Cancel
+                    Continue For
+                End If
+                Dim parts As String() = pending.Dequeue.Split("|"c)
+                Dim boxes = box.Controls.Cast(Of Control).Where(Function(c) c.Visible AndAlso (TypeOf c Is TextBox OrElse TypeOf c Is ComboBox)).OrderBy(Function(c) c.TabIndex).ToList
+                For i As Integer = 0 To Math.Min(parts.Length, boxes.Count) - 1
+                    boxes(i).Text = parts(i)
+                Next
+                CType(box.AcceptButton, Button).PerformClick()
+                Continue For
+            End If
             Dim owner As Object = box.GetType.GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(box)
             Dim input As TextBox = box.Controls.OfType(Of TextBox).FirstOrDefault
             If Not TypeOf owner Is CommonDialog AndAlso input Is Nothing Then Continue For
@@ -68,5 +90,22 @@ Public Module UiRunner
             box.DialogResult = DialogResult.OK
         Next
     End Sub
+
+    Private Class ThreadContext
+        Inherits Threading.SynchronizationContext
+        Private ReadOnly marshal As Control
+        Public Sub New(marshal As Control)
+            Me.marshal = marshal
+        End Sub
+        Public Overrides Sub Post(d As Threading.SendOrPostCallback, state As Object)
+            marshal.BeginInvoke(d, New Object() {state})
+        End Sub
+        Public Overrides Sub Send(d As Threading.SendOrPostCallback, state As Object)
+            marshal.Invoke(d, New Object() {state})
+        End Sub
+        Public Overrides Function CreateCopy() As Threading.SynchronizationContext
+            Return Me
+        End Function
+    End Class
 
 End Module
