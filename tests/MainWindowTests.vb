@@ -71,19 +71,60 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub LoginRefusesAPasswordOfAnotherUser()
-        Dim shown As String = Nothing
+    Public Sub LoginAsAnotherUserRefusesAWrongPasswordThenRebuildsTheMenusForTheUser()
+        Dim userCode As String = Nothing, title As String = Nothing, adminMenu, supervisorMenu As Boolean
         Dim messages = RunUi(Sub()
-                                 Dim login As New talderexMessage(New Object() {"Login", ""})
-                                 login.Show()
-                                 Find(Of TextBox)(login, "txtUserId").Text = "Supervisor"
-                                 Find(Of TextBox)(login, "txtPassword").Text = "admin"
-                                 Find(Of Button)(login, "btnOk").PerformClick()
-                                 shown = Find(Of Label)(login, "lblMessage").Text
-                                 Assert.NotEqual(DialogResult.Yes, login.DialogResult)
-                                 login.Dispose()
-                             End Sub)
-        Assert.Equal("UserId and Password do not match", shown)
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 MenuItem(window, "0036").PerformClick()
+                                 userCode = renriZaVariables.galreniaDictionary("userCode")
+                                 title = window.Text
+                                 adminMenu = HasMenu(window, "0039")
+                                 supervisorMenu = HasMenu(window, "0036")
+                                 window.Dispose()
+                             End Sub, "Supervisor|admin", "Supervisor|support")
+        Assert.Empty(messages)
+        Assert.Equal("SUPPORT", userCode)
+        Assert.Contains("Supervisor", title)
+        Assert.False(adminMenu)
+        Assert.True(supervisorMenu)
+    End Sub
+
+    <Fact>
+    Public Sub ClosingWritesTheFavouritesAndRecentsBackIntoTheMenuFile()
+        Dim menuFile As String = Nothing, shipped As Byte() = Nothing
+        Dim favourite As talderexRAFiles = Nothing, written As List(Of talderexRAFiles)
+        Try
+            Dim messages = RunUi(Sub()
+                                     Dim window As talderexMdiParent = MainWindow.Open()
+                                     menuFile = renriZaVariables.talderexFileName("UserAdministrator", 1, 2, "", "")
+                                     shipped = File.ReadAllBytes(menuFile)
+                                     ' A side-panel link made a favourite by its context menu (right click, then the entry)
+                                     Dim link As LinkLabel = AllLinks(window).First(Function(l) TypeOf l.Tag Is talderexRAFiles AndAlso Not CType(l.Tag, talderexRAFiles).fldValue.Contains(",0034,"))
+                                     favourite = CType(link.Tag, talderexRAFiles)
+                                     Raise(link, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 1, 1, 0))
+                                     Raise(link.ContextMenuStrip, "OnClick", EventArgs.Empty)
+                                     ' A recent: the settings editor opened by its menu and left
+                                     MenuItem(window, "0034").PerformClick()
+                                     ExitEditor(window)
+                                     window.Close()
+                                 End Sub, "Yes")
+            written = talderexRAFiles.talderexStreamRead(menuFile)
+            Assert.Equal({"Update User Defaults, on Exit?"}, messages.Select(Function(m) m.Split(":"c)(1).Trim))
+        Finally
+            If shipped IsNot Nothing Then File.WriteAllBytes(menuFile, shipped)
+        End Try
+        Dim key = Function(r As talderexRAFiles) (r.fldValue & ",,").Split(","c)(2)
+        Assert.EndsWith(":FAV", written.Single(Function(r) r.fldGroup = favourite.fldGroup AndAlso r.fldId = favourite.fldId AndAlso r.fldType = favourite.fldType).fldDescription)
+        Assert.Matches("^\d{14}", written.First(Function(r) key(r) = "0034").fldDescription)
+    End Sub
+
+    Private Function AllLinks(host As Control) As IEnumerable(Of LinkLabel)
+        Return host.Controls.Cast(Of Control).SelectMany(Function(c) If(TypeOf c Is LinkLabel, {CType(c, LinkLabel)}, AllLinks(c)))
+    End Function
+
+    ' An event raised on a control as the mouse raises it.
+    Private Sub Raise(target As Control, name As String, args As EventArgs)
+        GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {args.GetType}, Nothing).Invoke(target, {args})
     End Sub
 
     <Fact>
