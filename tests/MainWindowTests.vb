@@ -127,6 +127,56 @@ Public Class MainWindowTests
         GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {args.GetType}, Nothing).Invoke(target, {args})
     End Sub
 
+    ' The code lookup as a module form reaches it (talderexDatabaseTools.masterDetails with its list,
+    ' here talderexSetup's employee ID Enter): the codes matching the typed text are searched in
+    ' the background and bound to the list, and Esc closes it. (Under SC the window builds no grid
+    ' columns for the list, so no row can be chosen: see the issue note.)
+    <Fact>
+    Public Sub CodeLookupSearchesTheMatchingCodesInTheBackgroundAndEscClosesIt()
+        Dim id As String = "W8" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
+        Dim autono As String = (100000 + New Random().Next(800000)).ToString
+        Scalar("INSERT INTO srv_01_mst.mst_03_employees (mautono, fldemployeeid, fldemployeename, mstatus) VALUES (@p2, @p0, @p1, 'Active'); " &
+               "INSERT INTO srv_01_mst.mst_03_employees_feature (dautono, fldftremployeeid, fldftruser) VALUES (@p2, @p0, 'ENABLE')", id, "Lookup " & id, autono)
+        Dim listed As New List(Of String), search As String = Nothing, shown, closed As Boolean
+        Dim messages As List(Of String)
+        Try
+            messages = RunUi(Sub()
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 PassedActivation()
+                                 Dim setup As Form = ClickMenu(window, "60")
+                                 Dim employeeID = Find(Of TextBox)(setup, "employeeID")
+                                 ' A part of the name typed in the employee ID field, then Enter
+                                 employeeID.Text = id.Substring(2)
+                                 PressKey(employeeID, Keys.Enter)
+                                 Dim lookup As lstMasterCodeList = window.lstMasterCodeList1
+                                 Dim worker = CType(GetType(lstMasterCodeList).GetField("_bw", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(lookup), ComponentModel.BackgroundWorker)
+                                 Dim deadline As Date = Now.AddSeconds(30)
+                                 Do While worker.IsBusy AndAlso Now < deadline
+                                     Application.DoEvents()
+                                     Threading.Thread.Sleep(20)
+                                 Loop
+                                 Application.DoEvents()
+                                 shown = lookup.Visible
+                                 search = Find(Of TextBox)(lookup, "searchText").Text
+                                 Dim grid = Find(Of DataGridView)(lookup, "codeListGrid")
+                                 For Each row As DataRow In CType(grid.DataSource, DataTable).Rows
+                                     listed.Add(row("fldid") & "")
+                                 Next
+                                 PressKey(grid, Keys.Escape)
+                                 closed = Not lookup.Visible
+                                 setup.Close()
+                                 window.Dispose()
+                             End Sub)
+        Finally
+            Scalar("DELETE FROM srv_01_mst.mst_03_employees WHERE fldemployeeid = @p0; DELETE FROM srv_01_mst.mst_03_employees_feature WHERE fldftremployeeid = @p0", id)
+        End Try
+        Assert.Empty(messages)
+        Assert.True(shown)
+        Assert.Equal(id.Substring(2), search)
+        Assert.Equal({id}, listed)
+        Assert.True(closed)
+    End Sub
+
     <Fact>
     Public Sub ReportIsViewedInTheFormOrPrinted()
         Dim report As String = Path.Combine(Path.GetTempPath, "mainwindow_report.rpt")
