@@ -71,6 +71,40 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub SettingsEditorSavesAnEditedTextSettingToTheSettingsFile()
+        Dim settingsFile As String = Nothing, shipped As Byte() = Nothing, inMemory As String = Nothing, before As Integer
+        Dim saved As List(Of talderexRAFiles) = Nothing, messages As List(Of String)
+        Try
+            messages = RunUi(Sub()
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 settingsFile = renriZaVariables.talderexFileName("initialize", 1, 2, "", "")
+                                 shipped = File.ReadAllBytes(settingsFile)
+                                 before = talderexRAFiles.talderexStreamRead(settingsFile).Count
+                                 MenuItem(window, "9604").PerformClick()
+                                 Dim grid = Find(Of DataGridView)(window.optionlist1, "dgvCurrent")
+                                 Dim row = grid.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells("fldid").Value = "ServerPort")
+                                 grid.ClearSelection()
+                                 row.Selected = True
+                                 ' Enter on a text setting opens its text box; Enter there stores the typed text
+                                 PressKey(grid, Keys.Enter)
+                                 Dim typed = Find(Of TextBox)(window.optionlist1, "mText")
+                                 typed.Text = "8651"
+                                 PressKey(typed, Keys.Enter)
+                                 ExitEditor(window)
+                                 inMemory = New renriZaVariables().talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "appServer", "ServerPort", "", "", "")
+                                 window.Dispose()
+                             End Sub)
+            saved = talderexRAFiles.talderexStreamRead(settingsFile)
+        Finally
+            If shipped IsNot Nothing Then File.WriteAllBytes(settingsFile, shipped)
+        End Try
+        Assert.Empty(messages)
+        Assert.Equal("8651", saved.Single(Function(r) r.fldGroup = "appServer" AndAlso r.fldId = "ServerPort").fldValue)
+        Assert.Equal(before, saved.Count)
+        Assert.Equal("8651", inMemory)
+    End Sub
+
+    <Fact>
     Public Sub LoginAsAnotherUserRefusesAWrongPasswordThenRebuildsTheMenusForTheUser()
         Dim userCode As String = Nothing, title As String = Nothing, adminMenu, supervisorMenu As Boolean
         Dim messages = RunUi(Sub()
