@@ -123,6 +123,47 @@ Public Class MainWindowTests
         Assert.True(supervisorMenu)
     End Sub
 
+    ' The user's menu file with a group for the client (shown in every edition) and a group for
+    ' another edition (left out under SC): the menus, the menu search and the side panel's slide.
+    <Fact>
+    Public Sub WindowBuildsTheUsersMenusForItsEditionSearchesThemAndSlidesItsPanel()
+        Dim menuFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "useradministratorT1.xml")
+        Dim shipped As Byte() = File.ReadAllBytes(menuFile)
+        Dim menus As List(Of talderexRAFiles) = talderexRAFiles.talderexStreamRead(menuFile)
+        For Each g In {({"standin", "SC", "W801"}), ({"W8Other", "AV", "W802"})}
+            menus.Add(New talderexRAFiles With {.fldGroup = g(0), .fldType = "D", .fldId = g(0), .fldDescription = g(1), .fldValue = "menuBar,Enable"})
+            menus.Add(New talderexRAFiles With {.fldGroup = g(0), .fldType = "M", .fldId = "W8 Items", .fldDescription = g(0), .fldValue = "menuItem,Enable"})
+            menus.Add(New talderexRAFiles With {.fldGroup = g(0), .fldType = "W8 Items", .fldId = "W8 Item " & g(2), .fldDescription = "", .fldValue = "menuItem,Enable," & g(2) & ",Tools"})
+        Next
+        Dim clientMenu, otherMenu As Boolean, found As New List(Of String), widths As New List(Of Integer)
+        Dim messages As List(Of String)
+        Try
+            talderexRAFiles.talderexStreamWrite(menuFile, menus)
+            messages = RunUi(Sub()
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 clientMenu = HasMenu(window, "W801")
+                                 otherMenu = HasMenu(window, "W802")
+                                 Dim search = Find(Of TextBox)(window, "txtSearch")
+                                 search.Text = "item w8"
+                                 PressKey(search, Keys.Enter)
+                                 found.AddRange(Find(Of Panel)(window, "pnlSearch").Controls.OfType(Of LinkLabel).Select(Function(l) l.Text))
+                                 Dim slide = Find(Of Button)(window, "btnSlide")
+                                 slide.PerformClick()
+                                 widths.Add(Find(Of Panel)(window, "pnlSideBase").Width)
+                                 slide.PerformClick()
+                                 widths.Add(Find(Of Panel)(window, "pnlSideBase").Width)
+                                 window.Dispose()
+                             End Sub)
+        Finally
+            File.WriteAllBytes(menuFile, shipped)
+        End Try
+        Assert.Empty(messages)
+        Assert.True(clientMenu)
+        Assert.False(otherMenu)
+        Assert.Equal({"W8 Item W801"}, found)
+        Assert.Equal({25, 150}, widths)
+    End Sub
+
     <Fact>
     Public Sub ClosingWritesTheFavouritesAndRecentsBackIntoTheMenuFile()
         Dim menuFile As String = Nothing, shipped As Byte() = Nothing
