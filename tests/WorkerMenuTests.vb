@@ -89,9 +89,12 @@ Public Class WorkerMenuTests
                                  window.Dispose()
                              End Sub, "confirm", "SECURE|" & secure, "confirm", "DUMP|" & dump)
         Scalar("DROP TABLE srv_tmp." & table)
-        Assert.Empty(messages)
-        Assert.Equal(clientFiles, Directory.GetFiles(Directory.GetDirectories(secure).Single, "*", SearchOption.AllDirectories).Length)
         Dim dumped As String = File.ReadAllText(Path.Combine(Directory.GetDirectories(dump).Single, "srv_tmp." & table & ".@#$"))
+        Dim secured As Integer = Directory.GetFiles(Directory.GetDirectories(secure).Single, "*", SearchOption.AllDirectories).Length
+        Directory.Delete(secure, True)
+        Directory.Delete(dump, True)
+        Assert.Empty(messages)
+        Assert.Equal(clientFiles, secured)
         Assert.Contains("CREATE TABLE `" & table & "`", dumped)
         Assert.Contains("(2,'two')", dumped)
         Assert.Equal("OPEN", YearState())
@@ -123,8 +126,11 @@ Public Class WorkerMenuTests
                              End Sub, "confirm", "ENCRYPT|" & backup, "confirm", restore)
         Dim rows As String = Scalar("SELECT GROUP_CONCAT(txt ORDER BY id) FROM srv_tmp." & table)
         Scalar("DROP TABLE srv_tmp." & table)
+        Dim restoreFiles As Integer = Directory.GetFiles(restore).Length
+        Directory.Delete(backup, True)
+        Directory.Delete(restore, True)
         Assert.Empty(messages)
-        Assert.Equal(2, Directory.GetFiles(restore).Length)
+        Assert.Equal(2, restoreFiles)
         Assert.DoesNotContain("INSERT INTO", encrypted)
         Assert.Equal("one,two", rows)
         Assert.Contains("SYNC,50", states)
@@ -153,7 +159,9 @@ Public Class WorkerMenuTests
         Assert.Empty(messages)
         Assert.Equal("7", rows)
         Assert.False(scriptLeft)
-        Assert.Contains("(7)", File.ReadAllText(Path.Combine(Directory.GetDirectories(folder).Single, "srv_tmp." & table & ".@#$")))
+        Dim dumped As String = File.ReadAllText(Path.Combine(Directory.GetDirectories(folder).Single, "srv_tmp." & table & ".@#$"))
+        Directory.Delete(folder, True)
+        Assert.Contains("(7)", dumped)
     End Sub
 
     <Fact>
