@@ -71,19 +71,185 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub LoginRefusesAPasswordOfAnotherUser()
-        Dim shown As String = Nothing
-        Dim messages = RunUi(Sub()
-                                 Dim login As New talderexMessage(New Object() {"Login", ""})
-                                 login.Show()
-                                 Find(Of TextBox)(login, "txtUserId").Text = "Supervisor"
-                                 Find(Of TextBox)(login, "txtPassword").Text = "admin"
-                                 Find(Of Button)(login, "btnOk").PerformClick()
-                                 shown = Find(Of Label)(login, "lblMessage").Text
-                                 Assert.NotEqual(DialogResult.Yes, login.DialogResult)
-                                 login.Dispose()
+    Public Sub SettingsEditorSavesAnEditedTextSettingToTheSettingsFile()
+        Dim settingsFile As String = Nothing, shipped As Byte() = Nothing, inMemory As String = Nothing, before As Integer
+        Dim saved As List(Of talderexRAFiles) = Nothing, messages As List(Of String)
+        Try
+            messages = RunUi(Sub()
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 settingsFile = renriZaVariables.talderexFileName("initialize", 1, 2, "", "")
+                                 shipped = File.ReadAllBytes(settingsFile)
+                                 before = talderexRAFiles.talderexStreamRead(settingsFile).Count
+                                 MenuItem(window, "9604").PerformClick()
+                                 Dim grid = Find(Of DataGridView)(window.optionlist1, "dgvCurrent")
+                                 Dim row = grid.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells("fldid").Value = "ServerPort")
+                                 grid.ClearSelection()
+                                 row.Selected = True
+                                 ' Enter on a text setting opens its text box; Enter there stores the typed text
+                                 PressKey(grid, Keys.Enter)
+                                 Dim typed = Find(Of TextBox)(window.optionlist1, "mText")
+                                 typed.Text = "8651"
+                                 PressKey(typed, Keys.Enter)
+                                 ExitEditor(window)
+                                 inMemory = New renriZaVariables().talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "appServer", "ServerPort", "", "", "")
+                                 window.Dispose()
                              End Sub)
-        Assert.Equal("UserId and Password do not match", shown)
+            saved = talderexRAFiles.talderexStreamRead(settingsFile)
+        Finally
+            If shipped IsNot Nothing Then File.WriteAllBytes(settingsFile, shipped)
+        End Try
+        Assert.Empty(messages)
+        Assert.Equal("8651", saved.Single(Function(r) r.fldGroup = "appServer" AndAlso r.fldId = "ServerPort").fldValue)
+        Assert.Equal(before, saved.Count)
+        Assert.Equal("8651", inMemory)
+    End Sub
+
+    <Fact>
+    Public Sub LoginAsAnotherUserRefusesAWrongPasswordThenRebuildsTheMenusForTheUser()
+        Dim userCode As String = Nothing, title As String = Nothing, adminMenu, supervisorMenu As Boolean
+        Dim messages = RunUi(Sub()
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 MenuItem(window, "0036").PerformClick()
+                                 userCode = renriZaVariables.galreniaDictionary("userCode")
+                                 title = window.Text
+                                 adminMenu = HasMenu(window, "0039")
+                                 supervisorMenu = HasMenu(window, "0036")
+                                 window.Dispose()
+                             End Sub, "Supervisor|admin", "Supervisor|support")
+        Assert.Empty(messages)
+        Assert.Equal("SUPPORT", userCode)
+        Assert.Contains("Supervisor", title)
+        Assert.False(adminMenu)
+        Assert.True(supervisorMenu)
+    End Sub
+
+    ' The user's menu file with a group for the client (shown in every edition) and a group for
+    ' another edition (left out under SC): the menus, the menu search and the side panel's slide.
+    <Fact>
+    Public Sub WindowBuildsTheUsersMenusForItsEditionSearchesThemAndSlidesItsPanel()
+        Dim menuFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "useradministratorT1.xml")
+        Dim shipped As Byte() = File.ReadAllBytes(menuFile)
+        Dim menus As List(Of talderexRAFiles) = talderexRAFiles.talderexStreamRead(menuFile)
+        For Each g In {({"standin", "SC", "W801"}), ({"W8Other", "AV", "W802"})}
+            menus.Add(New talderexRAFiles With {.fldGroup = g(0), .fldType = "D", .fldId = g(0), .fldDescription = g(1), .fldValue = "menuBar,Enable"})
+            menus.Add(New talderexRAFiles With {.fldGroup = g(0), .fldType = "M", .fldId = "W8 Items", .fldDescription = g(0), .fldValue = "menuItem,Enable"})
+            menus.Add(New talderexRAFiles With {.fldGroup = g(0), .fldType = "W8 Items", .fldId = "W8 Item " & g(2), .fldDescription = "", .fldValue = "menuItem,Enable," & g(2) & ",Tools"})
+        Next
+        Dim clientMenu, otherMenu As Boolean, found As New List(Of String), widths As New List(Of Integer)
+        Dim messages As List(Of String)
+        Try
+            talderexRAFiles.talderexStreamWrite(menuFile, menus)
+            messages = RunUi(Sub()
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 clientMenu = HasMenu(window, "W801")
+                                 otherMenu = HasMenu(window, "W802")
+                                 Dim search = Find(Of TextBox)(window, "txtSearch")
+                                 search.Text = "item w8"
+                                 PressKey(search, Keys.Enter)
+                                 found.AddRange(Find(Of Panel)(window, "pnlSearch").Controls.OfType(Of LinkLabel).Select(Function(l) l.Text))
+                                 Dim slide = Find(Of Button)(window, "btnSlide")
+                                 slide.PerformClick()
+                                 widths.Add(Find(Of Panel)(window, "pnlSideBase").Width)
+                                 slide.PerformClick()
+                                 widths.Add(Find(Of Panel)(window, "pnlSideBase").Width)
+                                 window.Dispose()
+                             End Sub)
+        Finally
+            File.WriteAllBytes(menuFile, shipped)
+        End Try
+        Assert.Empty(messages)
+        Assert.True(clientMenu)
+        Assert.False(otherMenu)
+        Assert.Equal({"W8 Item W801"}, found)
+        Assert.Equal({25, 150}, widths)
+    End Sub
+
+    <Fact>
+    Public Sub ClosingWritesTheFavouritesAndRecentsBackIntoTheMenuFile()
+        Dim menuFile As String = Nothing, shipped As Byte() = Nothing
+        Dim favourite As talderexRAFiles = Nothing, written As List(Of talderexRAFiles)
+        Try
+            Dim messages = RunUi(Sub()
+                                     Dim window As talderexMdiParent = MainWindow.Open()
+                                     menuFile = renriZaVariables.talderexFileName("UserAdministrator", 1, 2, "", "")
+                                     shipped = File.ReadAllBytes(menuFile)
+                                     ' A side-panel link made a favourite by its context menu (right click, then the entry)
+                                     Dim link As LinkLabel = AllLinks(window).First(Function(l) TypeOf l.Tag Is talderexRAFiles AndAlso Not CType(l.Tag, talderexRAFiles).fldValue.Contains(",0034,"))
+                                     favourite = CType(link.Tag, talderexRAFiles)
+                                     Raise(link, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 1, 1, 0))
+                                     Raise(link.ContextMenuStrip, "OnClick", EventArgs.Empty)
+                                     ' A recent: the settings editor opened by its menu and left
+                                     MenuItem(window, "0034").PerformClick()
+                                     ExitEditor(window)
+                                     window.Close()
+                                 End Sub, "Yes")
+            written = talderexRAFiles.talderexStreamRead(menuFile)
+            Assert.Equal({"Update User Defaults, on Exit?"}, messages.Select(Function(m) m.Split(":"c)(1).Trim))
+        Finally
+            If shipped IsNot Nothing Then File.WriteAllBytes(menuFile, shipped)
+        End Try
+        Dim key = Function(r As talderexRAFiles) (r.fldValue & ",,").Split(","c)(2)
+        Assert.EndsWith(":FAV", written.Single(Function(r) r.fldGroup = favourite.fldGroup AndAlso r.fldId = favourite.fldId AndAlso r.fldType = favourite.fldType).fldDescription)
+        Assert.Matches("^\d{14}", written.First(Function(r) key(r) = "0034").fldDescription)
+    End Sub
+
+    Private Function AllLinks(host As Control) As IEnumerable(Of LinkLabel)
+        Return host.Controls.Cast(Of Control).SelectMany(Function(c) If(TypeOf c Is LinkLabel, {CType(c, LinkLabel)}, AllLinks(c)))
+    End Function
+
+    ' An event raised on a control as the mouse raises it.
+    Private Sub Raise(target As Control, name As String, args As EventArgs)
+        GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {args.GetType}, Nothing).Invoke(target, {args})
+    End Sub
+
+    ' The code lookup as a module form reaches it (talderexDatabaseTools.masterDetails with its list,
+    ' here talderexSetup's employee ID Enter): the codes matching the typed text are searched in
+    ' the background and bound to the list, and Esc closes it. (Under SC the window builds no grid
+    ' columns for the list, so no row can be chosen: see the issue note.)
+    <Fact>
+    Public Sub CodeLookupSearchesTheMatchingCodesInTheBackgroundAndEscClosesIt()
+        Dim id As String = "W8" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
+        Dim autono As String = (100000 + New Random().Next(800000)).ToString
+        Scalar("INSERT INTO srv_01_mst.mst_03_employees (mautono, fldemployeeid, fldemployeename, mstatus) VALUES (@p2, @p0, @p1, 'Active'); " &
+               "INSERT INTO srv_01_mst.mst_03_employees_feature (dautono, fldftremployeeid, fldftruser) VALUES (@p2, @p0, 'ENABLE')", id, "Lookup " & id, autono)
+        Dim listed As New List(Of String), search As String = Nothing, shown, closed As Boolean
+        Dim messages As List(Of String)
+        Try
+            messages = RunUi(Sub()
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 PassedActivation()
+                                 Dim setup As Form = ClickMenu(window, "60")
+                                 Dim employeeID = Find(Of TextBox)(setup, "employeeID")
+                                 ' A part of the name typed in the employee ID field, then Enter
+                                 employeeID.Text = id.Substring(2)
+                                 PressKey(employeeID, Keys.Enter)
+                                 Dim lookup As lstMasterCodeList = window.lstMasterCodeList1
+                                 Dim worker = CType(GetType(lstMasterCodeList).GetField("_bw", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(lookup), ComponentModel.BackgroundWorker)
+                                 Dim deadline As Date = Now.AddSeconds(30)
+                                 Do While worker.IsBusy AndAlso Now < deadline
+                                     Application.DoEvents()
+                                     Threading.Thread.Sleep(20)
+                                 Loop
+                                 Application.DoEvents()
+                                 shown = lookup.Visible
+                                 search = Find(Of TextBox)(lookup, "searchText").Text
+                                 Dim grid = Find(Of DataGridView)(lookup, "codeListGrid")
+                                 For Each row As DataRow In CType(grid.DataSource, DataTable).Rows
+                                     listed.Add(row("fldid") & "")
+                                 Next
+                                 PressKey(grid, Keys.Escape)
+                                 closed = Not lookup.Visible
+                                 setup.Close()
+                                 window.Dispose()
+                             End Sub)
+        Finally
+            Scalar("DELETE FROM srv_01_mst.mst_03_employees WHERE fldemployeeid = @p0; DELETE FROM srv_01_mst.mst_03_employees_feature WHERE fldftremployeeid = @p0", id)
+        End Try
+        Assert.Empty(messages)
+        Assert.True(shown)
+        Assert.Equal(id.Substring(2), search)
+        Assert.Equal({id}, listed)
+        Assert.True(closed)
     End Sub
 
     <Fact>
