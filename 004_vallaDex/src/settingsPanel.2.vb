@@ -24,6 +24,8 @@ Partial Public Class settingsPanel
       ' the file, menu, image and encrypt tabs and opens on Set Defaults.
       Select Case renriZaVariables.galreniaDictionary.Item("versionName")
         Case Is = "SC"
+          ' Selected first: Mono leaves the page hidden when removing the others makes it the selected one.
+          TabControl1.SelectedTab = TabPageSetDefaults
           TabControl1.TabPages.Remove(TabPageFile)
           TabControl1.TabPages.Remove(TabPageMenu)
           TabControl1.TabPages.Remove(TabPageImage)

@@ -214,13 +214,14 @@ Partial Public Class settingsPanel
             Dim pos As Integer = str.ToString.LastIndexOf(".")
             ' The character just before the last dot tells which half of the pair was opened, and
             ' the partner name is built from it. For example, "MENUO2.TALDEREX" pairs with
-            ' "MENUO1.TALDEREX". The partner always gets the extension ".TALDEREX". A path with no dot makes
-            ' pos -1, and Substring then throws.
+            ' "MENUO1.talderex". The partner always gets the extension ".talderex" (lower case, as
+            ' talderexFileName names the settings files). A path with no dot makes pos -1, and
+            ' Substring then throws.
             If str.Substring(pos - 1, 1) = "1" Then
                 txtFileName_1.Text = str
-                txtFileName_2.Text = str.Substring(0, pos - 1) & "2.TALDEREX"
+                txtFileName_2.Text = str.Substring(0, pos - 1) & "2.talderex"
             Else
-                txtFileName_1.Text = str.Substring(0, pos - 1) & "1.TALDEREX"
+                txtFileName_1.Text = str.Substring(0, pos - 1) & "1.talderex"
                 txtFileName_2.Text = str
             End If
             Exit Sub

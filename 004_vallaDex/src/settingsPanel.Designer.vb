@@ -383,6 +383,7 @@ Partial Class settingsPanel
         Me.dgvSubitem.Dock = System.Windows.Forms.DockStyle.Top
         Me.dgvSubitem.Location = New System.Drawing.Point(0, 0)
         Me.dgvSubitem.Name = "dgvSubitem"
+        Me.dgvSubitem.AllowUserToAddRows = False
         Me.dgvSubitem.Size = New System.Drawing.Size(983, 230)
         Me.dgvSubitem.TabIndex = 215
         '
@@ -412,6 +413,7 @@ Partial Class settingsPanel
         Me.dgvMaster.Dock = System.Windows.Forms.DockStyle.Top
         Me.dgvMaster.Location = New System.Drawing.Point(0, 0)
         Me.dgvMaster.Name = "dgvMaster"
+        Me.dgvMaster.AllowUserToAddRows = False
         Me.dgvMaster.RowTemplate.DefaultCellStyle.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
         Me.dgvMaster.Size = New System.Drawing.Size(983, 250)
         Me.dgvMaster.TabIndex = 93
@@ -688,6 +690,7 @@ Partial Class settingsPanel
         Me.dgvDefDetail.Dock = System.Windows.Forms.DockStyle.Top
         Me.dgvDefDetail.Location = New System.Drawing.Point(0, 0)
         Me.dgvDefDetail.Name = "dgvDefDetail"
+        Me.dgvDefDetail.AllowUserToAddRows = False
         Me.dgvDefDetail.Size = New System.Drawing.Size(983, 230)
         Me.dgvDefDetail.TabIndex = 215
         '
