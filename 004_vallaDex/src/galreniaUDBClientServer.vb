@@ -29,8 +29,10 @@ Public Class galreniaUDBClientServer
 
     Public Sub startListener()
         If listener IsNot Nothing Then Exit Sub
-        listener = New System.Net.Sockets.TcpListener(System.Net.IPAddress.Any, serverPort)
-        listener.Start()
+        ' Kept only once it listens, so that a port in use is tried again by the next form.
+        Dim starting As New System.Net.Sockets.TcpListener(System.Net.IPAddress.Any, serverPort)
+        starting.Start()
+        listener = starting
         Dim listenThread As New System.Threading.Thread(AddressOf listen) With {.IsBackground = True}
         listenThread.Start()
     End Sub
