@@ -137,14 +137,23 @@ Public Class ActivationTests
 
     <Fact>
     Public Sub ValidateANewMachineIsRefusedByTheControlPanel()
+        Forget("validate", "prodNo", "NewId")
         StoreRow("validate", New Dictionary(Of String, String) From {{"prodNo", "NewId"}, {"sysFlag", "NewEntry"}})
         Dim shown As String = Nothing
         Dim messages As List(Of String) = Nothing
         Try
             RunForm("9625", Sub(activate)
-                                ClickLink(Find(Of LinkLabel)(activate, "LLblValidate"))
-                                Find(Of Button)(activate, "btnValidate").PerformClick()
-                                shown = Find(Of Label)(activate, "lblMessage").Text
+                                ' A new machine: no activate file in the settings folder.
+                                Dim activateFile As String = renriZaVariables.talderexFileName("activate", 2, 2, "talderex", "")
+                                Dim kept As String = activateFile & ".kept"
+                                If File.Exists(activateFile) Then File.Move(activateFile, kept)
+                                Try
+                                    ClickLink(Find(Of LinkLabel)(activate, "LLblValidate"))
+                                    Find(Of Button)(activate, "btnValidate").PerformClick()
+                                    shown = Find(Of Label)(activate, "lblMessage").Text
+                                Finally
+                                    If File.Exists(kept) Then File.Move(kept, activateFile)
+                                End Try
                             End Sub, messages)
         Finally
             Forget("validate", "prodNo", "NewId")
