@@ -106,6 +106,22 @@ Public Class SettingsPanelTests
     End Sub
 
     <Fact>
+    Public Sub FileUpdateMergesTheClientFileValuesIntoTheOtherFile()
+        Dim folder As String = TempFolder()
+        Dim client As String = Path.Combine(folder, "clientO2.talderex"), target As String = Path.Combine(folder, "clientT2.xml")
+        talderexRAFiles.talderexStreamWrite(client, New List(Of talderexRAFiles) From {Row("Inventory", "Barcode", "Inventory", "Barcode", "DISABLE")})
+        talderexRAFiles.talderexStreamWrite(target, New List(Of talderexRAFiles) From {Row("Inventory", "Barcode", "Inventory", "Barcode", "ENABLE"), Row("Inventory", "Serial", "Inventory", "Serial", "ENABLE")})
+        Dim messages = RunPanel("AV", Sub(panel)
+                                          Find(Of TextBox)(panel, "txtFileName_1").Text = client
+                                          Find(Of TextBox)(panel, "txtFileName_2").Text = target
+                                          Find(Of Button)(panel, "btnFileUpdate").PerformClick()
+                                      End Sub, answers:={"OK"})
+        Assert.Equal(2, messages.Count)
+        Assert.Contains("File Updated!", messages(1))
+        Assert.Equal({"DISABLE", "ENABLE"}, talderexRAFiles.talderexStreamRead(target).Select(Function(r) r.fldValue))
+    End Sub
+
+    <Fact>
     Public Sub MenuRightsAreSavedAndMarkedAgainFromTheSavedFiles()
         Dim folder As String = TempFolder()
         talderexRAFiles.talderexStreamWrite(Path.Combine(folder, "menulistT1.xml"), New List(Of talderexRAFiles) From {

@@ -36,10 +36,9 @@ Public Module UiRunner
             If box.GetType.Name.Contains("MessageBox") Then
                 Dim texts = box.GetType.GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) fi.GetValue(box))
                 messages.Add(box.Text & ": " & String.Join(" ", texts))
-                ' A question is answered Yes when that is the next answer, else closed.
-                If pending.Count > 0 AndAlso pending.Peek = "Yes" Then
-                    pending.Dequeue()
-                    box.DialogResult = DialogResult.Yes
+                ' A question is answered Yes (or OK) when that is the next answer, else closed.
+                If pending.Count > 0 AndAlso (pending.Peek = "Yes" OrElse pending.Peek = "OK") Then
+                    box.DialogResult = If(pending.Dequeue() = "OK", DialogResult.OK, DialogResult.Yes)
                 Else
                     box.Close()
                 End If
