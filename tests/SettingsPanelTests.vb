@@ -106,6 +106,32 @@ Public Class SettingsPanelTests
     End Sub
 
     <Fact>
+    Public Sub FileEditListsAllDetailsAddsOneAndSavesThemAll()
+        Dim folder As String = TempFolder()
+        talderexRAFiles.talderexStreamWrite(Path.Combine(folder, "customO1.talderex"), New List(Of talderexRAFiles) From {Row("0100", "T", "First", "first row", "1")})
+        talderexRAFiles.talderexStreamWrite(Path.Combine(folder, "customO2.talderex"), New List(Of talderexRAFiles) From {Row("0100", "T", "First", "detail", "d1"), Row("0200", "T", "Other", "other", "d2")})
+        Dim listed As Integer
+        Dim messages = RunPanel("AV", Sub(panel)
+                                          LoadPair(panel)
+                                          Tool(panel, "tsbListAll").PerformClick()
+                                          Dim grid = Find(Of DataGridView)(panel, "dgvSubitem")
+                                          listed = grid.Rows.Count
+                                          Tool(panel, "tsbAddd").PerformClick()
+                                          For Each pair In {({"fldGroup", "0300"}), ({"fldType", "T"}), ({"fldId", "Third"}), ({"fldDescription", "added detail"}), ({"fldValue", "d3"})}
+                                              grid.Rows(2).Cells(pair(0)).Value = pair(1)
+                                          Next
+                                          Find(Of ComboBox)(panel, "cmbSaveType").SelectedIndex = 0
+                                          Find(Of ComboBox)(panel, "cmbSaveXorB").SelectedItem = "TALDEREX"
+                                          Tool(panel, "tsbSaveAllDetail").PerformClick()
+                                      End Sub, answers:={Path.Combine(folder, "customO1.talderex"), "Yes"})
+        Assert.Contains("Clear all  Existing?", Assert.Single(messages))
+        Assert.Equal(2, listed)
+        For Each saved As String In {"customO2.talderex", "customT2.talderex"}
+            Assert.Equal({"d1", "d2", "d3"}, talderexRAFiles.talderexStreamRead(Path.Combine(folder, saved)).Select(Function(r) r.fldValue))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub FileUpdateMergesTheClientFileValuesIntoTheOtherFile()
         Dim folder As String = TempFolder()
         Dim client As String = Path.Combine(folder, "clientO2.talderex"), target As String = Path.Combine(folder, "clientT2.xml")
