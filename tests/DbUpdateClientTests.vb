@@ -1,11 +1,34 @@
+Imports MySql.Data.MySqlClient
+
 ''' <summary>
 ''' valmeLix.talderexDBUpdate (menu key 9620), part 3: the log database tools, the client settings
 ''' links, Update File Path, Client Status (with its e-mail to the mail stand-in), Client Update,
 ''' Client Initialize and Exit, run from the open form against MariaDB and the stand-ins.
-''' (Jobs whose log lines run Application.DoEvents loop under Mono in the tabbed form's layout;
-''' their tests are not here yet.)
 ''' </summary>
 Public Class DbUpdateClientTests
+
+    Private Shared Function Sql(text As String) As Object
+        Using cn As New MySqlConnection("Server=127.0.0.1;Uid=talderex;Pwd=talderex;AllowUserVariables=True"), cmd As New MySqlCommand(text, cn)
+            cn.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    ' A generated script run as the mysql client runs it (DELIMITER blocks).
+    Private Shared Sub RunScript(file As String)
+        Using cn As New MySqlConnection("Server=127.0.0.1;Uid=talderex;Pwd=talderex")
+            Call New MySqlScript(cn, IO.File.ReadAllText(file)).Execute()
+        End Using
+    End Sub
+
+    ' The form's worker reports back through the UI thread's message loop.
+    Private Shared Sub WaitFor(done As Func(Of Boolean))
+        Dim until As Date = Now.AddSeconds(30)
+        Do Until done() OrElse Now > until
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
 
     Private Shared Function WithConsole(action As Action(Of Form), ParamArray answers() As String) As List(Of String)
         Return RunUi(Sub()
@@ -35,6 +58,49 @@ Public Class DbUpdateClientTests
     Private Shared Function Link(console As Form, name As String) As LinkLabel
         Return Find(Of LinkLabel)(console, name)
     End Function
+
+    ' The log tools in the order a user runs them: list the tables (BackUp Log Settings), tick one
+    ' and give its date field (Refresh / Update Link Fields), set the log defaults and read them
+    ' back, create the log database, generate the log triggers and run them; the block script and
+    ' the drop script of the triggers on the server are written too.
+    <Fact>
+    Public Sub LogTriggersLogChangesIntoTheLogDatabase()
+        Dim tbl As String = "tstlog_" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim logDb As String = "log_tst_" & tbl.Substring(7)
+        Dim folder As String = Path.Combine(Path.GetTempPath, logDb)
+        Directory.CreateDirectory(folder)
+        Sql("DELETE FROM srv_01_def.def_0044_log_default; CREATE TABLE srv_01_def." & tbl & " (id INT PRIMARY KEY, flddate DATE, fldvalue VARCHAR(20))")
+        Dim got As New List(Of String)
+        Try
+            Dim messages = WithConsole(Sub(console)
+                                           ClickLink(Link(console, "lnklblLogSettings_Font_7"))
+                                           Sql("UPDATE srv_tmp.schemaTables SET tblyn = (tblschema = 'srv_01_def' AND tblname = '" & tbl & "')")
+                                           ClickLink(Link(console, "lnklblLogRefreshFields_Font_7"))
+                                           Sql("UPDATE srv_tmp.schemaTables SET tblfielddet = 'flddate' WHERE tblname = '" & tbl & "'")
+                                           Dim box = Function(name As String) Find(Of TextBox)(console, name)
+                                           box("tbLogDBName").Text = logDb : box("tbLogFlag").Text = "1" : box("tbLogTimeStamp").Text = "2024-01-01 00:00:00"
+                                           box("tbLogCloseDate").Text = "2024-06-30" : box("tbLogDelete").Text = "1"
+                                           ClickLink(Link(console, "lnklblLogSetDefaults_Font_7"))
+                                           For Each name In {"tbLogDBName", "tbLogFlag", "tbLogTimeStamp", "tbLogCloseDate", "tbLogDelete"} : box(name).Text = "" : Next
+                                           ClickLink(Link(console, "lnklblLogGetDefaults_Font_7"))
+                                           got.Add(String.Join("|", {"tbLogDBName", "tbLogFlag", "tbLogCloseDate", "tbLogDelete"}.Select(Function(n) box(n).Text)))
+                                           ClickLink(Link(console, "lnklblLogCreateDb_Font_7"))
+                                           ClickLink(Link(console, "lnklblLogTrigger_Font_7"))
+                                           ClickLink(Link(console, "lnklblLogBlockTrigger_Font_7"))
+                                           RunScript(Path.Combine(folder, "srv_01_def_log_trigger.sql"))
+                                           ClickLink(Link(console, "lnklblLogDropTrigger_Font_7"))
+                                       End Sub, folder, folder, folder)
+            Assert.Empty(messages)
+            Assert.Equal(logDb & "|1|2024-06-30|1", got.Single)
+            Sql("INSERT INTO srv_01_def." & tbl & " VALUES (1, '2024-07-01', 'a'); UPDATE srv_01_def." & tbl & " SET fldvalue = 'b'")
+            Assert.Equal("INSERT,UPDATE", Sql("SELECT GROUP_CONCAT(cud_status ORDER BY cud_autono) FROM " & logDb & "." & tbl))
+            Assert.Throws(Of MySqlException)(Sub() Sql("INSERT INTO srv_01_def." & tbl & " VALUES (2, '2024-01-01', 'closed')"))
+            Assert.True(File.Exists(Path.Combine(folder, "srv_01_def_block_trigger.sql")))
+            Assert.Contains("IF EXISTS BACKUPLOG_INSERT_" & tbl & ";", File.ReadAllText(Path.Combine(folder, "log_trigger_drop.sql")))
+        Finally
+            Sql("DROP TABLE IF EXISTS srv_01_def." & tbl & "; DROP DATABASE IF EXISTS " & logDb & "; DELETE FROM srv_01_def.def_0044_log_default")
+        End Try
+    End Sub
 
     <Fact>
     Public Sub ClientUpdateWaitsForAValidClientStatus()

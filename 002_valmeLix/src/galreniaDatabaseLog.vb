@@ -207,8 +207,8 @@ Public Class galreniaDatabaseLog
             Dim column_name As Integer = 0
             Dim column_pos As Integer = 1
             Dim column_pkey As Integer = 2
-            Dim column_tblname As Integer = 2
-            Dim column_tblupdate As Integer = 3
+            Dim column_tblname As Integer = 3
+            Dim column_tblupdate As Integer = 4
 
             Dim tLogDbs As String = drLogOf.Item("logdb").ToString
             ' When false, the delete block trigger refuses every delete and no delete log trigger
@@ -456,9 +456,9 @@ nextRow:
                 Dim dts0Of As DataTable = Nothing
                 Select Case dbsName
                     Case talderexGV.talderexDatabaseName("mjl").ToLower
-                        ' Column 2 (tblyn, tblschema, tblname) is the table name, the position scriptLogTrigger calls
+                        ' Column 3 is the table name, the position scriptLogTrigger calls
                         ' column_tblname.
-                        Select Case druot.Item(2).ToString.ToLower
+                        Select Case druot.Item(3).ToString.ToLower
                             Case "mjl_01_debtoraging".ToLower, "mjl_01_debtoragingdiscount".ToLower
                             Case "mjl_02_creditoraging".ToLower, "mjl_02_creditoragingdiscount".ToLower
                             Case "mjl_03_employeeaging".ToLower, "mjl_03_employeeagingdiscount".ToLower
@@ -467,10 +467,10 @@ nextRow:
                 End Select
 
 
-                swOf.WriteLine("DROP TRIGGER IF EXISTS `BACKUPBLOCK_DELETE_" & druot.Item(2) & "`$$")
+                swOf.WriteLine("DROP TRIGGER IF EXISTS `BACKUPBLOCK_DELETE_" & druot.Item(3) & "`$$")
                 swOf.WriteLine("CREATE DEFINER = CURRENT_USER TRIGGER ")
-                swOf.WriteLine("`BACKUPBLOCK_DELETE_" & druot.Item(2) & "`")
-                swOf.WriteLine("BEFORE DELETE ON `" & druot.Item(2) & "` FOR EACH ROW")
+                swOf.WriteLine("`BACKUPBLOCK_DELETE_" & druot.Item(3) & "`")
+                swOf.WriteLine("BEFORE DELETE ON `" & druot.Item(3) & "` FOR EACH ROW")
                 swOf.WriteLine("BEGIN")
                 swOf.WriteLine("DECLARE msg VARCHAR(255);")
                 swOf.WriteLine("SET msg = 'Disabled!';")
@@ -478,10 +478,10 @@ nextRow:
                 swOf.WriteLine("END$$")
                 swOf.WriteLine(" ")
 
-                swOf.WriteLine("DROP TRIGGER IF EXISTS `BACKUPBLOCK_INSERT_" & druot.Item(2) & "`$$")
+                swOf.WriteLine("DROP TRIGGER IF EXISTS `BACKUPBLOCK_INSERT_" & druot.Item(3) & "`$$")
                 swOf.WriteLine("CREATE DEFINER = CURRENT_USER TRIGGER ")
-                swOf.WriteLine("`BACKUPBLOCK_INSERT_" & druot.Item(2) & "`")
-                swOf.WriteLine("BEFORE INSERT ON `" & druot.Item(2) & "` FOR EACH ROW")
+                swOf.WriteLine("`BACKUPBLOCK_INSERT_" & druot.Item(3) & "`")
+                swOf.WriteLine("BEFORE INSERT ON `" & druot.Item(3) & "` FOR EACH ROW")
                 swOf.WriteLine("BEGIN")
                 swOf.WriteLine("DECLARE msg VARCHAR(255);")
                 swOf.WriteLine("SET msg = 'Disabled!';")
@@ -489,10 +489,10 @@ nextRow:
                 swOf.WriteLine("END$$")
                 swOf.WriteLine(" ")
 
-                swOf.WriteLine("DROP TRIGGER IF EXISTS `BACKUPBLOCK_UPDATE_" & druot.Item(2) & "`$$")
+                swOf.WriteLine("DROP TRIGGER IF EXISTS `BACKUPBLOCK_UPDATE_" & druot.Item(3) & "`$$")
                 swOf.WriteLine("CREATE DEFINER = CURRENT_USER TRIGGER ")
-                swOf.WriteLine("`BACKUPBLOCK_UPDATE_" & druot.Item(2) & "`")
-                swOf.WriteLine("BEFORE UPDATE ON `" & druot.Item(2) & "` FOR EACH ROW")
+                swOf.WriteLine("`BACKUPBLOCK_UPDATE_" & druot.Item(3) & "`")
+                swOf.WriteLine("BEFORE UPDATE ON `" & druot.Item(3) & "` FOR EACH ROW")
                 swOf.WriteLine("BEGIN")
                 swOf.WriteLine("DECLARE msg VARCHAR(255);")
                 swOf.WriteLine("SET msg = 'Disabled!';")
