@@ -131,6 +131,27 @@ Public Class DbUpdateClientTests
         Assert.True(rows > 0)
     End Sub
 
+    ' Update File Path with CONFIRM: every value under the file's RootPath moves to the new path.
+    <Fact>
+    Public Sub UpdateFilePathReplacesTheRootPath()
+        Dim file As String = Path.Combine(Path.GetTempPath, "dbfilepath-" & Guid.NewGuid.ToString("N") & ".xml")
+        IO.File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "initializeT1.xml"), file)
+        Dim before = talderexRAFiles.talderexStreamRead(file)
+        Dim root As String = before.First(Function(r) r.fldId = "RootPath").fldValue
+        Dim messages = WithConsole(Sub(console)
+                                       Find(Of TextBox)(console, "txtToPath").Text = file
+                                       Find(Of TextBox)(console, "txtSchema").Text = "/srv/moved"
+                                       ClickLink(Link(console, "lnklblUpdateFilePath_Font_7"))
+                                       Find(Of TextBox)(console, "txtConfirm").Text = "CONFIRM"
+                                       ClickLink(Find(Of LinkLabel)(console, "lnklblProceed"))
+                                   End Sub)
+        Dim after = talderexRAFiles.talderexStreamRead(file)
+        Assert.Empty(messages)
+        Assert.Equal(before.Count, after.Count)
+        Assert.Equal("/srv/moved", after.Single(Function(r) r.fldId = "RootPath").fldValue)
+        Assert.Equal(before.Where(Function(r) r.fldValue.Contains(root)).Count, after.Where(Function(r) r.fldValue.Contains("/srv/moved")).Count)
+    End Sub
+
     <Fact>
     Public Sub ExitClosesTheConsole()
         Dim closed As Boolean
