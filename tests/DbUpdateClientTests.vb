@@ -55,6 +55,11 @@ Public Class DbUpdateClientTests
         Return folder
     End Function
 
+    ' A control of the form that its tab switching may have taken off the form (the log box).
+    Private Shared Function Member(Of T)(console As Form, name As String) As T
+        Return CType(console.GetType.GetProperty(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(console), T)
+    End Function
+
     Private Shared Function Link(console As Form, name As String) As LinkLabel
         Return Find(Of LinkLabel)(console, name)
     End Function
@@ -99,6 +104,58 @@ Public Class DbUpdateClientTests
             Assert.Contains("IF EXISTS BACKUPLOG_INSERT_" & tbl & ";", File.ReadAllText(Path.Combine(folder, "log_trigger_drop.sql")))
         Finally
             Sql("DROP TABLE IF EXISTS srv_01_def." & tbl & "; DROP DATABASE IF EXISTS " & logDb & "; DELETE FROM srv_01_def.def_0044_log_default")
+        End Try
+    End Sub
+
+    Private Const Mails As String = "/var/lib/standin-mail/Maildir/new"
+
+    ' Client Status: the client's details are logged and the worker validates the client's
+    ' activation (on this machine the check answers invalid: WMI is missing under Mono, so no
+    ' client status passes and Client Update stays closed). With the support server's clientcheck
+    ' flag the chain goes on: the product's fix log on the FixTool server, the client's own
+    ' details, and the log mailed to the admin and the user.
+    <Fact>
+    Public Sub ClientStatusChecksTheClientAndMailsTheLog()
+        Dim client As String = NewClient()
+        Dim prodNo As String = "FT" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
+        Sql("INSERT INTO cpanel_standin.log (autono, prodNo, versionNo, systemPath, systemName, systemType, startDate, endDate, statusFlag, clientId, clientName) VALUES (1, '" & prodNo & "', '6.2', 'PATH', 'NAME', 'ST', '2026-01-01', '2099-12-31', 'Done', 'CL1', 'Client')")
+        Sql("DELETE FROM srv_talderex_6500.talderex_6500_defaults WHERE defid = 'tstclient'; INSERT INTO srv_talderex_6500.talderex_6500_defaults (defgroup, defid, deftype, defdescription, defvalue, defcount) VALUES ('0000', 'tstclient', 'Client', 'Client Update', '2026-01-01', 3)")
+        Dim before = Directory.GetFiles(Mails)
+        Dim log As String = Nothing, status As String = Nothing
+        Try
+            Dim messages = WithConsole(Sub(console)
+                                           renriZaVariables.fixdetTable.Rows.Add("flag", "clientcheck", "ENABLE", "", "ipnsupport")
+                                           ' The client: this machine activated for edition CQ, on a terminal of no company of
+                                           ' the server (so that the activation's edition counts), with its users' folder.
+                                           Call New vallaDex.activateMethods().listTOfile(renriZaVariables.talderexFileName("activate", 2, 2, "talderex", client),
+                                               New List(Of vallaDex.galreniaActivateItem) From {New vallaDex.galreniaActivateItem With {.systemName = My.Computer.Name, .clientId = "standin;01;1;CQ", .systemType = "SERVER"}})
+                                           Dim init As String = renriZaVariables.talderexFileName("initialize", 1, 2, "", client)
+                                           Dim rows = talderexRAFiles.talderexStreamRead(init)
+                                           rows.First(Function(r) r.fldId = "CounterNo").fldValue = "T9"
+                                           rows.Add(New talderexRAFiles With {.fldGroup = "talderexPath", .fldType = "Text", .fldId = "clientpath", .fldDescription = "Client Folder", .fldValue = client})
+                                           Directory.CreateDirectory(Path.Combine(client, "01660"))
+                                           talderexRAFiles.talderexStreamWrite(init, rows)
+                                           renriZaVariables.galreniaDictionary("productId") = prodNo
+                                           Find(Of TextBox)(console, "txtToPath").Text = client
+                                           ClickLink(Link(console, "lnklblClientStatus_Font_7"))
+                                           WaitFor(Function() Find(Of Label)(console, "lblMessage_SubHead").Text <> "")
+                                           log = Member(Of RichTextBox)(console, "rtbLog").Text
+                                           status = Find(Of Label)(console, "lblMessage_SubHead").Text
+                                           ClickLink(Link(console, "lnklblClientUpdate_Font_7"))
+                                           Find(Of ComboBox)(console, "cmbUpdate").Text = "Update System Date"
+                                           Find(Of Button)(console, "btnUpdate").PerformClick()
+                                           status &= "," & Find(Of Label)(console, "lblMessage_SubHead").Text
+                                       End Sub)
+            ' The activation check's own reports under Mono: WMI not implemented, then no system line.
+            Assert.Equal({"not implemented", "Object reference"}, messages.Select(Function(m) If(m.Contains("not implemented"), "not implemented", If(m.Contains("Object reference"), "Object reference", m))))
+            Assert.Equal("Completed!,Verify Client Status to Proceed", status)
+            Assert.Contains("DValue - 2026-01-01", log)
+            Dim sent = Directory.GetFiles(Mails).Except(before).Select(Function(f) File.ReadAllText(f)).Where(Function(m) m.Contains("Client Status - " & prodNo)).ToList
+            Assert.Equal(2, sent.Count)
+            Assert.Single(sent, Function(m) m.Contains("To: admin@standin.local"))
+            Assert.Single(sent, Function(m) m.Contains("To: user@standin.local") AndAlso m.Contains("DCount - 3"))
+        Finally
+            Sql("DELETE FROM srv_talderex_6500.talderex_6500_defaults WHERE defid = 'tstclient'; DELETE FROM cpanel_standin.log WHERE prodNo = '" & prodNo & "'")
         End Try
     End Sub
 
