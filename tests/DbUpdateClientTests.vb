@@ -109,53 +109,105 @@ Public Class DbUpdateClientTests
 
     Private Const Mails As String = "/var/lib/standin-mail/Maildir/new"
 
+    ' A client checked with Client Status from the open console: this machine activated for
+    ' edition CQ in the client folder, on a terminal of no company of the server (so that the
+    ' activation's edition counts), its users' folder, the product's fix log on the FixTool
+    ' server and the server's clientcheck flag. Then the work of the test; the server rows made
+    ' here are removed after. Returns the messages shown.
+    Private Shared Function WithCheckedClient(work As Action(Of Form, String, String)) As List(Of String)
+        Dim client As String = NewClient()
+        Dim prodNo As String = "FT" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
+        Sql("INSERT INTO cpanel_standin.log (autono, prodNo, versionNo, systemPath, systemName, systemType, startDate, endDate, statusFlag, clientId, clientName) VALUES (1, '" & prodNo & "', '6.2', 'PATH', 'NAME', 'ST', '2026-01-01', '2099-12-31', 'Done', 'C" & prodNo & "', 'Client')")
+        Sql("DELETE FROM srv_talderex_6500.talderex_6500_defaults WHERE defid = 'tstclient'; INSERT INTO srv_talderex_6500.talderex_6500_defaults (defgroup, defid, deftype, defdescription, defvalue, defcount) VALUES ('0000', 'tstclient', 'Client', 'Client Update', '2026-01-01', 3)")
+        Try
+            Return WithConsole(Sub(console)
+                                   renriZaVariables.fixdetTable.Rows.Add("flag", "clientcheck", "ENABLE", "", "ipnsupport")
+                                   Call New vallaDex.activateMethods().listTOfile(renriZaVariables.talderexFileName("activate", 2, 2, "talderex", client),
+                                       New List(Of vallaDex.galreniaActivateItem) From {New vallaDex.galreniaActivateItem With {.systemName = My.Computer.Name, .clientId = "standin;01;1;CQ", .systemType = "SERVER"}})
+                                   Dim init As String = renriZaVariables.talderexFileName("initialize", 1, 2, "", client)
+                                   Dim rows = talderexRAFiles.talderexStreamRead(init)
+                                   rows.First(Function(r) r.fldId = "CounterNo").fldValue = "T9"
+                                   rows.Add(New talderexRAFiles With {.fldGroup = "talderexPath", .fldType = "Text", .fldId = "clientpath", .fldDescription = "Client Folder", .fldValue = client})
+                                   Directory.CreateDirectory(Path.Combine(client, "01660"))
+                                   talderexRAFiles.talderexStreamWrite(init, rows)
+                                   renriZaVariables.galreniaDictionary("productId") = prodNo
+                                   Find(Of TextBox)(console, "txtToPath").Text = client
+                                   ClickLink(Link(console, "lnklblClientStatus_Font_7"))
+                                   WaitFor(Function() Find(Of Label)(console, "lblMessage_SubHead").Text <> "")
+                                   work(console, client, prodNo)
+                               End Sub)
+        Finally
+            Sql("DELETE FROM srv_talderex_6500.talderex_6500_defaults WHERE defid IN ('tstclient', 'C" & prodNo & "'); DELETE FROM cpanel_standin.log WHERE prodNo = '" & prodNo & "'")
+        End Try
+    End Function
+
+    ' The activation check's own reports under Mono: WMI not implemented, then no system line.
+    Private Shared Sub AssertOnlyTheMonoActivationReports(messages As List(Of String))
+        Assert.Equal({"not implemented", "Object reference"}, messages.Select(Function(m) If(m.Contains("not implemented"), "not implemented", If(m.Contains("Object reference"), "Object reference", m))))
+    End Sub
+
+    Private Shared Function RunTask(console As Form, task As String, Optional value As String = Nothing) As String
+        Find(Of ComboBox)(console, "cmbUpdate").Text = task
+        If value IsNot Nothing Then Find(Of TextBox)(console, "txtValue").Text = value
+        Find(Of Button)(console, "btnUpdate").PerformClick()
+        ' A step may start the next one from its completion, so wait out the chain.
+        For i As Integer = 1 To 3
+            WaitFor(Function() Not Member(Of ComponentModel.BackgroundWorker)(console, "bw").IsBusy)
+            Application.DoEvents()
+        Next
+        Return Find(Of Label)(console, "lblMessage_SubHead").Text
+    End Function
+
     ' Client Status: the client's details are logged and the worker validates the client's
     ' activation (on this machine the check answers invalid: WMI is missing under Mono, so no
     ' client status passes and Client Update stays closed). With the support server's clientcheck
-    ' flag the chain goes on: the product's fix log on the FixTool server, the client's own
-    ' details, and the log mailed to the admin and the user.
+    ' flag the chain goes on: the product's fix log, the client's own details, and the log mailed
+    ' to the admin and the user.
     <Fact>
     Public Sub ClientStatusChecksTheClientAndMailsTheLog()
-        Dim client As String = NewClient()
-        Dim prodNo As String = "FT" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
-        Sql("INSERT INTO cpanel_standin.log (autono, prodNo, versionNo, systemPath, systemName, systemType, startDate, endDate, statusFlag, clientId, clientName) VALUES (1, '" & prodNo & "', '6.2', 'PATH', 'NAME', 'ST', '2026-01-01', '2099-12-31', 'Done', 'CL1', 'Client')")
-        Sql("DELETE FROM srv_talderex_6500.talderex_6500_defaults WHERE defid = 'tstclient'; INSERT INTO srv_talderex_6500.talderex_6500_defaults (defgroup, defid, deftype, defdescription, defvalue, defcount) VALUES ('0000', 'tstclient', 'Client', 'Client Update', '2026-01-01', 3)")
         Dim before = Directory.GetFiles(Mails)
-        Dim log As String = Nothing, status As String = Nothing
+        Dim log As String = Nothing, status As String = Nothing, prodNo As String = Nothing
+        Dim messages = WithCheckedClient(Sub(console, client, product)
+                                             prodNo = product
+                                             log = Member(Of RichTextBox)(console, "rtbLog").Text
+                                             status = Find(Of Label)(console, "lblMessage_SubHead").Text
+                                             ClickLink(Link(console, "lnklblClientUpdate_Font_7"))
+                                             status &= "," & RunTask(console, "Update System Date")
+                                         End Sub)
+        AssertOnlyTheMonoActivationReports(messages)
+        Assert.Equal("Completed!,Verify Client Status to Proceed", status)
+        Assert.Contains("DValue - 2026-01-01", log)
+        Dim sent = Directory.GetFiles(Mails).Except(before).Select(Function(f) File.ReadAllText(f)).Where(Function(m) m.Contains("Client Status - " & prodNo)).ToList
+        Assert.Equal(2, sent.Count)
+        Assert.Single(sent, Function(m) m.Contains("To: admin@standin.local"))
+        Assert.Single(sent, Function(m) m.Contains("To: user@standin.local") AndAlso m.Contains("DCount - 3"))
+    End Sub
+
+    ' Client Update behind the state a passed client status leaves (the activation validated:
+    ' clientStatus). Client Update writes the client's settings row and asks the FixTool server
+    ' for the activation update, which the stand-in refuses (no "Completed!"); Menu Update writes
+    ' the client's menu files; Terminal Initialize adds the terminal and its default.
+    <Fact>
+    Public Sub ClientUpdateRunsItsTasksAfterAValidStatus()
+        Dim results As New List(Of String), prodNo As String = Nothing, client As String = Nothing
         Try
-            Dim messages = WithConsole(Sub(console)
-                                           renriZaVariables.fixdetTable.Rows.Add("flag", "clientcheck", "ENABLE", "", "ipnsupport")
-                                           ' The client: this machine activated for edition CQ, on a terminal of no company of
-                                           ' the server (so that the activation's edition counts), with its users' folder.
-                                           Call New vallaDex.activateMethods().listTOfile(renriZaVariables.talderexFileName("activate", 2, 2, "talderex", client),
-                                               New List(Of vallaDex.galreniaActivateItem) From {New vallaDex.galreniaActivateItem With {.systemName = My.Computer.Name, .clientId = "standin;01;1;CQ", .systemType = "SERVER"}})
-                                           Dim init As String = renriZaVariables.talderexFileName("initialize", 1, 2, "", client)
-                                           Dim rows = talderexRAFiles.talderexStreamRead(init)
-                                           rows.First(Function(r) r.fldId = "CounterNo").fldValue = "T9"
-                                           rows.Add(New talderexRAFiles With {.fldGroup = "talderexPath", .fldType = "Text", .fldId = "clientpath", .fldDescription = "Client Folder", .fldValue = client})
-                                           Directory.CreateDirectory(Path.Combine(client, "01660"))
-                                           talderexRAFiles.talderexStreamWrite(init, rows)
-                                           renriZaVariables.galreniaDictionary("productId") = prodNo
-                                           Find(Of TextBox)(console, "txtToPath").Text = client
-                                           ClickLink(Link(console, "lnklblClientStatus_Font_7"))
-                                           WaitFor(Function() Find(Of Label)(console, "lblMessage_SubHead").Text <> "")
-                                           log = Member(Of RichTextBox)(console, "rtbLog").Text
-                                           status = Find(Of Label)(console, "lblMessage_SubHead").Text
-                                           ClickLink(Link(console, "lnklblClientUpdate_Font_7"))
-                                           Find(Of ComboBox)(console, "cmbUpdate").Text = "Update System Date"
-                                           Find(Of Button)(console, "btnUpdate").PerformClick()
-                                           status &= "," & Find(Of Label)(console, "lblMessage_SubHead").Text
-                                       End Sub)
-            ' The activation check's own reports under Mono: WMI not implemented, then no system line.
-            Assert.Equal({"not implemented", "Object reference"}, messages.Select(Function(m) If(m.Contains("not implemented"), "not implemented", If(m.Contains("Object reference"), "Object reference", m))))
-            Assert.Equal("Completed!,Verify Client Status to Proceed", status)
-            Assert.Contains("DValue - 2026-01-01", log)
-            Dim sent = Directory.GetFiles(Mails).Except(before).Select(Function(f) File.ReadAllText(f)).Where(Function(m) m.Contains("Client Status - " & prodNo)).ToList
-            Assert.Equal(2, sent.Count)
-            Assert.Single(sent, Function(m) m.Contains("To: admin@standin.local"))
-            Assert.Single(sent, Function(m) m.Contains("To: user@standin.local") AndAlso m.Contains("DCount - 3"))
+            Dim messages = WithCheckedClient(Sub(console, folder, product)
+                                                 prodNo = product : client = folder
+                                                 console.GetType.GetField("clientStatus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(console, True)
+                                                 ClickLink(Link(console, "lnklblClientUpdate_Font_7"))
+                                                 results.Add(RunTask(console, "Client Update"))
+                                                 results.Add(Sql("SELECT CONCAT_WS('|', defvalue, sysvalue, defcount) FROM srv_talderex_6500.talderex_6500_defaults WHERE defid = 'C" & product & "'"))
+                                                 results.Add(RunTask(console, "Menu Update"))
+                                                 results.Add(RunTask(console, "Terminal Initialize", "T8 | 0101 | " & product & " | 01 | Test Company"))
+                                             End Sub)
+            AssertOnlyTheMonoActivationReports(messages)
+            Assert.Equal({"", "2099-12-31|" & Now.ToString("yyyy-MM-dd") & "|1", "Menu Updated!", "Terminal Initialize - Completed!"}, results)
+            Assert.Equal(talderexRAFiles.talderexStreamRead(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "menulistT1.xml")).Count, talderexRAFiles.talderexStreamRead(Path.Combine(client, "menulisttmlT1.xml")).Count)
+            Assert.True(File.Exists(Path.Combine(client, "menulistT1.xml")))
+            Assert.Equal(prodNo, Sql("SELECT fldid FROM srv_talderex_6500.talderex_6500_terminal WHERE fldgroup = 'T8'"))
+            Assert.Equal("DISABLE", Sql("SELECT fldvalue FROM srv_01_def.def_0000_defaults WHERE fldgroup = '05' AND fldid = 'T8' AND flddescription = 'PurchasePriceUpdate'"))
         Finally
-            Sql("DELETE FROM srv_talderex_6500.talderex_6500_defaults WHERE defid = 'tstclient'; DELETE FROM cpanel_standin.log WHERE prodNo = '" & prodNo & "'")
+            Sql("DELETE FROM srv_talderex_6500.talderex_6500_terminal WHERE fldgroup = 'T8'; DELETE FROM srv_01_def.def_0000_defaults WHERE fldgroup = '05' AND fldid = 'T8'")
         End Try
     End Sub
 

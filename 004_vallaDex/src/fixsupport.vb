@@ -130,14 +130,17 @@ Public Class fixsupport
     End Function
 
     ''' <summary>
-    ''' Restores the client's menu template (menulisttml, XML) from the program's menu list.
+    ''' Restores the client's menu template (menulisttml, XML: the master menu list and its option
+    ''' list, as talderexSetup reads them from a client folder) from the program's menu list.
     ''' </summary>
     Public Function menuRestore(ByVal bw As System.ComponentModel.BackgroundWorker, ByVal clientPath As String) As Tuple(Of Boolean, String)
         Try
             bw.ReportProgress(2, "pb2_=_1")
-            Dim master As List(Of renriZa.talderexRAFiles) = renriZa.talderexRAFiles.talderexStreamRead(talderexGV.talderexFileName("menulist", 2, 2, "", ""))
-            If master Is Nothing OrElse master.Count = 0 Then Return New Tuple(Of Boolean, String)(False, "Invalid Menu List!")
-            renriZa.talderexRAFiles.talderexStreamWrite(talderexGV.talderexFileName("menulisttml", 2, 2, "XML", clientPath), master)
+            For source As Integer = 1 To 2
+                Dim list As List(Of renriZa.talderexRAFiles) = renriZa.talderexRAFiles.talderexStreamRead(talderexGV.talderexFileName("menulist", source, 2, "", ""))
+                If source = 1 AndAlso (list Is Nothing OrElse list.Count = 0) Then Return New Tuple(Of Boolean, String)(False, "Invalid Menu List!")
+                renriZa.talderexRAFiles.talderexStreamWrite(talderexGV.talderexFileName("menulisttml", source, 2, "XML", clientPath), If(list, New List(Of renriZa.talderexRAFiles)))
+            Next
             bw.ReportProgress(2, "pb2_=_2")
             Return New Tuple(Of Boolean, String)(True, "Menu Restored!")
         Catch ex As Exception
@@ -147,14 +150,16 @@ Public Class fixsupport
     End Function
 
     ''' <summary>
-    ''' Writes the client's menu list from its template.
+    ''' Writes the client's menu list (master and options) from its template.
     ''' </summary>
     Public Function menuCreate(ByVal bw As System.ComponentModel.BackgroundWorker, ByVal clientPath As String) As Tuple(Of Boolean, String)
         Try
             bw.ReportProgress(2, "pb2_=_3")
-            Dim tml As List(Of renriZa.talderexRAFiles) = renriZa.talderexRAFiles.talderexStreamRead(talderexGV.talderexFileName("menulisttml", 2, 2, "XML", clientPath))
-            If tml Is Nothing OrElse tml.Count = 0 Then Return New Tuple(Of Boolean, String)(False, "Invalid Menu Template!")
-            renriZa.talderexRAFiles.talderexStreamWrite(talderexGV.talderexFileName("menulist", 2, 2, "", clientPath), tml)
+            For source As Integer = 1 To 2
+                Dim tml As List(Of renriZa.talderexRAFiles) = renriZa.talderexRAFiles.talderexStreamRead(talderexGV.talderexFileName("menulisttml", source, 2, "XML", clientPath))
+                If source = 1 AndAlso (tml Is Nothing OrElse tml.Count = 0) Then Return New Tuple(Of Boolean, String)(False, "Invalid Menu Template!")
+                renriZa.talderexRAFiles.talderexStreamWrite(talderexGV.talderexFileName("menulist", source, 2, "", clientPath), If(tml, New List(Of renriZa.talderexRAFiles)))
+            Next
             bw.ReportProgress(2, "pb2_=_4")
             bw.ReportProgress(1, "pb1_=_1")
             Return New Tuple(Of Boolean, String)(True, "Menu Updated!")
