@@ -64,8 +64,9 @@ Public Class DbUpdateClientTests
         Return Find(Of LinkLabel)(console, name)
     End Function
 
-    ' The log tools in the order a user runs them: list the tables (BackUp Log Settings), tick one
-    ' and give its date field (Refresh / Update Link Fields), set the log defaults and read them
+    ' The log tools in the order a user runs them: list the tables afresh (Reset Link Fields runs
+    ' BackUp Log Settings and empties the logged tables), tick one (Refresh Link Fields lists it)
+    ' and give its date field (Update Link Fields), set the log defaults and read them
     ' back, create the log database, generate the log triggers and run them; the block script and
     ' the drop script of the triggers on the server are written too.
     <Fact>
@@ -78,10 +79,14 @@ Public Class DbUpdateClientTests
         Dim got As New List(Of String)
         Try
             Dim messages = WithConsole(Sub(console)
-                                           ClickLink(Link(console, "lnklblLogSettings_Font_7"))
+                                           ClickLink(Link(console, "lnklblLogResetFields_Font_7"))
                                            Sql("UPDATE srv_tmp.schemaTables SET tblyn = (tblschema = 'srv_01_def' AND tblname = '" & tbl & "')")
                                            ClickLink(Link(console, "lnklblLogRefreshFields_Font_7"))
-                                           Sql("UPDATE srv_tmp.schemaTables SET tblfielddet = 'flddate' WHERE tblname = '" & tbl & "'")
+                                           Dim schemas = Member(Of DataGridView)(console, "dgvSchema")
+                                           schemas.CurrentCell = schemas.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("tblschema").Value.ToString = "srv_01_def").Cells("tblschema")
+                                           GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(schemas, {New DataGridViewCellEventArgs(0, schemas.CurrentCell.RowIndex)})
+                                           Member(Of DataGridView)(console, "dgvTable").Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("tblname").Value.ToString = tbl).Cells("tblfielddet").Value = "flddate"
+                                           ClickLink(Link(console, "lnklblLogUpdateFields_Font_7"))
                                            Dim box = Function(name As String) Find(Of TextBox)(console, name)
                                            box("tbLogDBName").Text = logDb : box("tbLogFlag").Text = "1" : box("tbLogTimeStamp").Text = "2024-01-01 00:00:00"
                                            box("tbLogCloseDate").Text = "2024-06-30" : box("tbLogDelete").Text = "1"

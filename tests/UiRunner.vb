@@ -14,6 +14,16 @@ Public Module UiRunner
         Dim failure As Exception = Nothing
         Dim ui As New Threading.Thread(
             Sub()
+                ' Under Mono every WindowsFormsSynchronizationContext posts through one control made
+                ' on the first UI thread; it is made anew on this one, so that the reports of a
+                ' BackgroundWorker reach this test's window.
+                Dim poster = GetType(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.NonPublic Or BindingFlags.Static)
+                If poster IsNot Nothing Then
+                    Call New WindowsFormsSynchronizationContext().Dispose()
+                    Dim control As New Control
+                    control.CreateControl()
+                    poster.SetValue(Nothing, control)
+                End If
                 Dim closer As New Timer With {.Interval = 200}
                 AddHandler closer.Tick, Sub() AnswerDialogs(messages, pending)
                 closer.Start()

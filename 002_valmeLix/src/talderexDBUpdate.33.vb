@@ -263,7 +263,7 @@ Partial Public Class talderexDBUpdate
                     ' margin.
                     .Width = tptschmatbl.Width - dgvSchema.Width - 50
                     .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
-                    .Columns("listsno").Visible = False
+                    .Columns("listSno").Visible = False
                     .Columns("tblyn").Visible = False
                     .Columns("tblschema").Visible = False
 
