@@ -230,19 +230,29 @@ Public Class DbUpdateClientTests
         Assert.Equal("Verify Client Status to Proceed", label)
     End Sub
 
+    ' Client Host 1 opens the main window's settings editor on the client's initialize file; a
+    ' value changed there and kept on Exit is written back to that file.
     <Fact>
     Public Sub ClientHostOpensTheSettingsEditorOnTheClientFile()
         Dim client As String = NewClient()
-        Dim shown As Boolean, rows As Integer
+        Dim shown As Boolean, rows As Integer, saved As String = Nothing
         WithConsole(Sub(console)
                         Find(Of TextBox)(console, "txtToPath").Text = client
                         ClickLink(Link(console, "lnklblClientHost1_Font_7"))
                         Dim editor = renriZaVariables.mdiParentForm.optionlist1
                         shown = editor.Visible
-                        rows = Find(Of DataGridView)(editor, "dgvCurrent").Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow)
+                        Dim grid = Find(Of DataGridView)(editor, "dgvCurrent")
+                        rows = grid.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow)
+                        grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("fldId").Value = "talderexTerminalHost").Cells("fldValue").Value = "10.9.9.9"
+                        Dim strip = editor.Controls.OfType(Of ToolStrip).Concat(editor.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.OfType(Of ToolStrip)))
+                        Dim items = strip.SelectMany(Function(t) t.Items.Cast(Of ToolStripItem))
+                        items.Single(Function(i) i.Name = "tscbRetain").Text = "Yes"
+                        items.Single(Function(i) i.Name = "tsbExit").PerformClick()
+                        saved = talderexRAFiles.talderexStreamRead(renriZaVariables.talderexFileName("initialize", 1, 2, "", client)).Single(Function(r) r.fldId = "talderexTerminalHost").fldValue
                     End Sub)
         Assert.True(shown)
         Assert.True(rows > 0)
+        Assert.Equal("10.9.9.9", saved)
     End Sub
 
     ' Update File Path with CONFIRM: every value under the file's RootPath moves to the new path.

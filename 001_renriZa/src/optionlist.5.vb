@@ -79,9 +79,9 @@ Partial Public Class optionlist
                 Next
                 Select Case Ftype.ToLower
                     Case "clientinitialize"
-                        ' Client initialize files are named per menu through menuSpecOf; every
-                        ' other type shares one file name.
-                        talderexRAFiles.talderexStreamWrite(talderexGV.talderexFileName(Ftype, 1, 2, "", menuSpecOf), mlist)
+                        ' A client's initialize file is written back where it was read, in the
+                        ' client folder of menuSpecOf; every other type shares one file name.
+                        talderexRAFiles.talderexStreamWrite(talderexGV.talderexFileName("initialize", 1, 2, "", menuSpecOf), mlist)
                     Case Else
                         talderexRAFiles.talderexStreamWrite(talderexGV.talderexFileName(Ftype, 1, 2, "", ""), mlist)
                 End Select
