@@ -276,6 +276,36 @@ Public Class DbUpdateClientTests
         Assert.Equal(before.Where(Function(r) r.fldValue.Contains(root)).Count, after.Where(Function(r) r.fldValue.Contains("/srv/moved")).Count)
     End Sub
 
+    ' Client Initialize: in the support edition only after a valid client status (the state a
+    ' passed status leaves: clientStatus); then Yes and CONFIRM, and the worker resets each
+    ' working settings file of the client folder to its original (kindO1/O2 over kindT1/T2).
+    <Fact>
+    Public Sub ClientInitializeResetsTheClientSettingsAfterConfirm()
+        Dim folder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "client")
+        Dim tag As String = "tstinit" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        File.WriteAllText(Path.Combine(folder, tag & "O2.xml"), "original")
+        File.WriteAllText(Path.Combine(folder, tag & "T2.xml"), "changed")
+        Dim labels As New List(Of String)
+        Try
+            Dim messages = WithConsole(Sub(console)
+                                           Dim label = Find(Of Label)(console, "lblMessage_SubHead")
+                                           ClickLink(Link(console, "lnklblClientInitialize_Font_7"))
+                                           labels.Add(label.Text)
+                                           console.GetType.GetField("clientStatus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(console, True)
+                                           ClickLink(Link(console, "lnklblClientInitialize_Font_7"))
+                                           Find(Of TextBox)(console, "txtConfirm").Text = "CONFIRM"
+                                           ClickLink(Find(Of LinkLabel)(console, "lnklblProceed"))
+                                           WaitFor(Function() label.Text <> "" AndAlso label.Text <> labels(0))
+                                           labels.Add(label.Text)
+                                       End Sub, "Yes")
+            Assert.Single(messages, Function(m) m.Contains("reset to Factory Defaults"))
+            Assert.Equal({"Verify Client Status to Proceed", "Client Initialized!"}, labels)
+            Assert.Equal("original", File.ReadAllText(Path.Combine(folder, tag & "T2.xml")))
+        Finally
+            For Each f In Directory.GetFiles(folder, tag & "*") : File.Delete(f) : Next
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ExitClosesTheConsole()
         Dim closed As Boolean
