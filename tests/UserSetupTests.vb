@@ -123,6 +123,49 @@ Public Class UserSetupTests
         GetType(TreeView).GetMethod("OnAfterCheck", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(node.TreeView, {New TreeViewEventArgs(node, TreeViewAction.ByMouse)})
     End Sub
 
+    ' A category (menu key 61) created with the supervisor's menu rights, one right taken away in
+    ' the menu tree (Advanced); saved to the category list and its 02660 files, and read back
+    ' marked so on Edit.
+    <Fact>
+    Public Sub CategoryIsSavedWithItsMenuRights()
+        Dim listFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "categorylistT1.xml")
+        Dim original As Byte() = File.ReadAllBytes(listFile)
+        Dim name As String = "tstcat" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        Dim results As New List(Of String), code As String = Nothing, folder As String = Nothing
+        Try
+            Dim messages = RunUi(Sub()
+                                     Dim window As talderexMdiParent = MainWindow.Open()
+                                     folder = Path.Combine(ClientFolder(), "02660")
+                                     Dim setup As Form = ClickMenu(window, "61")
+                                     StartWith(setup, "linklblCreate", name)
+                                     Find(Of RadioButton)(setup, "rbSuper").Checked = True
+                                     ClickLink(Find(Of LinkLabel)(setup, "linklblAdvanced"))
+                                     Dim tree = Find(Of TreeView)(setup, "menuTree")
+                                     Dim leaves = Function() tree.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).Where(Function(n) n.Nodes.Count = 0).ToList
+                                     Dim leaf As TreeNode = leaves().First(Function(n) n.Checked AndAlso n.Text <> n.Parent.Text)
+                                     Dim key As String = leaf.Tag.ToString.Split(";"c)(2)
+                                     results.Add(leaves().Where(Function(n) n.Checked).Count.ToString)
+                                     ClickCheck(leaf, False)
+                                     results.Add(Submit(setup))
+                                     code = talderexRAFiles.talderexStreamRead(listFile).Single(Function(r) r.fldGroup = name).fldValue
+                                     StartWith(setup, "linklblEdit", name)
+                                     ClickLink(Find(Of LinkLabel)(setup, "linklblAdvanced"))
+                                     results.Add(leaves().Where(Function(n) n.Checked).Count.ToString)
+                                     results.Add(leaves().Single(Function(n) n.Tag.ToString.Split(";"c)(2) = key).Checked.ToString)
+                                     setup.Close()
+                                     window.Dispose()
+                                 End Sub)
+            Assert.Empty(messages)
+            Assert.Equal({CStr(CInt(results(0))), " New Category Created!", CStr(CInt(results(0)) - 1), "False"}, results)
+            Assert.True(File.Exists(Path.Combine(folder, code & "_1.XML")))
+        Finally
+            File.WriteAllBytes(listFile, original)
+            If folder IsNot Nothing AndAlso code IsNot Nothing Then
+                For Each f In Directory.GetFiles(folder, code & "*") : File.Delete(f) : Next
+            End If
+        End Try
+    End Sub
+
     <Fact>
     Public Sub WrongOrEmptyUserIdIsRefused()
         MakeEmployees()
