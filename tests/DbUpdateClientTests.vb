@@ -191,10 +191,14 @@ Public Class DbUpdateClientTests
     ' Client Update behind the state a passed client status leaves (the activation validated:
     ' clientStatus). Client Update writes the client's settings row and asks the FixTool server
     ' for the activation update, which the stand-in refuses (no "Completed!"); Menu Update writes
-    ' the client's menu files; Terminal Initialize adds the terminal and its default.
+    ' the client's menu files; Terminal Initialize adds the terminal and its default; Transaction
+    ' Post/ Cancel sets the post status of a voucher's master and detail rows.
     <Fact>
     Public Sub ClientUpdateRunsItsTasksAfterAValidStatus()
         Dim results As New List(Of String), prodNo As String = Nothing, client As String = Nothing
+        Dim n As Integer = New Random().Next(100000, 999999), voucher As String = "40T" & n
+        Sql("INSERT INTO srv_01_acc.acc_40_paymentvoucher_mst (mautono, mtno, mdate) VALUES (" & n & ", '" & voucher & "', '2026-06-01');" &
+            "INSERT INTO srv_01_acc.acc_40_paymentvoucher_det (dautono, dtno, dsno, ddate) VALUES (" & n & ", '" & voucher & "', 1, '2026-06-01')")
         Try
             Dim messages = WithCheckedClient(Sub(console, folder, product)
                                                  prodNo = product : client = folder
@@ -204,15 +208,18 @@ Public Class DbUpdateClientTests
                                                  results.Add(Sql("SELECT CONCAT_WS('|', defvalue, sysvalue, defcount) FROM srv_talderex_6500.talderex_6500_defaults WHERE defid = 'C" & product & "'"))
                                                  results.Add(RunTask(console, "Menu Update"))
                                                  results.Add(RunTask(console, "Terminal Initialize", "T8 | 0101 | " & product & " | 01 | Test Company"))
+                                                 results.Add(RunTask(console, "Transaction Post/ Cancel Status Update", voucher & " | Cancel"))
                                              End Sub)
             AssertOnlyTheMonoActivationReports(messages)
-            Assert.Equal({"", "2099-12-31|" & Now.ToString("yyyy-MM-dd") & "|1", "Menu Updated!", "Terminal Initialize - Completed!"}, results)
+            Assert.Equal({"", "2099-12-31|" & Now.ToString("yyyy-MM-dd") & "|1", "Menu Updated!", "Terminal Initialize - Completed!", "Transaction Post/ Cancel Status Update - Completed!"}, results)
+            Assert.Equal("Cancel|Cancel", Sql("SELECT CONCAT(m.mpost, '|', d.dpost) FROM srv_01_acc.acc_40_paymentvoucher_mst m JOIN srv_01_acc.acc_40_paymentvoucher_det d ON d.dtno = m.mtno WHERE m.mtno = '" & voucher & "'"))
             Assert.Equal(talderexRAFiles.talderexStreamRead(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "menulistT1.xml")).Count, talderexRAFiles.talderexStreamRead(Path.Combine(client, "menulisttmlT1.xml")).Count)
             Assert.True(File.Exists(Path.Combine(client, "menulistT1.xml")))
             Assert.Equal(prodNo, Sql("SELECT fldid FROM srv_talderex_6500.talderex_6500_terminal WHERE fldgroup = 'T8'"))
             Assert.Equal("DISABLE", Sql("SELECT fldvalue FROM srv_01_def.def_0000_defaults WHERE fldgroup = '05' AND fldid = 'T8' AND flddescription = 'PurchasePriceUpdate'"))
         Finally
-            Sql("DELETE FROM srv_talderex_6500.talderex_6500_terminal WHERE fldgroup = 'T8'; DELETE FROM srv_01_def.def_0000_defaults WHERE fldgroup = '05' AND fldid = 'T8'")
+            Sql("DELETE FROM srv_talderex_6500.talderex_6500_terminal WHERE fldgroup = 'T8'; DELETE FROM srv_01_def.def_0000_defaults WHERE fldgroup = '05' AND fldid = 'T8';" &
+                "DELETE FROM srv_01_acc.acc_40_paymentvoucher_mst WHERE mtno = '" & voucher & "'; DELETE FROM srv_01_acc.acc_40_paymentvoucher_det WHERE dtno = '" & voucher & "'")
         End Try
     End Sub
 
