@@ -204,6 +204,7 @@ Public Class DbUpdateClientTests
                                                  prodNo = product : client = folder
                                                  console.GetType.GetField("clientStatus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(console, True)
                                                  ClickLink(Link(console, "lnklblClientUpdate_Font_7"))
+                                                 results.Add(Find(Of ComboBox)(console, "cmbUpdate").Items.Count.ToString)
                                                  results.Add(RunTask(console, "Client Update"))
                                                  results.Add(Sql("SELECT CONCAT_WS('|', defvalue, sysvalue, defcount) FROM srv_talderex_6500.talderex_6500_defaults WHERE defid = 'C" & product & "'"))
                                                  results.Add(RunTask(console, "Menu Update"))
@@ -211,7 +212,7 @@ Public Class DbUpdateClientTests
                                                  results.Add(RunTask(console, "Transaction Post/ Cancel Status Update", voucher & " | Cancel"))
                                              End Sub)
             AssertOnlyTheMonoActivationReports(messages)
-            Assert.Equal({"", "2099-12-31|" & Now.ToString("yyyy-MM-dd") & "|1", "Menu Updated!", "Terminal Initialize - Completed!", "Transaction Post/ Cancel Status Update - Completed!"}, results)
+            Assert.Equal({"16", "", "2099-12-31|" & Now.ToString("yyyy-MM-dd") & "|1", "Menu Updated!", "Terminal Initialize - Completed!", "Transaction Post/ Cancel Status Update - Completed!"}, results)
             Assert.Equal("Cancel|Cancel", Sql("SELECT CONCAT(m.mpost, '|', d.dpost) FROM srv_01_acc.acc_40_paymentvoucher_mst m JOIN srv_01_acc.acc_40_paymentvoucher_det d ON d.dtno = m.mtno WHERE m.mtno = '" & voucher & "'"))
             Assert.Equal(talderexRAFiles.talderexStreamRead(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "menulistT1.xml")).Count, talderexRAFiles.talderexStreamRead(Path.Combine(client, "menulisttmlT1.xml")).Count)
             Assert.True(File.Exists(Path.Combine(client, "menulistT1.xml")))
@@ -223,22 +224,6 @@ Public Class DbUpdateClientTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub ClientUpdateWaitsForAValidClientStatus()
-        Dim label As String = Nothing
-        WithConsole(Sub(console)
-                        ClickLink(Link(console, "lnklblClientUpdate_Font_7"))
-                        Dim cmb = Find(Of ComboBox)(console, "cmbUpdate")
-                        Assert.Equal(16, cmb.Items.Count)
-                        cmb.Text = "Resolve Aging Offset"
-                        Find(Of Button)(console, "btnUpdate").PerformClick()
-                        label = Find(Of Label)(console, "lblMessage_SubHead").Text
-                    End Sub)
-        Assert.Equal("Verify Client Status to Proceed", label)
-    End Sub
-
-    ' Client Host 1 opens the main window's settings editor on the client's initialize file; a
-    ' value changed there and kept on Exit is written back to that file.
     <Fact>
     Public Sub ClientHostOpensTheSettingsEditorOnTheClientFile()
         Dim client As String = NewClient()

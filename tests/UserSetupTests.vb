@@ -166,6 +166,33 @@ Public Class UserSetupTests
         End Try
     End Sub
 
+    ' Enter and Down move on through the fields, Up goes back; the field with the focus is
+    ' coloured and loses the colour when left.
+    <Fact>
+    Public Sub KeysMoveTheFocusThroughTheFields()
+        Dim results As New List(Of String)
+        Dim messages = RunUi(Sub()
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 Dim setup As Form = ClickMenu(window, "60")
+                                 setup.Activate()
+                                 StartWith(setup, "linklblCreate", "tstuser3")
+                                 Dim focused = Function() String.Join(",", {"userID", "userPW", "userRPW", "employeeID"}.Where(Function(n) Find(Of TextBox)(setup, n).Focused)) & "/" &
+                                                          String.Join(",", {"userID", "userPW", "userRPW", "employeeID"}.Where(Function(n) Find(Of TextBox)(setup, n).BackColor = Color.LightYellow))
+                                 Find(Of TextBox)(setup, "userPW").Focus()
+                                 results.Add(focused())
+                                 PressKey(Find(Of TextBox)(setup, "userPW"), Keys.Enter)
+                                 results.Add(focused())
+                                 PressKey(Find(Of TextBox)(setup, "userRPW"), Keys.Down)
+                                 results.Add(focused())
+                                 PressKey(Find(Of TextBox)(setup, "employeeID"), Keys.Up)
+                                 results.Add(focused())
+                                 setup.Close()
+                                 window.Dispose()
+                             End Sub)
+        Assert.Empty(messages)
+        Assert.Equal({"userPW/userPW", "userRPW/userRPW", "employeeID/employeeID", "userRPW/userRPW"}, results)
+    End Sub
+
     <Fact>
     Public Sub WrongOrEmptyUserIdIsRefused()
         MakeEmployees()
