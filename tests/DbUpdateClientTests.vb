@@ -182,7 +182,12 @@ Public Class DbUpdateClientTests
         AssertOnlyTheMonoActivationReports(messages)
         Assert.Equal("Completed!,Verify Client Status to Proceed", status)
         Assert.Contains("DValue - 2026-01-01", log)
-        Dim sent = Directory.GetFiles(Mails).Except(before).Select(Function(f) File.ReadAllText(f)).Where(Function(m) m.Contains("Client Status - " & prodNo)).ToList
+        ' Exim files each accepted message in the Maildir right after the SMTP session.
+        Dim sent As List(Of String) = Nothing
+        WaitFor(Function()
+                    sent = Directory.GetFiles(Mails).Except(before).Select(Function(f) File.ReadAllText(f)).Where(Function(m) m.Contains("Client Status - " & prodNo)).ToList
+                    Return sent.Count >= 2
+                End Function)
         Assert.Equal(2, sent.Count)
         Assert.Single(sent, Function(m) m.Contains("To: admin@standin.local"))
         Assert.Single(sent, Function(m) m.Contains("To: user@standin.local") AndAlso m.Contains("DCount - 3"))
