@@ -67,8 +67,8 @@ Public Class DbUpdateClientTests
     ' The log tools in the order a user runs them: list the tables afresh (Reset Link Fields runs
     ' BackUp Log Settings and empties the logged tables), tick one (Refresh Link Fields lists it)
     ' and give its date field (Update Link Fields), set the log defaults and read them
-    ' back, create the log database, generate the log triggers and run them; the block script and
-    ' the drop script of the triggers on the server are written too.
+    ' back, create the log database, generate the log triggers and run them, then the block
+    ' triggers; the drop script of the triggers on the server is written too.
     <Fact>
     Public Sub LogTriggersLogChangesIntoTheLogDatabase()
         Dim tbl As String = "tstlog_" & Guid.NewGuid.ToString("N").Substring(0, 8)
@@ -105,7 +105,8 @@ Public Class DbUpdateClientTests
             Sql("INSERT INTO srv_01_def." & tbl & " VALUES (1, '2024-07-01', 'a'); UPDATE srv_01_def." & tbl & " SET fldvalue = 'b'")
             Assert.Equal("INSERT,UPDATE", Sql("SELECT GROUP_CONCAT(cud_status ORDER BY cud_autono) FROM " & logDb & "." & tbl))
             Assert.Throws(Of MySqlException)(Sub() Sql("INSERT INTO srv_01_def." & tbl & " VALUES (2, '2024-01-01', 'closed')"))
-            Assert.True(File.Exists(Path.Combine(folder, "srv_01_def_block_trigger.sql")))
+            RunScript(Path.Combine(folder, "srv_01_def_block_trigger.sql"))
+            Assert.Throws(Of MySqlException)(Sub() Sql("UPDATE srv_01_def." & tbl & " SET fldvalue = 'blocked'"))
             Assert.Contains("IF EXISTS BACKUPLOG_INSERT_" & tbl & ";", File.ReadAllText(Path.Combine(folder, "log_trigger_drop.sql")))
         Finally
             Sql("DROP TABLE IF EXISTS srv_01_def." & tbl & "; DROP DATABASE IF EXISTS " & logDb & "; DELETE FROM srv_01_def.def_0044_log_default")
