@@ -253,7 +253,8 @@ Public Class DbUpdateClientTests
         Assert.Equal("10.9.9.9", saved)
     End Sub
 
-    ' Update File Path with CONFIRM: every value under the file's RootPath moves to the new path.
+    ' Update File Path (its first click shows the file chooser) on a file chosen in the file
+    ' dialog, with CONFIRM: every value under the file's RootPath moves to the new path.
     <Fact>
     Public Sub UpdateFilePathReplacesTheRootPath()
         Dim file As String = Path.Combine(Path.GetTempPath, "dbfilepath-" & Guid.NewGuid.ToString("N") & ".xml")
@@ -261,12 +262,13 @@ Public Class DbUpdateClientTests
         Dim before = talderexRAFiles.talderexStreamRead(file)
         Dim root As String = before.First(Function(r) r.fldId = "RootPath").fldValue
         Dim messages = WithConsole(Sub(console)
-                                       Find(Of TextBox)(console, "txtToPath").Text = file
+                                       ClickLink(Link(console, "lnklblUpdateFilePath_Font_7"))
+                                       Find(Of Button)(console, "btnSelectFile_Highlight").PerformClick()
                                        Find(Of TextBox)(console, "txtSchema").Text = "/srv/moved"
                                        ClickLink(Link(console, "lnklblUpdateFilePath_Font_7"))
                                        Find(Of TextBox)(console, "txtConfirm").Text = "CONFIRM"
                                        ClickLink(Find(Of LinkLabel)(console, "lnklblProceed"))
-                                   End Sub)
+                                   End Sub, file)
         Dim after = talderexRAFiles.talderexStreamRead(file)
         Assert.Empty(messages)
         Assert.Equal(before.Count, after.Count)
