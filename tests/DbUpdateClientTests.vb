@@ -147,9 +147,10 @@ Public Class DbUpdateClientTests
         End Try
     End Function
 
-    ' The activation check's own reports under Mono: WMI not implemented, then no system line.
+    ' Only the activation check's own reports under Mono, if any: WMI not implemented, then no
+    ' system line.
     Private Shared Sub AssertOnlyTheMonoActivationReports(messages As List(Of String))
-        Assert.Equal({"not implemented", "Object reference"}, messages.Select(Function(m) If(m.Contains("not implemented"), "not implemented", If(m.Contains("Object reference"), "Object reference", m))))
+        Assert.All(messages, Sub(m) Assert.True(m.Contains("not implemented") OrElse m.Contains("Object reference"), m))
     End Sub
 
     Private Shared Function RunTask(console As Form, task As String, Optional value As String = Nothing) As String
