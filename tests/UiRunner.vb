@@ -14,12 +14,16 @@ Public Module UiRunner
         Dim failure As Exception = Nothing
         Dim ui As New Threading.Thread(
             Sub()
-                ' Worker completions (RunWorkerCompleted) come back to this thread: Mono's WinForms
-                ' context posts them to the process's first UI thread, which a later test's is not.
-                WindowsFormsSynchronizationContext.AutoInstall = False
-                Dim marshal As New Control
-                marshal.CreateControl()
-                Threading.SynchronizationContext.SetSynchronizationContext(New ThreadContext(marshal))
+                ' Under Mono every WindowsFormsSynchronizationContext posts through one control made
+                ' on the first UI thread; it is made anew on this one, so that the reports of a
+                ' BackgroundWorker reach this test's window.
+                Dim poster = GetType(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.NonPublic Or BindingFlags.Static)
+                If poster IsNot Nothing Then
+                    Call New WindowsFormsSynchronizationContext().Dispose()
+                    Dim control As New Control
+                    control.CreateControl()
+                    poster.SetValue(Nothing, control)
+                End If
                 Dim closer As New Timer With {.Interval = 200}
                 AddHandler closer.Tick, Sub() AnswerDialogs(messages, pending)
                 closer.Start()
@@ -89,22 +93,5 @@ Public Module UiRunner
             box.DialogResult = DialogResult.OK
         Next
     End Sub
-
-    Private Class ThreadContext
-        Inherits Threading.SynchronizationContext
-        Private ReadOnly marshal As Control
-        Public Sub New(marshal As Control)
-            Me.marshal = marshal
-        End Sub
-        Public Overrides Sub Post(d As Threading.SendOrPostCallback, state As Object)
-            marshal.BeginInvoke(d, New Object() {state})
-        End Sub
-        Public Overrides Sub Send(d As Threading.SendOrPostCallback, state As Object)
-            marshal.Invoke(d, New Object() {state})
-        End Sub
-        Public Overrides Function CreateCopy() As Threading.SynchronizationContext
-            Return Me
-        End Function
-    End Class
 
 End Module
