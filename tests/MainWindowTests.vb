@@ -204,15 +204,15 @@ Public Class MainWindowTests
 
     ' The code lookup as a module form reaches it (talderexDatabaseTools.masterDetails with its list,
     ' here talderexSetup's employee ID Enter): the codes matching the typed text are searched in
-    ' the background and bound to the list, and Esc closes it. (Under SC the window builds no grid
-    ' columns for the list, so no row can be chosen: see the issue note.)
+    ' the background and bound to the list's columns, Enter on a row puts the chosen code into the
+    ' employee ID, whose own Enter then finds the employee's name, and Esc closes the list.
     <Fact>
-    Public Sub CodeLookupSearchesTheMatchingCodesInTheBackgroundAndEscClosesIt()
+    Public Sub CodeLookupSearchesInTheBackgroundAndReturnsTheChosenCode()
         Dim id As String = "W8" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
         Dim autono As String = (100000 + New Random().Next(800000)).ToString
         Scalar("INSERT INTO srv_01_mst.mst_03_employees (mautono, fldemployeeid, fldemployeename, mstatus) VALUES (@p2, @p0, @p1, 'Active'); " &
                "INSERT INTO srv_01_mst.mst_03_employees_feature (dautono, fldftremployeeid, fldftruser) VALUES (@p2, @p0, 'ENABLE')", id, "Lookup " & id, autono)
-        Dim listed As New List(Of String), search As String = Nothing, shown, closed As Boolean
+        Dim listed As New List(Of String), search, chosen, name As String, headers As String() = Nothing, shown, closed, closedOnChoice As Boolean
         Dim messages As List(Of String)
         Try
             messages = RunUi(Sub()
@@ -220,25 +220,39 @@ Public Class MainWindowTests
                                  PassedActivation()
                                  Dim setup As Form = ClickMenu(window, "60")
                                  Dim employeeID = Find(Of TextBox)(setup, "employeeID")
-                                 ' A part of the name typed in the employee ID field, then Enter
-                                 employeeID.Text = id.Substring(2)
-                                 PressKey(employeeID, Keys.Enter)
                                  Dim lookup As lstMasterCodeList = window.lstMasterCodeList1
+                                 Dim grid = Find(Of DataGridView)(lookup, "codeListGrid")
                                  Dim worker = CType(GetType(lstMasterCodeList).GetField("_bw", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(lookup), ComponentModel.BackgroundWorker)
-                                 Dim deadline As Date = Now.AddSeconds(30)
-                                 Do While worker.IsBusy AndAlso Now < deadline
-                                     Application.DoEvents()
-                                     Threading.Thread.Sleep(20)
-                                 Loop
-                                 Application.DoEvents()
+                                 ' A part of the name typed in the employee ID field, then Enter
+                                 Dim openList = Sub()
+                                                    employeeID.Text = id.Substring(2)
+                                                    PressKey(employeeID, Keys.Enter)
+                                                    Dim deadline As Date = Now.AddSeconds(30)
+                                                    Do While worker.IsBusy AndAlso Now < deadline
+                                                        Application.DoEvents()
+                                                        Threading.Thread.Sleep(20)
+                                                    Loop
+                                                    Application.DoEvents()
+                                                End Sub
+                                 openList()
                                  shown = lookup.Visible
                                  search = Find(Of TextBox)(lookup, "searchText").Text
-                                 Dim grid = Find(Of DataGridView)(lookup, "codeListGrid")
                                  For Each row As DataRow In CType(grid.DataSource, DataTable).Rows
                                      listed.Add(row("fldid") & "")
                                  Next
+                                 headers = grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).Select(Function(c) c.HeaderText).ToArray
+                                 ' The row clicked and chosen with Enter
+                                 grid.CurrentCell = grid.Rows(0).Cells(2)
+                                 PressKey(grid, Keys.Enter)
+                                 chosen = employeeID.Text
+                                 closedOnChoice = Not lookup.Visible
+                                 PressKey(employeeID, Keys.Enter)
+                                 name = Find(Of TextBox)(setup, "employeeName").Text
+                                 ' Opened again and left with Esc
+                                 openList()
+                                 Dim reopened As Boolean = lookup.Visible
                                  PressKey(grid, Keys.Escape)
-                                 closed = Not lookup.Visible
+                                 closed = reopened AndAlso Not lookup.Visible
                                  setup.Close()
                                  window.Dispose()
                              End Sub)
@@ -249,6 +263,10 @@ Public Class MainWindowTests
         Assert.True(shown)
         Assert.Equal(id.Substring(2), search)
         Assert.Equal({id}, listed)
+        Assert.Equal(id, chosen)
+        Assert.Equal({"Code", "Name"}, headers)
+        Assert.True(closedOnChoice)
+        Assert.Equal("Lookup " & id, name)
         Assert.True(closed)
     End Sub
 

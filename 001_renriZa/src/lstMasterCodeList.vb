@@ -182,7 +182,8 @@ Public Class lstMasterCodeList
                             Select Case listType
                                 Case "CodeListProduct"
                                 Case "CodeListProductStore"
-                                Case "CodeListLedger"
+                                ' CodeList selects its fields as fldlocate, fldid, fldname, fldclbal, as the ledger list does.
+                                Case "CodeList", "CodeListLedger"
                                 Case Else
                                     ' For the other list types the column's data field is taken by
                                     ' position from dFieldList. dFieldList therefore needs at

@@ -529,6 +529,8 @@ Public Class talderexDatabaseTools
                     mCodeList.ipnfeatureList = featureListOf
                     Dim mBoolPrcValue As Boolean = False
                     mBoolPrcValue = mCodeList.initializeMCLData
+                    ' True: the list has no columns yet (the window builds none under AV/CP/SC).
+                    If mBoolPrcValue AndAlso mCodeList.initializeMCL Then mBoolPrcValue = mCodeList.initializeMCLData
                     mCodeList.ToolStripComboBox1.SelectedIndex = 0
                     mCodeList.Parent = renriZaVariables.mdiParentForm
                     mCodeList.BringToFront()
