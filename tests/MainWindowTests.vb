@@ -241,6 +241,8 @@ Public Class MainWindowTests
                                      listed.Add(row("fldid") & "")
                                  Next
                                  headers = grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).Select(Function(c) c.HeaderText).ToArray
+                                 ' F2 (the table toggle, off for a master's list) leaves the list as it is
+                                 PressKey(Find(Of TextBox)(lookup, "searchText"), Keys.F2)
                                  ' The row clicked and chosen with Enter
                                  grid.CurrentCell = grid.Rows(0).Cells(2)
                                  PressKey(grid, Keys.Enter)

@@ -1131,6 +1131,8 @@ Public Class lstMasterCodeList
     ''' </summary>
     Private Sub ToolStripButtonToggle_Click(sender As Object, e As EventArgs) Handles ToolStripButtonToggle.Click
         Try
+            ' F2's PerformClick: Mono raises Click on a disabled ToolStripItem too (.NET does not).
+            If Not ToolStripButtonToggle.Enabled Then Exit Sub
             Dim dbsType As String = String.Empty
             Select Case dTableName.Split(".")(1).ToLower
                 Case "mst_01_customer" : dbsType = "02"
