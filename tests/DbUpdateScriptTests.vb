@@ -54,11 +54,11 @@ Public Class DbUpdateScriptTests
         ClickLink(Find(Of LinkLabel)(console, link))
     End Sub
 
-    ' Select Script Folder to Execute: ticks the files whose names end so, then CONFIRM.
-    Private Shared Sub RunScripts(console As Form, fileEnd As String)
+    ' Select Script Folder to Execute: ticks the files whose names start so, then CONFIRM.
+    Private Shared Sub RunScripts(console As Form, fileStart As String)
         Click(console, "lnklblExecuteScript_Font_7")
         For Each row As DataGridViewRow In Find(Of DataGridView)(console, "dgvTable").Rows
-            row.Cells("chkBoxT").Value = CStr(row.Cells("fileName").Value).EndsWith(fileEnd)
+            row.Cells("chkBoxT").Value = Path.GetFileName(CStr(row.Cells("fileName").Value)).StartsWith(fileStart)
         Next
         Find(Of TextBox)(console, "txtConfirm").Text = "CONFIRM"
         Click(console, "lnklblProceed")
@@ -81,6 +81,58 @@ Public Class DbUpdateScriptTests
         Assert.Equal("1,2", numbers)
         ' The ticked file ran and was deleted; the talderex schema's script was not ticked and stays.
         Assert.Equal({"srv_talderex_6500_trigger_autono.sql"}, left.Select(Function(f) Path.GetFileName(f)).ToArray)
+    End Sub
+
+    ' A generator run from its link into a folder, then the script of the test's schema (or
+    ' tables) run from that folder; returns what the query gives after.
+    Private Shared Function Generated(link As String, tables As String, fileStart As String, query As String, Optional setUp As Action(Of String) = Nothing) As String
+        Dim folder As String = NewFolder()
+        Dim result As String = Nothing
+        Dim messages = WithCompany(tables, Sub(console, schema)
+                                               setUp?.Invoke(schema)
+                                               Click(console, link)
+                                               RunScripts(console, If(fileStart, schema))
+                                               result = CStr(Sql(query.Replace("{s}", schema)))
+                                           End Sub, folder, folder)
+        Assert.Empty(messages)
+        Return result
+    End Function
+
+    <Fact>
+    Public Sub DropTriggersScriptDropsTheSchemasTriggers()
+        Assert.Equal("0", Generated("lnklblDropTriggers_Font_7", "CREATE TABLE t3_a (id INT); CREATE TRIGGER t3_a_bi BEFORE INSERT ON t3_a FOR EACH ROW SET NEW.id = 1",
+                                    Nothing, "SELECT CAST(COUNT(*) AS CHAR) FROM information_schema.TRIGGERS WHERE TRIGGER_SCHEMA = '{s}'"))
+    End Sub
+
+    <Fact>
+    Public Sub PartitionRemoveScriptRemovesPartitioning()
+        Assert.Equal("0", Generated("lnklblRemovePartition_Font_7", "CREATE TABLE t3_p (id INT) PARTITION BY HASH(id) PARTITIONS 2",
+                                    Nothing, "SELECT CAST(COUNT(*) AS CHAR) FROM information_schema.PARTITIONS WHERE TABLE_SCHEMA = '{s}' AND PARTITION_NAME IS NOT NULL"))
+    End Sub
+
+    <Fact>
+    Public Sub RemoveAIScriptsTurnTheKeyIntoAUniqueIndex()
+        ' No auto increment and no primary key left; the unique index holds the key and the date.
+        Assert.Equal("mautono_UNIQUE:mautono,mdate", Generated("lnklblAIRemove_Font_7", "CREATE TABLE t3_r (mautono INT UNSIGNED AUTO_INCREMENT PRIMARY KEY, mdate DATE, UNIQUE KEY (mdate))",
+                                    "t3_r_", "SELECT CONCAT(INDEX_NAME, ':', GROUP_CONCAT(COLUMN_NAME ORDER BY SEQ_IN_INDEX), (SELECT IF(COUNT(*), ' AI', '') FROM information_schema.COLUMNS WHERE TABLE_SCHEMA = '{s}' AND EXTRA LIKE '%auto_increment%')) " &
+                                    "FROM information_schema.STATISTICS WHERE TABLE_SCHEMA = '{s}' AND INDEX_NAME <> 'mdate' GROUP BY INDEX_NAME"))
+    End Sub
+
+    <Fact>
+    Public Sub SnoScriptNumbersLinesWithinTheirTransaction()
+        Dim company As String = Nothing
+        Try
+            Assert.Equal("A1,A2,B1", Generated("lnklblSno_Font_7", "CREATE TABLE t3_s (dtno VARCHAR(10), dsno INT NOT NULL DEFAULT 0)", Nothing,
+                                        "INSERT INTO `{s}`.t3_s (dtno) VALUES ('A'), ('A'), ('B'); SELECT GROUP_CONCAT(CONCAT(dtno, dsno) ORDER BY dtno, dsno) FROM `{s}`.t3_s",
+                                        Sub(schema)
+                                            company = schema.Split("_"c)(1)
+                                            ' The open financial year of the test's company, which the trigger reads.
+                                            Sql("INSERT INTO srv_talderex_6500.talderex_0011_financialyear (fldgroup, fldtype, fldid, flddescription, fldvalue) VALUES ('0011', '" & company & "', '" &
+                                                renriZaVariables.galreniaDictionary("databaseYear") & "', 'OPEN', '" & company & "')")
+                                        End Sub))
+        Finally
+            Sql("DELETE FROM srv_talderex_6500.talderex_0011_financialyear WHERE fldtype = '" & company & "'")
+        End Try
     End Sub
 
 End Class
