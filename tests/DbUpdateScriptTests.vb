@@ -21,32 +21,37 @@ Public Class DbUpdateScriptTests
         Return folder
     End Function
 
-    ' The console open on a company of the test's own: its def schema (srv_<company>_def) made
-    ' from the given statements, dropped at the end.
-    Private Shared Function WithCompany(tables As String, action As Action(Of Form, String), ParamArray answers() As String) As List(Of String)
+    ' The console open on a company of the test's own (and an edition, when given): its def schema
+    ' (srv_<company>_def) made with the given statements ({c} names the company), and every
+    ' schema of the company dropped at the end.
+    Private Shared Function WithCompany(tables As String, action As Action(Of Form, String), edition As String, ParamArray answers() As String) As List(Of String)
         Dim company As String = "z" & Guid.NewGuid.ToString("N").Substring(0, 7)
         Dim schema As String = "srv_" & company & "_def"
         Sql("CREATE SCHEMA `" & schema & "`")
         Try
             Using cn As New MySqlConnection("Server=127.0.0.1;Uid=talderex;Pwd=talderex;Database=" & schema)
                 cn.Open()
-                Call New MySqlCommand(tables, cn).ExecuteNonQuery()
+                Call New MySqlCommand(tables.Replace("{c}", company), cn).ExecuteNonQuery()
             End Using
             Return RunUi(Sub()
                              Dim window As talderexMdiParent = MainWindow.Open()
                              Dim console As Form = ClickMenu(window, "9620")
-                             Dim ownCompany As String = renriZaVariables.galreniaDictionary("companyId")
+                             Dim own As String() = {renriZaVariables.galreniaDictionary("companyId"), renriZaVariables.galreniaDictionary("versionName")}
                              renriZaVariables.galreniaDictionary("companyId") = company
+                             If edition IsNot Nothing Then renriZaVariables.galreniaDictionary("versionName") = edition
                              Try
                                  action(console, schema)
                              Finally
-                                 renriZaVariables.galreniaDictionary("companyId") = ownCompany
+                                 renriZaVariables.galreniaDictionary("companyId") = own(0)
+                                 renriZaVariables.galreniaDictionary("versionName") = own(1)
                                  console.Close()
                                  window.Dispose()
                              End Try
                          End Sub, answers)
         Finally
-            Sql("DROP SCHEMA IF EXISTS `" & schema & "`")
+            For Each name As String In CStr(Sql("SELECT GROUP_CONCAT(SCHEMA_NAME) FROM information_schema.SCHEMATA WHERE SCHEMA_NAME LIKE 'srv\_" & company & "\_%'")).Split(","c)
+                Sql("DROP SCHEMA `" & name & "`")
+            Next
         End Try
     End Function
 
@@ -76,7 +81,7 @@ Public Class DbUpdateScriptTests
                                        left = Directory.GetFiles(folder)
                                        Sql("INSERT INTO `" & schema & "`.t3_01_auto (fldid) VALUES ('a'), ('b')")
                                        numbers = Sql("SELECT GROUP_CONCAT(mautono ORDER BY fldid) FROM `" & schema & "`.t3_01_auto")
-                                   End Sub, folder, folder)
+                                   End Sub, Nothing, folder, folder)
         Assert.Empty(messages)
         Assert.Equal("1,2", numbers)
         ' The ticked file ran and was deleted; the talderex schema's script was not ticked and stays.
@@ -85,15 +90,15 @@ Public Class DbUpdateScriptTests
 
     ' A generator run from its link into a folder, then the script of the test's schema (or
     ' tables) run from that folder; returns what the query gives after.
-    Private Shared Function Generated(link As String, tables As String, fileStart As String, query As String, Optional setUp As Action(Of String) = Nothing) As String
+    Private Shared Function Generated(link As String, tables As String, fileStart As String, query As String, Optional setUp As Action(Of String) = Nothing, Optional edition As String = Nothing) As String
         Dim folder As String = NewFolder()
         Dim result As String = Nothing
         Dim messages = WithCompany(tables, Sub(console, schema)
                                                setUp?.Invoke(schema)
                                                Click(console, link)
-                                               RunScripts(console, If(fileStart, schema))
-                                               result = CStr(Sql(query.Replace("{s}", schema)))
-                                           End Sub, folder, folder)
+                                               RunScripts(console, If(fileStart, schema).Replace("{c}", schema.Split("_"c)(1)))
+                                               result = CStr(Sql(query.Replace("{s}", schema).Replace("{c}", schema.Split("_"c)(1))))
+                                           End Sub, edition, folder, folder)
         Assert.Empty(messages)
         Return result
     End Function
@@ -118,20 +123,45 @@ Public Class DbUpdateScriptTests
                                     "FROM information_schema.STATISTICS WHERE TABLE_SCHEMA = '{s}' AND INDEX_NAME <> 'mdate' GROUP BY INDEX_NAME"))
     End Sub
 
+    ' The open financial year of the test's company, which the numbering triggers read.
+    Private Shared Sub OpenYear(schema As String)
+        Dim company As String = schema.Split("_"c)(1)
+        Sql("INSERT INTO srv_talderex_6500.talderex_0011_financialyear (fldgroup, fldtype, fldid, flddescription, fldvalue) VALUES ('0011', '" & company & "', '" &
+            renriZaVariables.galreniaDictionary("databaseYear") & "', 'OPEN', '" & company & "')")
+    End Sub
+
+    Private Shared Sub DropYear()
+        Sql("DELETE FROM srv_talderex_6500.talderex_0011_financialyear WHERE fldtype LIKE 'z%' AND fldtype = fldvalue")
+    End Sub
+
     <Fact>
     Public Sub SnoScriptNumbersLinesWithinTheirTransaction()
-        Dim company As String = Nothing
         Try
             Assert.Equal("A1,A2,B1", Generated("lnklblSno_Font_7", "CREATE TABLE t3_s (dtno VARCHAR(10), dsno INT NOT NULL DEFAULT 0)", Nothing,
-                                        "INSERT INTO `{s}`.t3_s (dtno) VALUES ('A'), ('A'), ('B'); SELECT GROUP_CONCAT(CONCAT(dtno, dsno) ORDER BY dtno, dsno) FROM `{s}`.t3_s",
-                                        Sub(schema)
-                                            company = schema.Split("_"c)(1)
-                                            ' The open financial year of the test's company, which the trigger reads.
-                                            Sql("INSERT INTO srv_talderex_6500.talderex_0011_financialyear (fldgroup, fldtype, fldid, flddescription, fldvalue) VALUES ('0011', '" & company & "', '" &
-                                                renriZaVariables.galreniaDictionary("databaseYear") & "', 'OPEN', '" & company & "')")
-                                        End Sub))
+                                        "INSERT INTO `{s}`.t3_s (dtno) VALUES ('A'), ('A'), ('B'); SELECT GROUP_CONCAT(CONCAT(dtno, dsno) ORDER BY dtno, dsno) FROM `{s}`.t3_s", AddressOf OpenYear))
         Finally
-            Sql("DELETE FROM srv_talderex_6500.talderex_0011_financialyear WHERE fldtype = '" & company & "'")
+            DropYear()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RefnoScriptNumbersReceiptsByPaymentTypeForDocuments()
+        Try
+            Assert.Equal("CAS-00000001,CAS-00000002,CRD-00000001", Generated("lnklblSno_Font_7", "CREATE SCHEMA srv_{c}_doc; CREATE TABLE srv_{c}_doc.t3_m (mcash VARCHAR(10), mino VARCHAR(15))", "srv_{c}_doc_",
+                                        "INSERT INTO srv_{c}_doc.t3_m (mcash) VALUES ('Cash'), ('Card'), ('Cash'); SELECT GROUP_CONCAT(mino ORDER BY mino) FROM srv_{c}_doc.t3_m", AddressOf OpenYear, "DC"))
+        Finally
+            DropYear()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BrTnoScriptNumbersByTheTerminalsBranch()
+        Try
+            Assert.Equal("AAB0Zq-00000001,BBB0Zq-00000002", Generated("lnklblBrTno_Font_7", "CREATE TABLE t3_b (mtno VARCHAR(20), mbrtno VARCHAR(15)); " &
+                                        "INSERT INTO srv_talderex_6500.talderex_6500_terminal (fldgroup, fldtype, fldid, flddescription, fldvalue) VALUES ('Zq', 'B0Zq', '{c}', '{c}', 'branch of a test')", Nothing,
+                                        "INSERT INTO `{s}`.t3_b (mtno) VALUES ('AAZq01'), ('BBZq02'); SELECT GROUP_CONCAT(mbrtno ORDER BY mbrtno) FROM `{s}`.t3_b"))
+        Finally
+            Sql("DELETE FROM srv_talderex_6500.talderex_6500_terminal WHERE fldgroup = 'Zq'")
         End Try
     End Sub
 
