@@ -165,4 +165,23 @@ Public Class DbUpdateScriptTests
         End Try
     End Sub
 
+    ' The ledger fields of the account masters (01-04) that the posting triggers read; the shipped
+    ' field lists (SC edition) hold no account masters.
+    Private Shared Sub LedgerFields(schema As String)
+        For Each group As String In {"01", "02", "03", "04"}
+            Dim master As String = New renriZaVariables().talderexListObject(renriZaVariables.dlistInfoplus, "=", "Value", group, "", "TableMaster")
+            For Each field As String In {"fldid", "fldledgertype"}
+                renriZaVariables.dlistDBupdate.Add(New talderexRAFiles With {.fldGroup = group, .fldType = field, .fldId = master, .fldDescription = field, .fldValue = field & ",VarChar,255,False"})
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub VersionScriptPutsThePostingTriggersOnTheVoucherDetails()
+        Assert.Equal("acc_40_paymentvoucher_det_ad_post,acc_40_paymentvoucher_det_ai_post,acc_40_paymentvoucher_det_au_post",
+                     Generated("lnklblVersion_Font_7", "CREATE SCHEMA srv_{c}_acc; CREATE TABLE srv_{c}_acc.acc_40_paymentvoucher_det (dtno VARCHAR(20), dsno INT, dispsno INT, ddate DATE, " &
+                               "dlcode VARCHAR(20), dexpl VARCHAR(100), dino VARCHAR(20), damt DECIMAL(18,3), dpost VARCHAR(10), updated_at TIMESTAMP)", "acc_40_paymentvoucher_det_",
+                               "SELECT GROUP_CONCAT(TRIGGER_NAME ORDER BY TRIGGER_NAME) FROM information_schema.TRIGGERS WHERE TRIGGER_SCHEMA = 'srv_{c}_acc'", AddressOf LedgerFields, "AM"))
+    End Sub
+
 End Class
