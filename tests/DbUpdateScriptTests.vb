@@ -184,4 +184,28 @@ Public Class DbUpdateScriptTests
                                "SELECT GROUP_CONCAT(TRIGGER_NAME ORDER BY TRIGGER_NAME) FROM information_schema.TRIGGERS WHERE TRIGGER_SCHEMA = 'srv_{c}_acc'", AddressOf LedgerFields, "AM"))
     End Sub
 
+    ' A table of the test's own (group 77) in the field lists: key fldid, kept in the delete record.
+    Private Shared Sub SyncFields(schema As String)
+        OpenYear(schema)
+        renriZaVariables.mlistDBupdate.Add(New talderexRAFiles With {.fldGroup = "77", .fldType = "Table", .fldId = "t3_77_sync", .fldDescription = "fldid,fldvalue", .fldValue = "fldid"})
+        renriZaVariables.dlistDBupdate.Add(New talderexRAFiles With {.fldGroup = "77", .fldType = "fldid", .fldId = "t3_77_sync", .fldDescription = "fldid", .fldValue = "fldid,VarChar,25,True"})
+        renriZaVariables.dlistDBupdate.Add(New talderexRAFiles With {.fldGroup = "77", .fldType = "fldvalue", .fldId = "t3_77_sync", .fldDescription = "fldsync", .fldValue = "fldvalue,VarChar,25,False"})
+    End Sub
+
+    <Fact>
+    Public Sub SyncTrackingScriptStampsChangesAndRecordsDeletes()
+        Try
+            Dim result As String = Generated("lnklblSynckTracking_Font_7",
+                "CREATE TABLE def_0001_sync_tables (flddbname VARCHAR(100), fldtblname VARCHAR(100), update_flag TIMESTAMP NULL); " &
+                "CREATE TABLE def_0003_sync_delete (flddbname VARCHAR(100), fldtblname VARCHAR(100), fldid VARCHAR(25), fldwhere VARCHAR(255), update_flag TIMESTAMP NULL, updated_at TIMESTAMP NULL, PRIMARY KEY (flddbname, fldtblname, fldid)); " &
+                "CREATE TABLE t3_77_sync (fldid VARCHAR(25) PRIMARY KEY, fldvalue VARCHAR(25), updated_at TIMESTAMP DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP); " &
+                "INSERT INTO def_0001_sync_tables VALUES ('srv_{c}_def', 't3_77_sync', NULL)", "srv_{c}_def_",
+                "INSERT INTO `{s}`.t3_77_sync (fldid, fldvalue) VALUES ('k1', 'a'); DELETE FROM `{s}`.t3_77_sync; " &
+                "SELECT CONCAT(d.fldtblname, ':', d.fldid, ':', d.fldwhere, ':', t.update_flag IS NOT NULL) FROM `{s}`.def_0003_sync_delete d, `{s}`.def_0001_sync_tables t", AddressOf SyncFields)
+            Assert.Equal("t3_77_sync:k1:fldid= k1:1", result)
+        Finally
+            DropYear()
+        End Try
+    End Sub
+
 End Class
