@@ -208,4 +208,42 @@ Public Class DbUpdateScriptTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub BackUpWritesEncryptedFilesAndRestoreBringsTheRowsBack()
+        Dim folder As String = NewFolder()
+        Dim backup As String = Nothing, rows As Object = Nothing, lines As String = Nothing
+        Dim messages = WithCompany("CREATE TABLE t3_bk (fldid VARCHAR(10) PRIMARY KEY, fldvalue VARCHAR(40)); INSERT INTO t3_bk VALUES ('a', 'first row'), ('b', 'second row')",
+            Sub(console, schema)
+                Click(console, "lnklblDump_Font_7")
+                ' The schema ticked in the schema grid marks all its tables for the backup.
+                Dim schemas = Find(Of DataGridView)(console, "dgvSchema")
+                Dim row = schemas.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("tblschema").Value) = schema)
+                schemas.CurrentCell = row.Cells("chkBoxS")
+                row.Cells("chkBoxS").Value = True
+                ' The grid's dirty-state event as a click on the check box raises it (Mono's grid
+                ' raises it for no programmatic change).
+                GetType(DataGridView).GetMethod("OnCurrentCellDirtyStateChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(schemas, {EventArgs.Empty})
+                Find(Of Button)(console, "btnSelectTo_Highlight").PerformClick()
+                Find(Of Button)(console, "btnBackUp_Highlight").PerformClick()
+                lines = Find(Of Label)(console, "lblMessage_SubHead").Text
+                backup = Directory.GetFiles(folder, "*.@#$", SearchOption.AllDirectories).Single(Function(f) f.EndsWith(schema & ".t3_bk.@#$"))
+                Sql("DROP TABLE `" & schema & "`.t3_bk")
+                ' The backup's files where the restore picks them up (the chosen folder).
+                File.Move(backup, Path.Combine(folder, Path.GetFileName(backup)))
+                Click(console, "lnklblRestore_Font_7")
+                Find(Of Button)(console, "btnSelectTo_Highlight").PerformClick()
+                For Each file As DataGridViewRow In Find(Of DataGridView)(console, "dgvTable").Rows
+                    file.Cells("chkBoxT").Value = True
+                Next
+                Find(Of Button)(console, "btnBackUp_Highlight").PerformClick()
+                rows = Sql("SELECT GROUP_CONCAT(fldvalue ORDER BY fldid) FROM `" & schema & "`.t3_bk")
+                backup = File.ReadAllText(Path.Combine(folder, Path.GetFileName(backup)))
+            End Sub, Nothing, folder, folder)
+        Assert.Empty(messages)
+        Assert.Equal("Completed!", lines)
+        Assert.DoesNotContain("first row", backup)
+        Assert.DoesNotContain("CREATE TABLE", backup)
+        Assert.Equal("first row,second row", rows)
+    End Sub
+
 End Class

@@ -166,7 +166,7 @@ Partial Public Class talderexDBUpdate
             End If
 
             Dim talderexBinPath As String = IO.Path.Combine(CStr(talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "Value", "ipnpath", "ServerPathDBS", "", "", "")), "bin")
-            Dim sslk2 As String = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistClient, "=", "Description", "General", "SSLKey", "", "", "1").Trim
+            Dim sslk2 As String = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistClient, "=", "Value", "General", "SSLKey", "", "", "1").Trim
             Dim sk As Boolean = True
             If sslk2 Is Nothing Or sslk2.Length = 0 Then sk = False
 
@@ -226,7 +226,7 @@ Partial Public Class talderexDBUpdate
                     ' database. Backticks are doubled for identifier quoting, so a`b becomes
                     ' `a``b`.
                     ra = talderexDbsTool.talderexExecuteSQL("CREATE SCHEMA IF NOT EXISTS `" & schema.Replace("`", "``") & "`", 0, False)
-                    Dim decrptFile As String = decrptPath & "\" & IO.Path.GetFileName(fnameOnly)
+                    Dim decrptFile As String = IO.Path.Combine(decrptPath, IO.Path.GetFileName(fnameOnly))
                     aProcess = "smime -decrypt -in " & QuoteArgument(fnameOnly) & " -binary -inform DEM -inkey " & QuoteArgument(sslk2) & " -out " & QuoteArgument(decrptFile)
                     Dim decrypt As Process = CreateToolProcess(talderexBinPath, "openssl.exe", aProcess)
                     decrypt.Start()
