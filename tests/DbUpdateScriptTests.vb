@@ -208,6 +208,17 @@ Public Class DbUpdateScriptTests
         End Try
     End Sub
 
+    ' A schema ticked in the schema grid of the dump/workbench lists (all its tables marked).
+    Private Shared Sub TickSchema(console As Form, schema As String)
+        Dim schemas = Find(Of DataGridView)(console, "dgvSchema")
+        Dim row = schemas.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("tblschema").Value) = schema)
+        schemas.CurrentCell = row.Cells("chkBoxS")
+        row.Cells("chkBoxS").Value = True
+        ' The grid's dirty-state event as a click on the check box raises it (Mono's grid raises
+        ' it for no programmatic change).
+        GetType(DataGridView).GetMethod("OnCurrentCellDirtyStateChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(schemas, {EventArgs.Empty})
+    End Sub
+
     <Fact>
     Public Sub BackUpWritesEncryptedFilesAndRestoreBringsTheRowsBack()
         Dim folder As String = NewFolder()
@@ -216,13 +227,7 @@ Public Class DbUpdateScriptTests
             Sub(console, schema)
                 Click(console, "lnklblDump_Font_7")
                 ' The schema ticked in the schema grid marks all its tables for the backup.
-                Dim schemas = Find(Of DataGridView)(console, "dgvSchema")
-                Dim row = schemas.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("tblschema").Value) = schema)
-                schemas.CurrentCell = row.Cells("chkBoxS")
-                row.Cells("chkBoxS").Value = True
-                ' The grid's dirty-state event as a click on the check box raises it (Mono's grid
-                ' raises it for no programmatic change).
-                GetType(DataGridView).GetMethod("OnCurrentCellDirtyStateChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(schemas, {EventArgs.Empty})
+                TickSchema(console, schema)
                 Find(Of Button)(console, "btnSelectTo_Highlight").PerformClick()
                 Find(Of Button)(console, "btnBackUp_Highlight").PerformClick()
                 lines = Find(Of Label)(console, "lblMessage_SubHead").Text
@@ -244,6 +249,54 @@ Public Class DbUpdateScriptTests
         Assert.DoesNotContain("first row", backup)
         Assert.DoesNotContain("CREATE TABLE", backup)
         Assert.Equal("first row,second row", rows)
+    End Sub
+
+    ' The workbench: a lookup type or action chosen, then Go or Generate.
+    Private Shared Sub Choose(console As Form, combo As String, item As String)
+        Find(Of ComboBox)(console, combo).SelectedItem = item
+    End Sub
+
+    Private Shared Function Go(console As Form, Optional query As String = Nothing) As String
+        If query IsNot Nothing Then Find(Of RichTextBox)(console, "rtbQuery").Text = query
+        ' Back on the operations page (a result shows the data page).
+        Find(Of TabControl)(console, "tcBottom").SelectedIndex = 0
+        Find(Of Button)(console, "btnGo").PerformClick()
+        ' The first column of a result is the row number.
+        Dim data = Find(Of DataGridView)(console, "dgvData")
+        Return If(data.DataSource Is Nothing, Find(Of Label)(console, "lblMessage_SubHead").Text, String.Join(",", CType(data.DataSource, DataTable).Rows.Cast(Of DataRow).Select(Function(r) r(1).ToString)))
+    End Function
+
+    <Fact>
+    Public Sub WorkbenchLooksUpRunsQueriesAndWritesTableScripts()
+        Dim results As New List(Of String)
+        Dim messages = WithCompany("CREATE TABLE t3_w (fldid VARCHAR(10) PRIMARY KEY, fldvalue VARCHAR(20)); CREATE TRIGGER t3_w_bi BEFORE INSERT ON t3_w FOR EACH ROW SET NEW.fldvalue = UPPER(NEW.fldvalue)",
+            Sub(console, schema)
+                Click(console, "lnklblWB_Font_7")
+                Find(Of TextBox)(console, "txtSchema").Text = schema
+                Find(Of TextBox)(console, "txtTable").Text = "t3_w"
+                Choose(console, "cmbType", "STR") : results.Add(Go(console))
+                Choose(console, "cmbType", "IND") : results.Add(Go(console))
+                Choose(console, "cmbType", "TRG") : results.Add(Go(console))
+                Choose(console, "cmbType", "PRT") : results.Add(Go(console))
+                Choose(console, "cmbType", "QRY")
+                Choose(console, "cmbAction", "INSERT") : results.Add(Find(Of RichTextBox)(console, "rtbQuery").Text)
+                results.Add(Go(console, "INSERT INTO " & schema & ".t3_w VALUES ('k1', 'abc')"))
+                results.Add(Go(console, "SELECT fldvalue FROM " & schema & ".t3_w"))
+                ' TRUNCATE of the tables ticked in the schema grid, written into the query box, then run.
+                TickSchema(console, schema)
+                Find(Of TabControl)(console, "tcBottom").SelectedIndex = 0
+                Choose(console, "cmbAction", "TRUNCATE")
+                Find(Of Button)(console, "btnGenerate").PerformClick()
+                results.Add(Find(Of RichTextBox)(console, "rtbQuery").Text.Trim)
+                Go(console)
+                results.Add(CStr(Sql("SELECT COUNT(*) FROM " & schema & ".t3_w")))
+                Find(Of Button)(console, "btnClear").PerformClick()
+                results.Add(Find(Of RichTextBox)(console, "rtbQuery").Text & Find(Of TextBox)(console, "txtSchema").Text)
+                results = results.Select(Function(r) r.Replace(schema, "{s}")).ToList
+            End Sub, Nothing)
+        Assert.Empty(messages)
+        Assert.Equal({"fldid,fldvalue", "PRIMARY", "t3_w_bi", "", "INSERT INTO {s}.t3_w VALUES ()", "Executed!", "ABC",
+                      "TRUNCATE `{s}`.`t3_w`;", "0", ""}, results.ToArray)
     End Sub
 
 End Class
