@@ -299,4 +299,37 @@ Public Class DbUpdateScriptTests
                       "TRUNCATE `{s}`.`t3_w`;", "0", ""}, results.ToArray)
     End Sub
 
+    Private Shared Function Generate(console As Form, action As String) As String
+        Find(Of TabControl)(console, "tcBottom").SelectedIndex = 0
+        Choose(console, "cmbAction", action)
+        Find(Of Button)(console, "btnGenerate").PerformClick()
+        Return Find(Of RichTextBox)(console, "rtbQuery").Text
+    End Function
+
+    <Fact>
+    Public Sub WorkbenchDataOperationsWriteScriptsThatRun()
+        Dim results As New List(Of String)
+        Dim messages = WithCompany("CREATE SCHEMA srv_{c}_prd; CREATE SCHEMA srv_{c}_mst; " &
+            "CREATE TABLE srv_{c}_prd.prd_05_product_unit (fldunitproductid VARCHAR(20), fldunitdsno INT, fldunitproductunit VARCHAR(10)); INSERT INTO srv_{c}_prd.prd_05_product_unit VALUES ('0550-000001', 1, 'PCS'); " &
+            "CREATE TABLE srv_{c}_prd.prd_05_product_barcode (fldbcodeproductid VARCHAR(20), fldbcodedsno INT, fldbcodeunit VARCHAR(10), fldbarcode VARCHAR(20), fldbcodedefault CHAR(1), fldbcodedispsno INT); " &
+            "CREATE TABLE srv_{c}_mst.mst_01_customer (fldid VARCHAR(20), flddebtorclbal DECIMAL(18,3), flddebtordtbal DECIMAL(18,3)); INSERT INTO srv_{c}_mst.mst_01_customer VALUES ('c1', 5, 7); " &
+            "CREATE TABLE srv_{c}_mst.mst_19_branch (fldbranchid VARCHAR(20), fldbranchname VARCHAR(40), fldbranchvalue VARCHAR(10)); INSERT INTO srv_{c}_mst.mst_19_branch VALUES ('B1', 'Main', '0101'), ('B2', 'Second', '0102'); " &
+            "CREATE TABLE def_0000_defaults (fldgroup VARCHAR(10), fldid VARCHAR(10), fldtype VARCHAR(20), flddescription VARCHAR(40), fldvalue VARCHAR(40)); INSERT INTO def_0000_defaults VALUES ('0014', '01', 'Control', 'Sales', '0450-000006')",
+            Sub(console, schema)
+                Dim c As String = schema.Split("_"c)(1)
+                Click(console, "lnklblWB_Font_7")
+                Choose(console, "cmbType", "QRY")
+                Generate(console, "GENERATEBARCODE") : Go(console)
+                results.Add(CStr(Sql("SELECT fldbarcode FROM srv_" & c & "_prd.prd_05_product_barcode")))
+                Generate(console, "INITIALIZEMASTERS") : Go(console)
+                results.Add(CStr(Sql("SELECT CONCAT(flddebtorclbal, '/', flddebtordtbal) FROM srv_" & c & "_mst.mst_01_customer")))
+                Generate(console, "BRANCHCONTROLACCOUNTS") : Go(console)
+                results.Add(CStr(Sql("SELECT GROUP_CONCAT(CONCAT(fldid, ':', fldvalue) ORDER BY fldid) FROM " & schema & ".def_0000_defaults")))
+                Dim masters As String = Generate(console, "DEFAULTMASTERS")
+                results.Add(masters.Split(ControlChars.Lf)(0).Trim.Replace(c, "{c}") & masters.Contains("'General Customer'").ToString)
+            End Sub, Nothing)
+        Assert.Empty(messages)
+        Assert.Equal({"1550000000016", "0.000/0.000", "0101:0450-000006,0102:0450-000006", "USE `srv_{c}_mst`;True"}, results.ToArray)
+    End Sub
+
 End Class
