@@ -332,4 +332,25 @@ Public Class DbUpdateScriptTests
         Assert.Equal({"1550000000016", "0.000/0.000", "0101:0450-000006,0102:0450-000006", "USE `srv_{c}_mst`;True"}, results.ToArray)
     End Sub
 
+    ' New Company asks the control panel (stand-in) for the product's activation record; a product
+    ' with none gets no script. (The script it writes otherwise empties the shared talderex
+    ' tables, so no test runs it.)
+    <Fact>
+    Public Sub NewCompanyWritesNoScriptWithoutAnActivationRecord()
+        Dim text As String = Nothing
+        Dim messages = WithCompany("SELECT 1", Sub(console, schema)
+                                                   Dim own As String = renriZaVariables.galreniaDictionary("productId")
+                                                   renriZaVariables.galreniaDictionary("productId") = schema
+                                                   Try
+                                                       Click(console, "lnklblWB_Font_7")
+                                                       Choose(console, "cmbType", "QRY")
+                                                       text = Generate(console, "NEWCOMPANY") & "|" & Find(Of Label)(console, "lblMessage_SubHead").Text
+                                                   Finally
+                                                       renriZaVariables.galreniaDictionary("productId") = own
+                                                   End Try
+                                               End Sub, Nothing)
+        Assert.Empty(messages)
+        Assert.Equal("NEWCOMPANY|No Active Records!", text)
+    End Sub
+
 End Class
