@@ -23,7 +23,7 @@ Public Class DbUpdateScriptTests
 
     ' The console open on a company of the test's own (and an edition, when given): its def schema
     ' (srv_<company>_def) made with the given statements ({c} names the company), and every
-    ' schema of the company dropped at the end.
+    ' schema and financial year of the company dropped at the end.
     Private Shared Function WithCompany(tables As String, action As Action(Of Form, String), edition As String, ParamArray answers() As String) As List(Of String)
         Dim company As String = "z" & Guid.NewGuid.ToString("N").Substring(0, 7)
         Dim schema As String = "srv_" & company & "_def"
@@ -49,6 +49,7 @@ Public Class DbUpdateScriptTests
                              End Try
                          End Sub, answers)
         Finally
+            Sql("DELETE FROM srv_talderex_6500.talderex_0011_financialyear WHERE fldtype = '" & company & "'")
             For Each name As String In CStr(Sql("SELECT GROUP_CONCAT(SCHEMA_NAME) FROM information_schema.SCHEMATA WHERE SCHEMA_NAME LIKE 'srv\_" & company & "\_%'")).Split(","c)
                 Sql("DROP SCHEMA `" & name & "`")
             Next
@@ -130,28 +131,16 @@ Public Class DbUpdateScriptTests
             renriZaVariables.galreniaDictionary("databaseYear") & "', 'OPEN', '" & company & "')")
     End Sub
 
-    Private Shared Sub DropYear()
-        Sql("DELETE FROM srv_talderex_6500.talderex_0011_financialyear WHERE fldtype LIKE 'z%' AND fldtype = fldvalue")
-    End Sub
-
     <Fact>
     Public Sub SnoScriptNumbersLinesWithinTheirTransaction()
-        Try
-            Assert.Equal("A1,A2,B1", Generated("lnklblSno_Font_7", "CREATE TABLE t3_s (dtno VARCHAR(10), dsno INT NOT NULL DEFAULT 0)", Nothing,
-                                        "INSERT INTO `{s}`.t3_s (dtno) VALUES ('A'), ('A'), ('B'); SELECT GROUP_CONCAT(CONCAT(dtno, dsno) ORDER BY dtno, dsno) FROM `{s}`.t3_s", AddressOf OpenYear))
-        Finally
-            DropYear()
-        End Try
+        Assert.Equal("A1,A2,B1", Generated("lnklblSno_Font_7", "CREATE TABLE t3_s (dtno VARCHAR(10), dsno INT NOT NULL DEFAULT 0)", Nothing,
+                                    "INSERT INTO `{s}`.t3_s (dtno) VALUES ('A'), ('A'), ('B'); SELECT GROUP_CONCAT(CONCAT(dtno, dsno) ORDER BY dtno, dsno) FROM `{s}`.t3_s", AddressOf OpenYear))
     End Sub
 
     <Fact>
     Public Sub RefnoScriptNumbersReceiptsByPaymentTypeForDocuments()
-        Try
-            Assert.Equal("CAS-00000001,CAS-00000002,CRD-00000001", Generated("lnklblSno_Font_7", "CREATE SCHEMA srv_{c}_doc; CREATE TABLE srv_{c}_doc.t3_m (mcash VARCHAR(10), mino VARCHAR(15))", "srv_{c}_doc_",
-                                        "INSERT INTO srv_{c}_doc.t3_m (mcash) VALUES ('Cash'), ('Card'), ('Cash'); SELECT GROUP_CONCAT(mino ORDER BY mino) FROM srv_{c}_doc.t3_m", AddressOf OpenYear, "DC"))
-        Finally
-            DropYear()
-        End Try
+        Assert.Equal("CAS-00000001,CAS-00000002,CRD-00000001", Generated("lnklblSno_Font_7", "CREATE SCHEMA srv_{c}_doc; CREATE TABLE srv_{c}_doc.t3_m (mcash VARCHAR(10), mino VARCHAR(15))", "srv_{c}_doc_",
+                                    "INSERT INTO srv_{c}_doc.t3_m (mcash) VALUES ('Cash'), ('Card'), ('Cash'); SELECT GROUP_CONCAT(mino ORDER BY mino) FROM srv_{c}_doc.t3_m", AddressOf OpenYear, "DC"))
     End Sub
 
     <Fact>
@@ -194,18 +183,14 @@ Public Class DbUpdateScriptTests
 
     <Fact>
     Public Sub SyncTrackingScriptStampsChangesAndRecordsDeletes()
-        Try
-            Dim result As String = Generated("lnklblSynckTracking_Font_7",
-                "CREATE TABLE def_0001_sync_tables (flddbname VARCHAR(100), fldtblname VARCHAR(100), update_flag TIMESTAMP NULL); " &
-                "CREATE TABLE def_0003_sync_delete (flddbname VARCHAR(100), fldtblname VARCHAR(100), fldid VARCHAR(25), fldwhere VARCHAR(255), update_flag TIMESTAMP NULL, updated_at TIMESTAMP NULL, PRIMARY KEY (flddbname, fldtblname, fldid)); " &
-                "CREATE TABLE t3_77_sync (fldid VARCHAR(25) PRIMARY KEY, fldvalue VARCHAR(25), updated_at TIMESTAMP DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP); " &
-                "INSERT INTO def_0001_sync_tables VALUES ('srv_{c}_def', 't3_77_sync', NULL)", "srv_{c}_def_",
-                "INSERT INTO `{s}`.t3_77_sync (fldid, fldvalue) VALUES ('k1', 'a'); DELETE FROM `{s}`.t3_77_sync; " &
-                "SELECT CONCAT(d.fldtblname, ':', d.fldid, ':', d.fldwhere, ':', t.update_flag IS NOT NULL) FROM `{s}`.def_0003_sync_delete d, `{s}`.def_0001_sync_tables t", AddressOf SyncFields)
-            Assert.Equal("t3_77_sync:k1:fldid= k1:1", result)
-        Finally
-            DropYear()
-        End Try
+        Dim result As String = Generated("lnklblSynckTracking_Font_7",
+            "CREATE TABLE def_0001_sync_tables (flddbname VARCHAR(100), fldtblname VARCHAR(100), update_flag TIMESTAMP NULL); " &
+            "CREATE TABLE def_0003_sync_delete (flddbname VARCHAR(100), fldtblname VARCHAR(100), fldid VARCHAR(25), fldwhere VARCHAR(255), update_flag TIMESTAMP NULL, updated_at TIMESTAMP NULL, PRIMARY KEY (flddbname, fldtblname, fldid)); " &
+            "CREATE TABLE t3_77_sync (fldid VARCHAR(25) PRIMARY KEY, fldvalue VARCHAR(25), updated_at TIMESTAMP DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP); " &
+            "INSERT INTO def_0001_sync_tables VALUES ('srv_{c}_def', 't3_77_sync', NULL)", "srv_{c}_def_",
+            "INSERT INTO `{s}`.t3_77_sync (fldid, fldvalue) VALUES ('k1', 'a'); DELETE FROM `{s}`.t3_77_sync; " &
+            "SELECT CONCAT(d.fldtblname, ':', d.fldid, ':', d.fldwhere, ':', t.update_flag IS NOT NULL) FROM `{s}`.def_0003_sync_delete d, `{s}`.def_0001_sync_tables t", AddressOf SyncFields)
+        Assert.Equal("t3_77_sync:k1:fldid= k1:1", result)
     End Sub
 
     ' A schema ticked in the schema grid of the dump/workbench lists (all its tables marked).
@@ -225,12 +210,15 @@ Public Class DbUpdateScriptTests
         Dim backup As String = Nothing, rows As Object = Nothing, lines As String = Nothing
         Dim messages = WithCompany("CREATE TABLE t3_bk (fldid VARCHAR(10) PRIMARY KEY, fldvalue VARCHAR(40)); INSERT INTO t3_bk VALUES ('a', 'first row'), ('b', 'second row')",
             Sub(console, schema)
+                ' The company's year, marked SYNC during the run and OPEN after it.
+                OpenYear(schema)
+                Sql("UPDATE srv_talderex_6500.talderex_0011_financialyear SET flddescription = 'CLOSED' WHERE fldtype = '" & schema.Split("_"c)(1) & "'")
                 Click(console, "lnklblDump_Font_7")
                 ' The schema ticked in the schema grid marks all its tables for the backup.
                 TickSchema(console, schema)
                 Find(Of Button)(console, "btnSelectTo_Highlight").PerformClick()
                 Find(Of Button)(console, "btnBackUp_Highlight").PerformClick()
-                lines = Find(Of Label)(console, "lblMessage_SubHead").Text
+                lines = Find(Of Label)(console, "lblMessage_SubHead").Text & CStr(Sql("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear WHERE fldtype = '" & schema.Split("_"c)(1) & "'"))
                 backup = Directory.GetFiles(folder, "*.@#$", SearchOption.AllDirectories).Single(Function(f) f.EndsWith(schema & ".t3_bk.@#$"))
                 Sql("DROP TABLE `" & schema & "`.t3_bk")
                 ' The backup's files where the restore picks them up (the chosen folder).
@@ -245,7 +233,7 @@ Public Class DbUpdateScriptTests
                 backup = File.ReadAllText(Path.Combine(folder, Path.GetFileName(backup)))
             End Sub, Nothing, folder, folder)
         Assert.Empty(messages)
-        Assert.Equal("Completed!", lines)
+        Assert.Equal("Completed!OPEN", lines)
         Assert.DoesNotContain("first row", backup)
         Assert.DoesNotContain("CREATE TABLE", backup)
         Assert.Equal("first row,second row", rows)
