@@ -1,0 +1,344 @@
+Imports MySql.Data.MySqlClient
+
+''' <summary>
+''' valmeLix.talderexDBUpdate (menu key 9620), part 2: the script generators, the script folder
+''' run, the encrypted backup and restore, and the Data Operations workbench, run from the open
+''' form against MariaDB. The generators script the schemas of the company, so each test names a
+''' company of its own (galreniaDictionary companyId) whose schema and tables it makes and drops.
+''' </summary>
+Public Class DbUpdateScriptTests
+
+    Private Shared Function Sql(text As String) As Object
+        Using cn As New MySqlConnection("Server=127.0.0.1;Uid=talderex;Pwd=talderex")
+            cn.Open()
+            Return New MySqlCommand(text, cn).ExecuteScalar()
+        End Using
+    End Function
+
+    Private Shared Function NewFolder() As String
+        Dim folder As String = Path.Combine(Path.GetTempPath, "dbscript-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(folder)
+        Return folder
+    End Function
+
+    ' The console open on a company of the test's own (and an edition, when given): its def schema
+    ' (srv_<company>_def) made with the given statements ({c} names the company), and every
+    ' schema and financial year of the company dropped at the end.
+    Private Shared Function WithCompany(tables As String, action As Action(Of Form, String), edition As String, ParamArray answers() As String) As List(Of String)
+        Dim company As String = "z" & Guid.NewGuid.ToString("N").Substring(0, 7)
+        Dim schema As String = "srv_" & company & "_def"
+        Sql("CREATE SCHEMA `" & schema & "`")
+        Try
+            Using cn As New MySqlConnection("Server=127.0.0.1;Uid=talderex;Pwd=talderex;Database=" & schema)
+                cn.Open()
+                Call New MySqlCommand(tables.Replace("{c}", company), cn).ExecuteNonQuery()
+            End Using
+            Return RunUi(Sub()
+                             Dim window As talderexMdiParent = MainWindow.Open()
+                             Dim console As Form = ClickMenu(window, "9620")
+                             Dim own As String() = {renriZaVariables.galreniaDictionary("companyId"), renriZaVariables.galreniaDictionary("versionName")}
+                             renriZaVariables.galreniaDictionary("companyId") = company
+                             If edition IsNot Nothing Then renriZaVariables.galreniaDictionary("versionName") = edition
+                             Try
+                                 action(console, schema)
+                             Finally
+                                 renriZaVariables.galreniaDictionary("companyId") = own(0)
+                                 renriZaVariables.galreniaDictionary("versionName") = own(1)
+                                 console.Close()
+                                 window.Dispose()
+                             End Try
+                         End Sub, answers)
+        Finally
+            Sql("DELETE FROM srv_talderex_6500.talderex_0011_financialyear WHERE fldtype = '" & company & "'")
+            For Each name As String In CStr(Sql("SELECT GROUP_CONCAT(SCHEMA_NAME) FROM information_schema.SCHEMATA WHERE SCHEMA_NAME LIKE 'srv\_" & company & "\_%'")).Split(","c)
+                Sql("DROP SCHEMA `" & name & "`")
+            Next
+        End Try
+    End Function
+
+    Private Shared Sub Click(console As Form, link As String)
+        ClickLink(Find(Of LinkLabel)(console, link))
+    End Sub
+
+    ' Select Script Folder to Execute: ticks the files whose names start so, then CONFIRM.
+    Private Shared Sub RunScripts(console As Form, fileStart As String)
+        Click(console, "lnklblExecuteScript_Font_7")
+        For Each row As DataGridViewRow In Find(Of DataGridView)(console, "dgvTable").Rows
+            row.Cells("chkBoxT").Value = Path.GetFileName(CStr(row.Cells("fileName").Value)).StartsWith(fileStart)
+        Next
+        Find(Of TextBox)(console, "txtConfirm").Text = "CONFIRM"
+        Click(console, "lnklblProceed")
+    End Sub
+
+    <Fact>
+    Public Sub AutonoScriptRunsFromTheScriptFolder()
+        Dim folder As String = NewFolder()
+        Dim numbers As Object = Nothing, left As String() = Nothing
+        Dim messages = WithCompany("CREATE TABLE t3_01_auto (fldid VARCHAR(10) PRIMARY KEY, mautono INT UNSIGNED NOT NULL DEFAULT 0)",
+                                   Sub(console, schema)
+                                       Click(console, "lnklblAutono_Font_7")
+                                       Assert.True(File.Exists(Path.Combine(folder, schema & "_trigger_autono.sql")))
+                                       RunScripts(console, schema & "_trigger_autono.sql")
+                                       left = Directory.GetFiles(folder)
+                                       Sql("INSERT INTO `" & schema & "`.t3_01_auto (fldid) VALUES ('a'), ('b')")
+                                       numbers = Sql("SELECT GROUP_CONCAT(mautono ORDER BY fldid) FROM `" & schema & "`.t3_01_auto")
+                                   End Sub, Nothing, folder, folder)
+        Assert.Empty(messages)
+        Assert.Equal("1,2", numbers)
+        ' The ticked file ran and was deleted; the talderex schema's script was not ticked and stays.
+        Assert.Equal({"srv_talderex_6500_trigger_autono.sql"}, left.Select(Function(f) Path.GetFileName(f)).ToArray)
+    End Sub
+
+    ' A generator run from its link into a folder, then the script of the test's schema (or
+    ' tables) run from that folder; returns what the query gives after.
+    Private Shared Function Generated(link As String, tables As String, fileStart As String, query As String, Optional setUp As Action(Of String) = Nothing, Optional edition As String = Nothing) As String
+        Dim folder As String = NewFolder()
+        Dim result As String = Nothing
+        Dim messages = WithCompany(tables, Sub(console, schema)
+                                               setUp?.Invoke(schema)
+                                               Click(console, link)
+                                               RunScripts(console, If(fileStart, schema).Replace("{c}", schema.Split("_"c)(1)))
+                                               result = CStr(Sql(query.Replace("{s}", schema).Replace("{c}", schema.Split("_"c)(1))))
+                                           End Sub, edition, folder, folder)
+        Assert.Empty(messages)
+        Return result
+    End Function
+
+    <Fact>
+    Public Sub DropTriggersScriptDropsTheSchemasTriggers()
+        Assert.Equal("0", Generated("lnklblDropTriggers_Font_7", "CREATE TABLE t3_a (id INT); CREATE TRIGGER t3_a_bi BEFORE INSERT ON t3_a FOR EACH ROW SET NEW.id = 1",
+                                    Nothing, "SELECT CAST(COUNT(*) AS CHAR) FROM information_schema.TRIGGERS WHERE TRIGGER_SCHEMA = '{s}'"))
+    End Sub
+
+    <Fact>
+    Public Sub PartitionRemoveScriptRemovesPartitioning()
+        Assert.Equal("0", Generated("lnklblRemovePartition_Font_7", "CREATE TABLE t3_p (id INT) PARTITION BY HASH(id) PARTITIONS 2",
+                                    Nothing, "SELECT CAST(COUNT(*) AS CHAR) FROM information_schema.PARTITIONS WHERE TABLE_SCHEMA = '{s}' AND PARTITION_NAME IS NOT NULL"))
+    End Sub
+
+    <Fact>
+    Public Sub RemoveAIScriptsTurnTheKeyIntoAUniqueIndex()
+        ' No auto increment and no primary key left; the unique index holds the key and the date.
+        Assert.Equal("mautono_UNIQUE:mautono,mdate", Generated("lnklblAIRemove_Font_7", "CREATE TABLE t3_r (mautono INT UNSIGNED AUTO_INCREMENT PRIMARY KEY, mdate DATE, UNIQUE KEY (mdate))",
+                                    "t3_r_", "SELECT CONCAT(INDEX_NAME, ':', GROUP_CONCAT(COLUMN_NAME ORDER BY SEQ_IN_INDEX), (SELECT IF(COUNT(*), ' AI', '') FROM information_schema.COLUMNS WHERE TABLE_SCHEMA = '{s}' AND EXTRA LIKE '%auto_increment%')) " &
+                                    "FROM information_schema.STATISTICS WHERE TABLE_SCHEMA = '{s}' AND INDEX_NAME <> 'mdate' GROUP BY INDEX_NAME"))
+    End Sub
+
+    ' The open financial year of the test's company, which the numbering triggers read.
+    Private Shared Sub OpenYear(schema As String)
+        Dim company As String = schema.Split("_"c)(1)
+        Sql("INSERT INTO srv_talderex_6500.talderex_0011_financialyear (fldgroup, fldtype, fldid, flddescription, fldvalue) VALUES ('0011', '" & company & "', '" &
+            renriZaVariables.galreniaDictionary("databaseYear") & "', 'OPEN', '" & company & "')")
+    End Sub
+
+    <Fact>
+    Public Sub SnoScriptNumbersLinesWithinTheirTransaction()
+        Assert.Equal("A1,A2,B1", Generated("lnklblSno_Font_7", "CREATE TABLE t3_s (dtno VARCHAR(10), dsno INT NOT NULL DEFAULT 0)", Nothing,
+                                    "INSERT INTO `{s}`.t3_s (dtno) VALUES ('A'), ('A'), ('B'); SELECT GROUP_CONCAT(CONCAT(dtno, dsno) ORDER BY dtno, dsno) FROM `{s}`.t3_s", AddressOf OpenYear))
+    End Sub
+
+    <Fact>
+    Public Sub RefnoScriptNumbersReceiptsByPaymentTypeForDocuments()
+        Assert.Equal("CAS-00000001,CAS-00000002,CRD-00000001", Generated("lnklblSno_Font_7", "CREATE SCHEMA srv_{c}_doc; CREATE TABLE srv_{c}_doc.t3_m (mcash VARCHAR(10), mino VARCHAR(15))", "srv_{c}_doc_",
+                                    "INSERT INTO srv_{c}_doc.t3_m (mcash) VALUES ('Cash'), ('Card'), ('Cash'); SELECT GROUP_CONCAT(mino ORDER BY mino) FROM srv_{c}_doc.t3_m", AddressOf OpenYear, "DC"))
+    End Sub
+
+    <Fact>
+    Public Sub BrTnoScriptNumbersByTheTerminalsBranch()
+        Try
+            Assert.Equal("AAB0Zq-00000001,BBB0Zq-00000002", Generated("lnklblBrTno_Font_7", "CREATE TABLE t3_b (mtno VARCHAR(20), mbrtno VARCHAR(15)); " &
+                                        "INSERT INTO srv_talderex_6500.talderex_6500_terminal (fldgroup, fldtype, fldid, flddescription, fldvalue) VALUES ('Zq', 'B0Zq', '{c}', '{c}', 'branch of a test')", Nothing,
+                                        "INSERT INTO `{s}`.t3_b (mtno) VALUES ('AAZq01'), ('BBZq02'); SELECT GROUP_CONCAT(mbrtno ORDER BY mbrtno) FROM `{s}`.t3_b"))
+        Finally
+            Sql("DELETE FROM srv_talderex_6500.talderex_6500_terminal WHERE fldgroup = 'Zq'")
+        End Try
+    End Sub
+
+    ' The ledger fields of the account masters (01-04) that the posting triggers read; the shipped
+    ' field lists (SC edition) hold no account masters.
+    Private Shared Sub LedgerFields(schema As String)
+        For Each group As String In {"01", "02", "03", "04"}
+            Dim master As String = New renriZaVariables().talderexListObject(renriZaVariables.dlistInfoplus, "=", "Value", group, "", "TableMaster")
+            For Each field As String In {"fldid", "fldledgertype"}
+                renriZaVariables.dlistDBupdate.Add(New talderexRAFiles With {.fldGroup = group, .fldType = field, .fldId = master, .fldDescription = field, .fldValue = field & ",VarChar,255,False"})
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub VersionScriptPutsThePostingTriggersOnTheVoucherDetails()
+        Assert.Equal("acc_40_paymentvoucher_det_ad_post,acc_40_paymentvoucher_det_ai_post,acc_40_paymentvoucher_det_au_post",
+                     Generated("lnklblVersion_Font_7", "CREATE SCHEMA srv_{c}_acc; CREATE TABLE srv_{c}_acc.acc_40_paymentvoucher_det (dtno VARCHAR(20), dsno INT, dispsno INT, ddate DATE, " &
+                               "dlcode VARCHAR(20), dexpl VARCHAR(100), dino VARCHAR(20), damt DECIMAL(18,3), dpost VARCHAR(10), updated_at TIMESTAMP)", "acc_40_paymentvoucher_det_",
+                               "SELECT GROUP_CONCAT(TRIGGER_NAME ORDER BY TRIGGER_NAME) FROM information_schema.TRIGGERS WHERE TRIGGER_SCHEMA = 'srv_{c}_acc'", AddressOf LedgerFields, "AM"))
+    End Sub
+
+    ' A table of the test's own (group 77) in the field lists: key fldid, kept in the delete record.
+    Private Shared Sub SyncFields(schema As String)
+        OpenYear(schema)
+        renriZaVariables.mlistDBupdate.Add(New talderexRAFiles With {.fldGroup = "77", .fldType = "Table", .fldId = "t3_77_sync", .fldDescription = "fldid,fldvalue", .fldValue = "fldid"})
+        renriZaVariables.dlistDBupdate.Add(New talderexRAFiles With {.fldGroup = "77", .fldType = "fldid", .fldId = "t3_77_sync", .fldDescription = "fldid", .fldValue = "fldid,VarChar,25,True"})
+        renriZaVariables.dlistDBupdate.Add(New talderexRAFiles With {.fldGroup = "77", .fldType = "fldvalue", .fldId = "t3_77_sync", .fldDescription = "fldsync", .fldValue = "fldvalue,VarChar,25,False"})
+    End Sub
+
+    <Fact>
+    Public Sub SyncTrackingScriptStampsChangesAndRecordsDeletes()
+        Dim result As String = Generated("lnklblSynckTracking_Font_7",
+            "CREATE TABLE def_0001_sync_tables (flddbname VARCHAR(100), fldtblname VARCHAR(100), update_flag TIMESTAMP NULL); " &
+            "CREATE TABLE def_0003_sync_delete (flddbname VARCHAR(100), fldtblname VARCHAR(100), fldid VARCHAR(25), fldwhere VARCHAR(255), update_flag TIMESTAMP NULL, updated_at TIMESTAMP NULL, PRIMARY KEY (flddbname, fldtblname, fldid)); " &
+            "CREATE TABLE t3_77_sync (fldid VARCHAR(25) PRIMARY KEY, fldvalue VARCHAR(25), updated_at TIMESTAMP DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP); " &
+            "INSERT INTO def_0001_sync_tables VALUES ('srv_{c}_def', 't3_77_sync', NULL)", "srv_{c}_def_",
+            "INSERT INTO `{s}`.t3_77_sync (fldid, fldvalue) VALUES ('k1', 'a'); DELETE FROM `{s}`.t3_77_sync; " &
+            "SELECT CONCAT(d.fldtblname, ':', d.fldid, ':', d.fldwhere, ':', t.update_flag IS NOT NULL) FROM `{s}`.def_0003_sync_delete d, `{s}`.def_0001_sync_tables t", AddressOf SyncFields)
+        Assert.Equal("t3_77_sync:k1:fldid= k1:1", result)
+    End Sub
+
+    ' A schema ticked in the schema grid of the dump/workbench lists (all its tables marked).
+    Private Shared Sub TickSchema(console As Form, schema As String)
+        Dim schemas = Find(Of DataGridView)(console, "dgvSchema")
+        Dim row = schemas.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("tblschema").Value) = schema)
+        schemas.CurrentCell = row.Cells("chkBoxS")
+        row.Cells("chkBoxS").Value = True
+        ' The grid's dirty-state event as a click on the check box raises it (Mono's grid raises
+        ' it for no programmatic change).
+        GetType(DataGridView).GetMethod("OnCurrentCellDirtyStateChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(schemas, {EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub BackUpWritesEncryptedFilesAndRestoreBringsTheRowsBack()
+        Dim folder As String = NewFolder()
+        Dim backup As String = Nothing, rows As Object = Nothing, lines As String = Nothing
+        Dim messages = WithCompany("CREATE TABLE t3_bk (fldid VARCHAR(10) PRIMARY KEY, fldvalue VARCHAR(40)); INSERT INTO t3_bk VALUES ('a', 'first row'), ('b', 'second row')",
+            Sub(console, schema)
+                ' The company's year, marked SYNC during the run and OPEN after it.
+                OpenYear(schema)
+                Sql("UPDATE srv_talderex_6500.talderex_0011_financialyear SET flddescription = 'CLOSED' WHERE fldtype = '" & schema.Split("_"c)(1) & "'")
+                Click(console, "lnklblDump_Font_7")
+                ' The schema ticked in the schema grid marks all its tables for the backup.
+                TickSchema(console, schema)
+                Find(Of Button)(console, "btnSelectTo_Highlight").PerformClick()
+                Find(Of Button)(console, "btnBackUp_Highlight").PerformClick()
+                lines = Find(Of Label)(console, "lblMessage_SubHead").Text & CStr(Sql("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear WHERE fldtype = '" & schema.Split("_"c)(1) & "'"))
+                backup = Directory.GetFiles(folder, "*.@#$", SearchOption.AllDirectories).Single(Function(f) f.EndsWith(schema & ".t3_bk.@#$"))
+                Sql("DROP TABLE `" & schema & "`.t3_bk")
+                ' The backup's files where the restore picks them up (the chosen folder).
+                File.Move(backup, Path.Combine(folder, Path.GetFileName(backup)))
+                Click(console, "lnklblRestore_Font_7")
+                Find(Of Button)(console, "btnSelectTo_Highlight").PerformClick()
+                For Each file As DataGridViewRow In Find(Of DataGridView)(console, "dgvTable").Rows
+                    file.Cells("chkBoxT").Value = True
+                Next
+                Find(Of Button)(console, "btnBackUp_Highlight").PerformClick()
+                rows = Sql("SELECT GROUP_CONCAT(fldvalue ORDER BY fldid) FROM `" & schema & "`.t3_bk")
+                backup = File.ReadAllText(Path.Combine(folder, Path.GetFileName(backup)))
+            End Sub, Nothing, folder, folder)
+        Assert.Empty(messages)
+        Assert.Equal("Completed!OPEN", lines)
+        Assert.DoesNotContain("first row", backup)
+        Assert.DoesNotContain("CREATE TABLE", backup)
+        Assert.Equal("first row,second row", rows)
+    End Sub
+
+    ' The workbench: a lookup type or action chosen, then Go or Generate.
+    Private Shared Sub Choose(console As Form, combo As String, item As String)
+        Find(Of ComboBox)(console, combo).SelectedItem = item
+    End Sub
+
+    Private Shared Function Go(console As Form, Optional query As String = Nothing) As String
+        If query IsNot Nothing Then Find(Of RichTextBox)(console, "rtbQuery").Text = query
+        ' Back on the operations page (a result shows the data page).
+        Find(Of TabControl)(console, "tcBottom").SelectedIndex = 0
+        Find(Of Button)(console, "btnGo").PerformClick()
+        ' The first column of a result is the row number.
+        Dim data = Find(Of DataGridView)(console, "dgvData")
+        Return If(data.DataSource Is Nothing, Find(Of Label)(console, "lblMessage_SubHead").Text, String.Join(",", CType(data.DataSource, DataTable).Rows.Cast(Of DataRow).Select(Function(r) r(1).ToString)))
+    End Function
+
+    <Fact>
+    Public Sub WorkbenchLooksUpRunsQueriesAndWritesTableScripts()
+        Dim results As New List(Of String)
+        Dim messages = WithCompany("CREATE TABLE t3_w (fldid VARCHAR(10) PRIMARY KEY, fldvalue VARCHAR(20)); CREATE TRIGGER t3_w_bi BEFORE INSERT ON t3_w FOR EACH ROW SET NEW.fldvalue = UPPER(NEW.fldvalue)",
+            Sub(console, schema)
+                Click(console, "lnklblWB_Font_7")
+                Find(Of TextBox)(console, "txtSchema").Text = schema
+                Find(Of TextBox)(console, "txtTable").Text = "t3_w"
+                Choose(console, "cmbType", "STR") : results.Add(Go(console))
+                Choose(console, "cmbType", "IND") : results.Add(Go(console))
+                Choose(console, "cmbType", "TRG") : results.Add(Go(console))
+                Choose(console, "cmbType", "PRT") : results.Add(Go(console))
+                Choose(console, "cmbType", "QRY")
+                Choose(console, "cmbAction", "INSERT") : results.Add(Find(Of RichTextBox)(console, "rtbQuery").Text)
+                results.Add(Go(console, "INSERT INTO " & schema & ".t3_w VALUES ('k1', 'abc')"))
+                results.Add(Go(console, "SELECT fldvalue FROM " & schema & ".t3_w"))
+                ' TRUNCATE of the tables ticked in the schema grid, written into the query box, then run.
+                TickSchema(console, schema)
+                Find(Of TabControl)(console, "tcBottom").SelectedIndex = 0
+                Choose(console, "cmbAction", "TRUNCATE")
+                Find(Of Button)(console, "btnGenerate").PerformClick()
+                results.Add(Find(Of RichTextBox)(console, "rtbQuery").Text.Trim)
+                Go(console)
+                results.Add(CStr(Sql("SELECT COUNT(*) FROM " & schema & ".t3_w")))
+                Find(Of Button)(console, "btnClear").PerformClick()
+                results.Add(Find(Of RichTextBox)(console, "rtbQuery").Text & Find(Of TextBox)(console, "txtSchema").Text)
+                results = results.Select(Function(r) r.Replace(schema, "{s}")).ToList
+            End Sub, Nothing)
+        Assert.Empty(messages)
+        Assert.Equal({"fldid,fldvalue", "PRIMARY", "t3_w_bi", "", "INSERT INTO {s}.t3_w VALUES ()", "Executed!", "ABC",
+                      "TRUNCATE `{s}`.`t3_w`;", "0", ""}, results.ToArray)
+    End Sub
+
+    Private Shared Function Generate(console As Form, action As String) As String
+        Find(Of TabControl)(console, "tcBottom").SelectedIndex = 0
+        Choose(console, "cmbAction", action)
+        Find(Of Button)(console, "btnGenerate").PerformClick()
+        Return Find(Of RichTextBox)(console, "rtbQuery").Text
+    End Function
+
+    <Fact>
+    Public Sub WorkbenchDataOperationsWriteScriptsThatRun()
+        Dim results As New List(Of String)
+        Dim messages = WithCompany("CREATE SCHEMA srv_{c}_prd; CREATE SCHEMA srv_{c}_mst; " &
+            "CREATE TABLE srv_{c}_prd.prd_05_product_unit (fldunitproductid VARCHAR(20), fldunitdsno INT, fldunitproductunit VARCHAR(10)); INSERT INTO srv_{c}_prd.prd_05_product_unit VALUES ('0550-000001', 1, 'PCS'); " &
+            "CREATE TABLE srv_{c}_prd.prd_05_product_barcode (fldbcodeproductid VARCHAR(20), fldbcodedsno INT, fldbcodeunit VARCHAR(10), fldbarcode VARCHAR(20), fldbcodedefault CHAR(1), fldbcodedispsno INT); " &
+            "CREATE TABLE srv_{c}_mst.mst_01_customer (fldid VARCHAR(20), flddebtorclbal DECIMAL(18,3), flddebtordtbal DECIMAL(18,3)); INSERT INTO srv_{c}_mst.mst_01_customer VALUES ('c1', 5, 7); " &
+            "CREATE TABLE srv_{c}_mst.mst_19_branch (fldbranchid VARCHAR(20), fldbranchname VARCHAR(40), fldbranchvalue VARCHAR(10)); INSERT INTO srv_{c}_mst.mst_19_branch VALUES ('B1', 'Main', '0101'), ('B2', 'Second', '0102'); " &
+            "CREATE TABLE def_0000_defaults (fldgroup VARCHAR(10), fldid VARCHAR(10), fldtype VARCHAR(20), flddescription VARCHAR(40), fldvalue VARCHAR(40)); INSERT INTO def_0000_defaults VALUES ('0014', '01', 'Control', 'Sales', '0450-000006')",
+            Sub(console, schema)
+                Dim c As String = schema.Split("_"c)(1)
+                Click(console, "lnklblWB_Font_7")
+                Choose(console, "cmbType", "QRY")
+                Generate(console, "GENERATEBARCODE") : Go(console)
+                results.Add(CStr(Sql("SELECT fldbarcode FROM srv_" & c & "_prd.prd_05_product_barcode")))
+                Generate(console, "INITIALIZEMASTERS") : Go(console)
+                results.Add(CStr(Sql("SELECT CONCAT(flddebtorclbal, '/', flddebtordtbal) FROM srv_" & c & "_mst.mst_01_customer")))
+                Generate(console, "BRANCHCONTROLACCOUNTS") : Go(console)
+                results.Add(CStr(Sql("SELECT GROUP_CONCAT(CONCAT(fldid, ':', fldvalue) ORDER BY fldid) FROM " & schema & ".def_0000_defaults")))
+                Dim masters As String = Generate(console, "DEFAULTMASTERS")
+                results.Add(masters.Split(ControlChars.Lf)(0).Trim.Replace(c, "{c}") & masters.Contains("'General Customer'").ToString)
+            End Sub, Nothing)
+        Assert.Empty(messages)
+        Assert.Equal({"1550000000016", "0.000/0.000", "0101:0450-000006,0102:0450-000006", "USE `srv_{c}_mst`;True"}, results.ToArray)
+    End Sub
+
+    ' New Company asks the control panel (stand-in) for the product's activation record; a product
+    ' with none gets no script. (The script it writes otherwise empties the shared talderex
+    ' tables, so no test runs it.)
+    <Fact>
+    Public Sub NewCompanyWritesNoScriptWithoutAnActivationRecord()
+        Dim text As String = Nothing
+        Dim messages = WithCompany("SELECT 1", Sub(console, schema)
+                                                   Dim own As String = renriZaVariables.galreniaDictionary("productId")
+                                                   renriZaVariables.galreniaDictionary("productId") = schema
+                                                   Try
+                                                       Click(console, "lnklblWB_Font_7")
+                                                       Choose(console, "cmbType", "QRY")
+                                                       text = Generate(console, "NEWCOMPANY") & "|" & Find(Of Label)(console, "lblMessage_SubHead").Text
+                                                   Finally
+                                                       renriZaVariables.galreniaDictionary("productId") = own
+                                                   End Try
+                                               End Sub, Nothing)
+        Assert.Empty(messages)
+        Assert.Equal("NEWCOMPANY|No Active Records!", text)
+    End Sub
+
+End Class
