@@ -272,6 +272,77 @@ Public Class MainWindowTests
         Assert.True(closed)
     End Sub
 
+    ' F7 in the code lookup (employee ID Enter) rebuilds the list located by telephone: the phone is
+    ' the first column, and a double-click returns the code, not the phone. F7 cycles on through
+    ' Mobile and Alias back to None, the plain ledger list (the CodeListSearchKey setting "None").
+    <Fact>
+    Public Sub CodeLookupF7LocatesByTelephoneAndReturnsTheCode()
+        Dim id As String = "W8" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
+        Dim autono As String = (100000 + New Random().Next(800000)).ToString
+        Dim phone As String = "04" & autono
+        Scalar("INSERT INTO srv_01_mst.mst_03_employees (mautono, fldemployeeid, fldemployeename, fldemployeetel, mstatus) VALUES (@p2, @p0, @p1, @p3, 'Active'); " &
+               "INSERT INTO srv_01_mst.mst_03_employees_feature (dautono, fldftremployeeid, fldftruser) VALUES (@p2, @p0, 'ENABLE')", id, "Locate " & id, autono, phone)
+        Dim located As String = Nothing, chosen As String = Nothing, headers As String() = Nothing, ledgerHeaders As String() = Nothing, ledgerListed As New List(Of String)
+        Dim messages As List(Of String)
+        Try
+            messages = RunUi(Sub()
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 PassedActivation()
+                                 Dim setup As Form = ClickMenu(window, "60")
+                                 Dim employeeID = Find(Of TextBox)(setup, "employeeID")
+                                 Dim lookup As lstMasterCodeList = window.lstMasterCodeList1
+                                 Dim grid = Find(Of DataGridView)(lookup, "codeListGrid")
+                                 Dim searchText = Find(Of TextBox)(lookup, "searchText")
+                                 Dim worker = CType(GetType(lstMasterCodeList).GetField("_bw", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(lookup), ComponentModel.BackgroundWorker)
+                                 Dim openList = Sub()
+                                                    employeeID.Text = id.Substring(2)
+                                                    PressKey(employeeID, Keys.Enter)
+                                                    Dim deadline As Date = Now.AddSeconds(30)
+                                                    Do While worker.IsBusy AndAlso Now < deadline
+                                                        Application.DoEvents()
+                                                        Threading.Thread.Sleep(20)
+                                                    Loop
+                                                    Application.DoEvents()
+                                                End Sub
+                                 ' Insert reloads for the text typed (caret at its end)
+                                 Dim reload = Sub()
+                                                  searchText.Text = id.Substring(2)
+                                                  searchText.Select(searchText.TextLength, 0)
+                                                  PressKey(searchText, Keys.Insert)
+                                              End Sub
+                                 openList()
+                                 PressKey(searchText, Keys.F7)
+                                 reload()
+                                 headers = grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).Select(Function(c) c.HeaderText).ToArray
+                                 located = grid.Rows(0).Cells(0).Value & ""
+                                 grid.CurrentCell = grid.Rows(0).Cells(2)
+                                 GetType(DataGridView).GetMethod("OnCellMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New DataGridViewCellMouseEventArgs(2, 0, 1, 1, New MouseEventArgs(MouseButtons.Left, 2, 1, 1, 0))})
+                                 chosen = employeeID.Text
+                                 ' Reopened, F7 four times: Telephone, Mobile, Alias, None
+                                 openList()
+                                 For i As Integer = 1 To 4
+                                     PressKey(searchText, Keys.F7)
+                                 Next
+                                 reload()
+                                 ledgerHeaders = grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).Select(Function(c) c.HeaderText).ToArray
+                                 For Each row As DataRow In CType(grid.DataSource, DataTable).Rows
+                                     ledgerListed.Add(row("fldid") & "")
+                                 Next
+                                 PressKey(grid, Keys.Escape)
+                                 setup.Close()
+                                 window.Dispose()
+                             End Sub)
+        Finally
+            Scalar("DELETE FROM srv_01_mst.mst_03_employees WHERE fldemployeeid = @p0; DELETE FROM srv_01_mst.mst_03_employees_feature WHERE fldftremployeeid = @p0", id)
+        End Try
+        Assert.Empty(messages)
+        Assert.Equal({"Locate", "Code", "Name", "Balance"}, headers)
+        Assert.Equal(phone, located)
+        Assert.Equal(id, chosen)
+        Assert.Equal({"Code", "Name", "Balance"}, ledgerHeaders)
+        Assert.Equal({id}, ledgerListed)
+    End Sub
+
     <Fact>
     Public Sub ReportIsViewedInTheFormOrPrinted()
         Dim report As String = Path.Combine(Path.GetTempPath, "mainwindow_report.rpt")

@@ -182,8 +182,8 @@ Public Class lstMasterCodeList
                             Select Case listType
                                 Case "CodeListProduct"
                                 Case "CodeListProductStore"
-                                ' CodeList selects its fields as fldlocate, fldid, fldname, fldclbal, as the ledger list does.
-                                Case "CodeList", "CodeListLedger"
+                                ' CodeList and CodeListLocate select their fields as fldlocate, fldid, fldname, fldclbal, as the ledger list does.
+                                Case "CodeList", "CodeListLedger", "CodeListLocate"
                                 Case Else
                                     ' For the other list types the column's data field is taken by
                                     ' position from dFieldList. dFieldList therefore needs at
@@ -685,12 +685,13 @@ Public Class lstMasterCodeList
                 End Select
 
                 Select Case dbFld
-                    ' This join must be added to selStr before the WHERE clause is built below.
+                    ' This join must be added to selStr before the WHERE clause is built below. It joins on
+                    ' the id, field 1 in Locate mode where field 0 holds the locate column.
                     Case "03"
                         Dim join_q As String = String.Empty
                         join_q = String.Format(" LEFT JOIN {0}_feature ftr ON {1} = ftr.fldftremployeeid", _
                                                dest_tblName, _
-                                               dest_fldList.Split(",")(0))
+                                               dest_fldList.Split(",")(If(listType = "CodeListLocate", 1, 0)))
                         selStr += join_q
                 End Select
 
@@ -920,9 +921,9 @@ Public Class lstMasterCodeList
             Select Case e.Button
                 Case MouseButtons.Left
                     Dim masterid As String = String.Empty
-                    ' A left double-click returns column 0 of the selected row for every list
-                    ' type; a hidden grid or one with no selection returns an empty code.
-                    If dgt.Visible AndAlso dgt.SelectedRows.Count > 0 Then masterid = dgt.Rows(dgt.SelectedRows(0).Index).Cells(0).Value
+                    ' A left double-click returns column 0 of the selected row (column 1, the id, in
+                    ' Locate mode, as Enter does); a hidden grid or one with no selection returns an empty code.
+                    If dgt.Visible AndAlso dgt.SelectedRows.Count > 0 Then masterid = dgt.Rows(dgt.SelectedRows(0).Index).Cells(If(listType = "CodeListLocate", 1, 0)).Value
                     assignIdControl(masterid)
                 Case MouseButtons.Right
                     ' A right double-click passes the clicked cell's text to the main form's
