@@ -17,13 +17,10 @@ Public Class UserSetupTests
         End Using
     End Function
 
-    ' Employees to give user IDs to, in the employee tables as Update Database builds them:
+    ' Employees to give user IDs to:
     ' E9141 may be a user, E9142 may not (fldftruser DISABLE).
     Private Shared Sub MakeEmployees()
-        Scalar("CREATE TABLE IF NOT EXISTS srv_01_mst.mst_03_employees (`mautono` int(11) unsigned NOT NULL DEFAULT 1, `fldemployeeid` varchar(12) NOT NULL, `fldemployeename` varchar(100) DEFAULT NULL, `mcounter` varchar(2) DEFAULT NULL, UNIQUE KEY `id_unique` (`fldemployeeid`), UNIQUE KEY `mautono_UNIQUE` (`mautono`));" &
-               "ALTER TABLE srv_01_mst.mst_03_employees ADD COLUMN IF NOT EXISTS `mstatus` varchar(8) NOT NULL DEFAULT 'Active';" &
-               "CREATE TABLE IF NOT EXISTS srv_01_mst.mst_03_employees_feature (`dautono` int(11) unsigned NOT NULL DEFAULT '0', `fldftremployeeid` varchar(12) NOT NULL, `fldftrsales` varchar(7) NOT NULL DEFAULT 'DISABLE', `fldftruser` varchar(7) NOT NULL DEFAULT 'DISABLE', `fldftrconfig` varchar(7) NOT NULL DEFAULT 'DISABLE', UNIQUE KEY `id_unique` (`fldftremployeeid`), UNIQUE KEY `dautono_UNIQUE` (`dautono`));" &
-               "REPLACE INTO srv_01_mst.mst_03_employees (mautono, fldemployeeid, fldemployeename, mstatus) VALUES (9141, 'E9141', 'Tess Tester', 'Active'), (9142, 'E9142', 'Nora Nouser', 'Active');" &
+        Scalar("REPLACE INTO srv_01_mst.mst_03_employees (mautono, fldemployeeid, fldemployeename, mstatus) VALUES (9141, 'E9141', 'Tess Tester', 'Active'), (9142, 'E9142', 'Nora Nouser', 'Active');" &
                "REPLACE INTO srv_01_mst.mst_03_employees_feature (dautono, fldftremployeeid, fldftruser) VALUES (9141, 'E9141', 'ENABLE'), (9142, 'E9142', 'DISABLE');")
     End Sub
 

@@ -2816,6 +2816,10 @@ CREATE TABLE IF NOT EXISTS srv_01_acc.`acc_94_agingopening_det` (  `dtno` varcha
 -- in the form of the step's own notes table (trd_t1_salesinvoice_not).
 CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_20_salesinvoice_not` (`nTno` char(15) NOT NULL, `note1` varchar(100) DEFAULT NULL, `note2` varchar(100) DEFAULT NULL, `note3` varchar(100) DEFAULT NULL, `nPrint` char(1) DEFAULT NULL, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `dautono` int(11) unsigned NOT NULL DEFAULT '1', UNIQUE KEY `dautono_UNIQUE` (`dautono`), UNIQUE KEY `ntno_UNIQUE` (`nTno`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
 
+-- The employees' feature rows (user and sales rights) that the 02_20220201 mst step creates and
+-- that the code lookup and the user setup read with the employees.
+CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_03_employees_feature` ( `dautono` int(11) unsigned NOT NULL DEFAULT '0', `fldftremployeeid` varchar(12) NOT NULL, `fldftrsales` varchar(7) NOT NULL DEFAULT 'DISABLE', `fldftruser` varchar(7) NOT NULL DEFAULT 'DISABLE', `fldftrconfig` varchar(7) NOT NULL DEFAULT 'DISABLE', `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, UNIQUE KEY `id_unique` (`fldftremployeeid`) USING BTREE, UNIQUE KEY `dautono_UNIQUE` (`dautono`), KEY `ind_sales` (`fldftrsales`) USING BTREE, KEY `ind_user` (`fldftruser`) USING BTREE ) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+
 -- ---------------------------------------------------------------- web set
 -- The remote set (prefix web, databaseHost) is kept on this server in the form of the srv set:
 -- each srv table that has no web copy yet is made LIKE it, with its rows (the settings seeds of
