@@ -18,11 +18,12 @@ if ! listening 8642; then
   for i in $(seq 30); do listening 8642 && break; sleep 1; done
 fi
 bash "$here/stubs/mail/start-mail.sh"
-# The program's folders (RootPath is the folder of the running exe): tools, backups, and the
-# database tools under ServerPathDBS\bin with the backup certificate (SSLKey).
+# The program's folders (RootPath is the folder of the running exe): tools (with the Scripts folder
+# that the workbench writes to), backups, and the database tools under ServerPathDBS\bin with the
+# backup certificate (SSLKey).
 # The program lower-cases some of these paths, so bin/debug names the same folder as bin/Debug.
 for root in "$here/003_IPSupport/src/bin/Debug" "$here/tests/bin/Debug"; do
-  mkdir -p "$root"/{tools,backup,server,dbs/bin}
+  mkdir -p "$root"/{tools/Scripts,backup,server,dbs/bin}
   [ -L "$root/../debug" ] || { rm -rf "$root/../debug"; ln -s Debug "$root/../debug"; }
   for tool in mysqldump mysql openssl; do ln -sf "$(command -v $tool)" "$root/dbs/bin/$tool.exe"; done
   if [ ! -f "$root/talderexssl.pem" ]; then
