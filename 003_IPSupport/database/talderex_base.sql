@@ -5,6 +5,7 @@
 -- those steps answer "Duplicate column", which the tool logs as no error. Run after talderex.sql
 -- (mysql -uroot < talderex_base.sql); every statement may run again. The tables are written for
 -- the srv set (this machine's database); the web set (the remote one) is copied from it at the end.
+-- A table of the same form as one before it is made LIKE that one.
 
 -- ---------------------------------------------------------------- srv set
 
@@ -36,62 +37,8 @@ CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_40_paymentvoucher_det` (
   KEY `ind_dtno` (`dtno`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_41_receiptvoucher_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dledger` varchar(100) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_42_journalvoucher_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dledger` varchar(100) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_41_receiptvoucher_det` LIKE `srv_01_acc`.`acc_40_paymentvoucher_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_42_journalvoucher_det` LIKE `srv_01_acc`.`acc_40_paymentvoucher_det`;
 CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_43_accountsopening_det` (
   `dautono` int(11) unsigned NOT NULL DEFAULT 1,
   `dtno` varchar(20) NOT NULL DEFAULT '',
@@ -146,33 +93,7 @@ CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_44_oppdcpayment_det` (
   KEY `ind_dtno` (`dtno`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_45_oppdcreceipt_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_45_oppdcreceipt_det` LIKE `srv_01_acc`.`acc_44_oppdcpayment_det`;
 CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_46_pdcpaiddeposit_det` (
   `dautono` int(11) unsigned NOT NULL DEFAULT 1,
   `dtno` varchar(20) NOT NULL DEFAULT '',
@@ -200,195 +121,13 @@ CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_46_pdcpaiddeposit_det` (
   KEY `ind_dtno` (`dtno`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_47_pdcpaidhold_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_48_pdcpaidcancel_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_49_pdcpaidreturn_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_50_pdcrecddeposit_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_51_pdcrecdhold_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_52_pdcrecdcancel_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_53_pdcrecdreturn_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_47_pdcpaidhold_det` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_48_pdcpaidcancel_det` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_49_pdcpaidreturn_det` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_50_pdcrecddeposit_det` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_51_pdcrecdhold_det` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_52_pdcrecdcancel_det` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_53_pdcrecdreturn_det` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_det`;
 CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_55_paymentvoucher_det` (
   `dautono` int(11) unsigned NOT NULL DEFAULT 1,
   `dtno` varchar(20) NOT NULL DEFAULT '',
@@ -419,36 +158,7 @@ CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_55_paymentvoucher_det` (
   KEY `ind_dtno` (`dtno`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_56_receiptvoucher_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dmino` varchar(20) NOT NULL DEFAULT '',
-  `dmdate` date NOT NULL DEFAULT '2000-01-01',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `drno` varchar(100) NOT NULL DEFAULT '',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_56_receiptvoucher_det` LIKE `srv_01_acc`.`acc_55_paymentvoucher_det`;
 CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_57_salesvoucher_det` (
   `dautono` int(11) unsigned NOT NULL DEFAULT 1,
   `dtno` varchar(20) NOT NULL DEFAULT '',
@@ -577,69 +287,8 @@ CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_63_debitnote_mst` (
   KEY `ind_date` (`mdate`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_64_creditnote_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `vunit` varchar(100) NOT NULL DEFAULT '',
-  `vexpl` varchar(100) NOT NULL DEFAULT '',
-  `vqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `vqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `vgamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `dispvsno` smallint(6) NOT NULL DEFAULT 0,
-  `vrate` decimal(13,4) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_64_creditnote_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_64_creditnote_det` LIKE `srv_01_acc`.`acc_63_debitnote_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_64_creditnote_mst` LIKE `srv_01_acc`.`acc_63_debitnote_mst`;
 CREATE TABLE IF NOT EXISTS `srv_01_doc`.`doc_79_payment_mst` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `mtno` varchar(20) NOT NULL DEFAULT '',
@@ -670,36 +319,7 @@ CREATE TABLE IF NOT EXISTS `srv_01_doc`.`doc_79_payment_mst` (
   KEY `ind_date` (`mdate`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_doc`.`doc_80_receipt_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `macc` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_doc`.`doc_80_receipt_mst` LIKE `srv_01_doc`.`doc_79_payment_mst`;
 CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_01_debtors` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `deb` decimal(13,4) NOT NULL DEFAULT 0,
@@ -712,30 +332,8 @@ CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_01_debtors` (
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_02_creditors` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `vdat` varchar(100) NOT NULL DEFAULT '',
-  `dat` varchar(100) NOT NULL DEFAULT '',
-  `tno` varchar(20) NOT NULL DEFAULT '',
-  `tsno` smallint(6) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`)
-) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_03_employees` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `vdat` varchar(100) NOT NULL DEFAULT '',
-  `dat` varchar(100) NOT NULL DEFAULT '',
-  `tno` varchar(20) NOT NULL DEFAULT '',
-  `tsno` smallint(6) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`)
-) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_02_creditors` LIKE `srv_01_mjl`.`mjl_01_debtors`;
+CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_03_employees` LIKE `srv_01_mjl`.`mjl_01_debtors`;
 CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_04_dateledger` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `deb` decimal(13,4) NOT NULL DEFAULT 0,
@@ -744,18 +342,7 @@ CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_04_dateledger` (
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_04_generalledger` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `vdat` varchar(100) NOT NULL DEFAULT '',
-  `dat` varchar(100) NOT NULL DEFAULT '',
-  `tno` varchar(20) NOT NULL DEFAULT '',
-  `tsno` smallint(6) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`)
-) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_04_generalledger` LIKE `srv_01_mjl`.`mjl_01_debtors`;
 CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_01_customer` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `mstatus` varchar(8) NOT NULL DEFAULT 'Active',
@@ -823,14 +410,7 @@ CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_06_group` (
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_10_location` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mstatus` varchar(8) NOT NULL DEFAULT 'Active',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`)
-) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_10_location` LIKE `srv_01_mst`.`mst_06_group`;
 CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_05_product` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `mstatus` varchar(8) NOT NULL DEFAULT 'Active',
@@ -861,14 +441,7 @@ CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_05_product_unit` (
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_07_productgroup` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mstatus` varchar(8) NOT NULL DEFAULT 'Active',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`)
-) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_07_productgroup` LIKE `srv_01_mst`.`mst_06_group`;
 CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_08_stores` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `mstatus` varchar(8) NOT NULL DEFAULT 'Active',
@@ -878,14 +451,7 @@ CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_08_stores` (
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_09_productbrand` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mstatus` varchar(8) NOT NULL DEFAULT 'Active',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`)
-) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_09_productbrand` LIKE `srv_01_mst`.`mst_06_group`;
 CREATE TABLE IF NOT EXISTS `srv_01_rst`.`rst_75_invoice_det` (
   `dautono` int(11) unsigned NOT NULL DEFAULT 1,
   `dtno` varchar(20) NOT NULL DEFAULT '',
@@ -948,14 +514,7 @@ CREATE TABLE IF NOT EXISTS `srv_01_rst`.`rst_75_invoice_mst` (
   KEY `ind_date` (`mdate`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_svc`.`svc_j5_jobtype` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mstatus` varchar(8) NOT NULL DEFAULT 'Active',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`)
-) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+CREATE TABLE IF NOT EXISTS `srv_01_svc`.`svc_j5_jobtype` LIKE `srv_01_mst`.`mst_06_group`;
 CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_20_salesinvoice_det` (
   `dautono` int(11) unsigned NOT NULL DEFAULT 1,
   `dtno` varchar(20) NOT NULL DEFAULT '',
@@ -1137,64 +696,8 @@ CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_22_purchaseinvoice_mst` (
   KEY `ind_date` (`mdate`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_23_purchasereturn_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_23_purchasereturn_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mitemdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mtaxable` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_23_purchasereturn_det` LIKE `srv_01_trd`.`trd_21_salesreturn_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_23_purchasereturn_mst` LIKE `srv_01_trd`.`trd_22_purchaseinvoice_mst`;
 CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_24_posinvoice_det` (
   `dautono` int(11) unsigned NOT NULL DEFAULT 1,
   `dtno` varchar(20) NOT NULL DEFAULT '',
@@ -1256,36 +759,7 @@ CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_24_posinvoice_mst` (
   KEY `ind_date` (`mdate`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_25_quotation_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpacking` varchar(100) NOT NULL DEFAULT '',
-  `ttno` varchar(20) NOT NULL DEFAULT '',
-  `tsno` smallint(6) NOT NULL DEFAULT 0,
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_25_quotation_det` LIKE `srv_01_trd`.`trd_24_posinvoice_det`;
 CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_25_quotation_mst` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `mtno` varchar(20) NOT NULL DEFAULT '',
@@ -1316,126 +790,10 @@ CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_25_quotation_mst` (
   KEY `ind_date` (`mdate`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_26_orderconfirm_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpacking` varchar(100) NOT NULL DEFAULT '',
-  `ttno` varchar(20) NOT NULL DEFAULT '',
-  `tsno` smallint(6) NOT NULL DEFAULT 0,
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_26_orderconfirm_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mitemdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_27_deliverynote_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpacking` varchar(100) NOT NULL DEFAULT '',
-  `ttno` varchar(20) NOT NULL DEFAULT '',
-  `tsno` smallint(6) NOT NULL DEFAULT 0,
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_27_deliverynote_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mitemdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_26_orderconfirm_det` LIKE `srv_01_trd`.`trd_24_posinvoice_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_26_orderconfirm_mst` LIKE `srv_01_trd`.`trd_25_quotation_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_27_deliverynote_det` LIKE `srv_01_trd`.`trd_24_posinvoice_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_27_deliverynote_mst` LIKE `srv_01_trd`.`trd_25_quotation_mst`;
 CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_28_quotationrequest_det` (
   `dautono` int(11) unsigned NOT NULL DEFAULT 1,
   `dtno` varchar(20) NOT NULL DEFAULT '',
@@ -1463,144 +821,11 @@ CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_28_quotationrequest_det` (
   KEY `ind_dtno` (`dtno`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_29_purchaseorder_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_29_purchaseorder_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mitemdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_30_stocktransfer_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_31_stockupdate_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_32_stockopening_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_29_purchaseorder_det` LIKE `srv_01_trd`.`trd_21_salesreturn_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_29_purchaseorder_mst` LIKE `srv_01_trd`.`trd_25_quotation_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_30_stocktransfer_det` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_31_stockupdate_det` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_32_stockopening_det` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_det`;
 CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_68_booking_acc` (
   `dautono` int(11) unsigned NOT NULL DEFAULT 1,
   `dtno` varchar(20) NOT NULL DEFAULT '',
@@ -1629,33 +854,7 @@ CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_68_booking_acc` (
   KEY `ind_dtno` (`dtno`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_68_booking_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_68_booking_det` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_det`;
 CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_68_booking_mst` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `mtno` varchar(20) NOT NULL DEFAULT '',
@@ -1791,114 +990,10 @@ CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_69_delivery_mst` (
   KEY `ind_mledger` (`mtno`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_89_packing_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_90_material_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_91_master_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_92_tailor_det` (
-  `dautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `dtno` varchar(20) NOT NULL DEFAULT '',
-  `dsno` smallint(6) NOT NULL DEFAULT 0,
-  `ddate` date NOT NULL DEFAULT '2000-01-01',
-  `dpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `dispsno` smallint(6) NOT NULL DEFAULT 0,
-  `dino` varchar(20) NOT NULL DEFAULT '',
-  `dlcode` varchar(100) NOT NULL DEFAULT '',
-  `decode` varchar(100) NOT NULL DEFAULT '',
-  `dexpl` varchar(100) NOT NULL DEFAULT '',
-  `dunit` varchar(100) NOT NULL DEFAULT '',
-  `dqty` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `ddiscount` smallint(6) NOT NULL DEFAULT 0,
-  `dqtyvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `dqtyvatamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `damt` decimal(13,4) NOT NULL DEFAULT 0,
-  `deb` decimal(13,4) NOT NULL DEFAULT 0,
-  `crd` decimal(13,4) NOT NULL DEFAULT 0,
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  PRIMARY KEY `det_UNIQUE` (`dtno`,`dsno`,`ddate`) USING BTREE,
-  UNIQUE KEY `dautono_UNIQUE` (`dautono`,`ddate`),
-  KEY `ind_dtno` (`dtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_89_packing_det` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_90_material_det` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_91_master_det` LIKE `srv_01_acc`.`acc_44_oppdcpayment_det`;
+CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_92_tailor_det` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_det`;
 CREATE TABLE IF NOT EXISTS `srv_01_13616`.`13616_72_delivery_mst` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `mtno` varchar(20) NOT NULL DEFAULT '',
@@ -1930,68 +1025,8 @@ CREATE TABLE IF NOT EXISTS `srv_01_13616`.`13616_72_delivery_mst` (
   KEY `ind_delnofull` (`mtno`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_13616`.`13616_73_invoice_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE,
-  KEY `ind_notefull` (`mtno`) USING BTREE,
-  KEY `ind_delnofull` (`mtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_13616`.`13616_74_quotation_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE,
-  KEY `ind_notefull` (`mtno`) USING BTREE,
-  KEY `ind_delnofull` (`mtno`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_13616`.`13616_73_invoice_mst` LIKE `srv_01_13616`.`13616_72_delivery_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_13616`.`13616_74_quotation_mst` LIKE `srv_01_13616`.`13616_72_delivery_mst`;
 CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_24h_posinvoicehold_det` (
   `dautono` int(11) unsigned NOT NULL DEFAULT 1,
   `dtno` varchar(20) NOT NULL DEFAULT '',
@@ -2056,35 +1091,7 @@ CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_40_paymentvoucher_mst` (
   KEY `ind_date` (`mdate`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_41_receiptvoucher_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_41_receiptvoucher_mst` LIKE `srv_01_acc`.`acc_40_paymentvoucher_mst`;
 CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_42_journalvoucher_mst` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `mtno` varchar(20) NOT NULL DEFAULT '',
@@ -2144,64 +1151,8 @@ CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_43_accountsopening_mst` (
   KEY `ind_date` (`mdate`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_44_oppdcpayment_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_45_oppdcreceipt_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_44_oppdcpayment_mst` LIKE `srv_01_acc`.`acc_42_journalvoucher_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_45_oppdcreceipt_mst` LIKE `srv_01_acc`.`acc_42_journalvoucher_mst`;
 CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_46_pdcpaiddeposit_mst` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `mtno` varchar(20) NOT NULL DEFAULT '',
@@ -2231,209 +1182,13 @@ CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_46_pdcpaiddeposit_mst` (
   KEY `ind_date` (`mdate`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_47_pdcpaidhold_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_48_pdcpaidcancel_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_49_pdcpaidreturn_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_50_pdcrecddeposit_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_51_pdcrecdhold_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_52_pdcrecdcancel_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_53_pdcrecdreturn_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_47_pdcpaidhold_mst` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_48_pdcpaidcancel_mst` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_49_pdcpaidreturn_mst` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_50_pdcrecddeposit_mst` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_51_pdcrecdhold_mst` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_52_pdcrecdcancel_mst` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_53_pdcrecdreturn_mst` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_mst`;
 CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_55_paymentvoucher_mst` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `mtno` varchar(20) NOT NULL DEFAULT '',
@@ -2463,267 +1218,15 @@ CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_55_paymentvoucher_mst` (
   KEY `ind_date` (`mdate`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_56_receiptvoucher_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_89_packing_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_90_material_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_91_master_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_92_tailor_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_28_quotationrequest_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_30_stocktransfer_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_31_stockupdate_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_32_stockopening_mst` (
-  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
-  `mtno` varchar(20) NOT NULL DEFAULT '',
-  `mdate` date NOT NULL DEFAULT '2000-01-01',
-  `mpost` varchar(6) NOT NULL DEFAULT 'Post',
-  `mino` varchar(20) NOT NULL DEFAULT '',
-  `mamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mdisc` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatamount` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatitem` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatpercent` decimal(13,4) NOT NULL DEFAULT 0,
-  `mramt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mnamt` decimal(13,4) NOT NULL DEFAULT 0,
-  `mvatinclusive` varchar(100) NOT NULL DEFAULT '',
-  `mcash` varchar(100) NOT NULL DEFAULT '',
-  `mtype` varchar(100) NOT NULL DEFAULT '',
-  `mnote` varchar(100) NOT NULL DEFAULT '',
-  `mcounter` char(2) NOT NULL DEFAULT '50',
-  `muser` varchar(100) NOT NULL DEFAULT '',
-  `mcode` varchar(100) NOT NULL DEFAULT '',
-  `mlpono` varchar(20) NOT NULL DEFAULT '',
-  `scode` varchar(100) NOT NULL DEFAULT '',
-  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
-  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
-  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
-  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
-  KEY `ind_date` (`mdate`) USING BTREE
-) ENGINE=InnoDB DEFAULT CHARSET=utf8
-PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_56_receiptvoucher_mst` LIKE `srv_01_acc`.`acc_55_paymentvoucher_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_89_packing_mst` LIKE `srv_01_acc`.`acc_42_journalvoucher_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_90_material_mst` LIKE `srv_01_acc`.`acc_42_journalvoucher_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_91_master_mst` LIKE `srv_01_acc`.`acc_42_journalvoucher_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_92_tailor_mst` LIKE `srv_01_acc`.`acc_42_journalvoucher_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_28_quotationrequest_mst` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_30_stocktransfer_mst` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_31_stockupdate_mst` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_32_stockopening_mst` LIKE `srv_01_acc`.`acc_46_pdcpaiddeposit_mst`;
 CREATE TABLE IF NOT EXISTS `srv_01_txt`.`txt_68_voucher_acc` (
   `dautono` int(11) unsigned NOT NULL DEFAULT 1,
   `dtno` varchar(20) NOT NULL DEFAULT '',
