@@ -203,64 +203,72 @@ Public Class MainWindowTests
     End Sub
 
     ' The code lookup as a module form reaches it (talderexDatabaseTools.masterDetails with its list,
-    ' here talderexSetup's employee ID Enter): the codes matching the typed text are searched in
-    ' the background and bound to the list's columns, Enter on a row puts the chosen code into the
-    ' employee ID, whose own Enter then finds the employee's name, and Esc closes the list.
-    <Fact>
-    Public Sub CodeLookupSearchesInTheBackgroundAndReturnsTheChosenCode()
-        Dim id As String = "W8" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
+    ' here talderexSetup's employee ID Enter, menu 60), for an employee of the test's own in the
+    ' tables the lookup reads. The work gets the setup form, its employee ID, the lookup, its grid
+    ' and openList, which types a part of the code, presses Enter and waits for the background
+    ' search. The employee is removed after.
+    Private Function WithEmployeeLookup(id As String, name As String, phone As String, work As Action(Of Form, TextBox, lstMasterCodeList, DataGridView, Action)) As List(Of String)
         Dim autono As String = (100000 + New Random().Next(800000)).ToString
-        Scalar("INSERT INTO srv_01_mst.mst_03_employees (mautono, fldemployeeid, fldemployeename, mstatus) VALUES (@p2, @p0, @p1, 'Active'); " &
-               "INSERT INTO srv_01_mst.mst_03_employees_feature (dautono, fldftremployeeid, fldftruser) VALUES (@p2, @p0, 'ENABLE')", id, "Lookup " & id, autono)
-        Dim listed As New List(Of String), search, chosen, name As String, headers As String() = Nothing, shown, closed, closedOnChoice As Boolean
-        Dim messages As List(Of String)
+        Scalar("INSERT INTO srv_01_mst.mst_03_employees (mautono, fldemployeeid, fldemployeename, fldemployeetel, mstatus) VALUES (@p2, @p0, @p1, @p3, 'Active'); " &
+               "INSERT INTO srv_01_mst.mst_03_employees_feature (dautono, fldftremployeeid, fldftruser) VALUES (@p2, @p0, 'ENABLE')", id, name, autono, phone)
         Try
-            messages = RunUi(Sub()
-                                 Dim window As talderexMdiParent = MainWindow.Open()
-                                 PassedActivation()
-                                 Dim setup As Form = ClickMenu(window, "60")
-                                 Dim employeeID = Find(Of TextBox)(setup, "employeeID")
-                                 Dim lookup As lstMasterCodeList = window.lstMasterCodeList1
-                                 Dim grid = Find(Of DataGridView)(lookup, "codeListGrid")
-                                 Dim worker = CType(GetType(lstMasterCodeList).GetField("_bw", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(lookup), ComponentModel.BackgroundWorker)
-                                 ' A part of the name typed in the employee ID field, then Enter
-                                 Dim openList = Sub()
-                                                    employeeID.Text = id.Substring(2)
-                                                    PressKey(employeeID, Keys.Enter)
-                                                    Dim deadline As Date = Now.AddSeconds(30)
-                                                    Do While worker.IsBusy AndAlso Now < deadline
-                                                        Application.DoEvents()
-                                                        Threading.Thread.Sleep(20)
-                                                    Loop
+            Return RunUi(Sub()
+                             Dim window As talderexMdiParent = MainWindow.Open()
+                             PassedActivation()
+                             Dim setup As Form = ClickMenu(window, "60")
+                             Dim employeeID = Find(Of TextBox)(setup, "employeeID")
+                             Dim lookup As lstMasterCodeList = window.lstMasterCodeList1
+                             Dim worker = CType(GetType(lstMasterCodeList).GetField("_bw", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(lookup), ComponentModel.BackgroundWorker)
+                             Dim openList = Sub()
+                                                employeeID.Text = id.Substring(2)
+                                                PressKey(employeeID, Keys.Enter)
+                                                Dim deadline As Date = Now.AddSeconds(30)
+                                                Do While worker.IsBusy AndAlso Now < deadline
                                                     Application.DoEvents()
-                                                End Sub
-                                 openList()
-                                 shown = lookup.Visible
-                                 search = Find(Of TextBox)(lookup, "searchText").Text
-                                 For Each row As DataRow In CType(grid.DataSource, DataTable).Rows
-                                     listed.Add(row("fldid") & "")
-                                 Next
-                                 headers = grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).Select(Function(c) c.HeaderText).ToArray
-                                 ' F2 (the table toggle, off for a master's list) leaves the list as it is
-                                 PressKey(Find(Of TextBox)(lookup, "searchText"), Keys.F2)
-                                 ' The row clicked and chosen with Enter
-                                 grid.CurrentCell = grid.Rows(0).Cells(2)
-                                 PressKey(grid, Keys.Enter)
-                                 chosen = employeeID.Text
-                                 closedOnChoice = Not lookup.Visible
-                                 PressKey(employeeID, Keys.Enter)
-                                 name = Find(Of TextBox)(setup, "employeeName").Text
-                                 ' Opened again and left with Esc
-                                 openList()
-                                 Dim reopened As Boolean = lookup.Visible
-                                 PressKey(grid, Keys.Escape)
-                                 closed = reopened AndAlso Not lookup.Visible
-                                 setup.Close()
-                                 window.Dispose()
-                             End Sub)
+                                                    Threading.Thread.Sleep(20)
+                                                Loop
+                                                Application.DoEvents()
+                                            End Sub
+                             work(setup, employeeID, lookup, Find(Of DataGridView)(lookup, "codeListGrid"), openList)
+                             setup.Close()
+                             window.Dispose()
+                         End Sub)
         Finally
             Scalar("DELETE FROM srv_01_mst.mst_03_employees WHERE fldemployeeid = @p0; DELETE FROM srv_01_mst.mst_03_employees_feature WHERE fldftremployeeid = @p0", id)
         End Try
+    End Function
+
+    ' The codes matching the typed text are searched in the background and bound to the list's
+    ' columns, Enter on a row puts the chosen code into the employee ID, whose own Enter then finds
+    ' the employee's name, and Esc closes the list.
+    <Fact>
+    Public Sub CodeLookupSearchesInTheBackgroundAndReturnsTheChosenCode()
+        Dim id As String = "W8" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
+        Dim listed As New List(Of String), search, chosen, name As String, headers As String() = Nothing, shown, closed, closedOnChoice As Boolean
+        Dim messages As List(Of String) = WithEmployeeLookup(id, "Lookup " & id, "",
+            Sub(setup, employeeID, lookup, grid, openList)
+                openList()
+                shown = lookup.Visible
+                search = Find(Of TextBox)(lookup, "searchText").Text
+                For Each row As DataRow In CType(grid.DataSource, DataTable).Rows
+                    listed.Add(row("fldid") & "")
+                Next
+                headers = grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).Select(Function(c) c.HeaderText).ToArray
+                ' F2 (the table toggle, off for a master's list) leaves the list as it is
+                PressKey(Find(Of TextBox)(lookup, "searchText"), Keys.F2)
+                ' The row clicked and chosen with Enter
+                grid.CurrentCell = grid.Rows(0).Cells(2)
+                PressKey(grid, Keys.Enter)
+                chosen = employeeID.Text
+                closedOnChoice = Not lookup.Visible
+                PressKey(employeeID, Keys.Enter)
+                name = Find(Of TextBox)(setup, "employeeName").Text
+                ' Opened again and left with Esc
+                openList()
+                Dim reopened As Boolean = lookup.Visible
+                PressKey(grid, Keys.Escape)
+                closed = reopened AndAlso Not lookup.Visible
+            End Sub)
         Assert.Empty(messages)
         Assert.True(shown)
         Assert.Equal(id.Substring(2), search)
@@ -272,69 +280,43 @@ Public Class MainWindowTests
         Assert.True(closed)
     End Sub
 
-    ' F7 in the code lookup (employee ID Enter) rebuilds the list located by telephone: the phone is
-    ' the first column, and a double-click returns the code, not the phone. F7 cycles on through
-    ' Mobile and Alias back to None, the plain ledger list (the CodeListSearchKey setting "None").
+    ' F7 in the code lookup rebuilds the list located by telephone: the phone is the first column,
+    ' and a double-click returns the code, not the phone. F7 cycles on through Mobile and Alias
+    ' back to None, the plain ledger list (the CodeListSearchKey setting "None").
     <Fact>
     Public Sub CodeLookupF7LocatesByTelephoneAndReturnsTheCode()
         Dim id As String = "W8" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
-        Dim autono As String = (100000 + New Random().Next(800000)).ToString
-        Dim phone As String = "04" & autono
-        Scalar("INSERT INTO srv_01_mst.mst_03_employees (mautono, fldemployeeid, fldemployeename, fldemployeetel, mstatus) VALUES (@p2, @p0, @p1, @p3, 'Active'); " &
-               "INSERT INTO srv_01_mst.mst_03_employees_feature (dautono, fldftremployeeid, fldftruser) VALUES (@p2, @p0, 'ENABLE')", id, "Locate " & id, autono, phone)
+        Dim phone As String = "04" & (100000 + New Random().Next(800000)).ToString
         Dim located As String = Nothing, chosen As String = Nothing, headers As String() = Nothing, ledgerHeaders As String() = Nothing, ledgerListed As New List(Of String)
-        Dim messages As List(Of String)
-        Try
-            messages = RunUi(Sub()
-                                 Dim window As talderexMdiParent = MainWindow.Open()
-                                 PassedActivation()
-                                 Dim setup As Form = ClickMenu(window, "60")
-                                 Dim employeeID = Find(Of TextBox)(setup, "employeeID")
-                                 Dim lookup As lstMasterCodeList = window.lstMasterCodeList1
-                                 Dim grid = Find(Of DataGridView)(lookup, "codeListGrid")
-                                 Dim searchText = Find(Of TextBox)(lookup, "searchText")
-                                 Dim worker = CType(GetType(lstMasterCodeList).GetField("_bw", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(lookup), ComponentModel.BackgroundWorker)
-                                 Dim openList = Sub()
-                                                    employeeID.Text = id.Substring(2)
-                                                    PressKey(employeeID, Keys.Enter)
-                                                    Dim deadline As Date = Now.AddSeconds(30)
-                                                    Do While worker.IsBusy AndAlso Now < deadline
-                                                        Application.DoEvents()
-                                                        Threading.Thread.Sleep(20)
-                                                    Loop
-                                                    Application.DoEvents()
-                                                End Sub
-                                 ' Insert reloads for the text typed (caret at its end)
-                                 Dim reload = Sub()
-                                                  searchText.Text = id.Substring(2)
-                                                  searchText.Select(searchText.TextLength, 0)
-                                                  PressKey(searchText, Keys.Insert)
-                                              End Sub
-                                 openList()
-                                 PressKey(searchText, Keys.F7)
-                                 reload()
-                                 headers = grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).Select(Function(c) c.HeaderText).ToArray
-                                 located = grid.Rows(0).Cells(0).Value & ""
-                                 grid.CurrentCell = grid.Rows(0).Cells(2)
-                                 GetType(DataGridView).GetMethod("OnCellMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New DataGridViewCellMouseEventArgs(2, 0, 1, 1, New MouseEventArgs(MouseButtons.Left, 2, 1, 1, 0))})
-                                 chosen = employeeID.Text
-                                 ' Reopened, F7 four times: Telephone, Mobile, Alias, None
-                                 openList()
-                                 For i As Integer = 1 To 4
-                                     PressKey(searchText, Keys.F7)
-                                 Next
-                                 reload()
-                                 ledgerHeaders = grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).Select(Function(c) c.HeaderText).ToArray
-                                 For Each row As DataRow In CType(grid.DataSource, DataTable).Rows
-                                     ledgerListed.Add(row("fldid") & "")
-                                 Next
-                                 PressKey(grid, Keys.Escape)
-                                 setup.Close()
-                                 window.Dispose()
-                             End Sub)
-        Finally
-            Scalar("DELETE FROM srv_01_mst.mst_03_employees WHERE fldemployeeid = @p0; DELETE FROM srv_01_mst.mst_03_employees_feature WHERE fldftremployeeid = @p0", id)
-        End Try
+        Dim messages As List(Of String) = WithEmployeeLookup(id, "Locate " & id, phone,
+            Sub(setup, employeeID, lookup, grid, openList)
+                Dim searchText = Find(Of TextBox)(lookup, "searchText")
+                ' Insert reloads for the text typed (caret at its end)
+                Dim reload = Sub()
+                                 searchText.Text = id.Substring(2)
+                                 searchText.Select(searchText.TextLength, 0)
+                                 PressKey(searchText, Keys.Insert)
+                             End Sub
+                openList()
+                PressKey(searchText, Keys.F7)
+                reload()
+                headers = grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).Select(Function(c) c.HeaderText).ToArray
+                located = grid.Rows(0).Cells(0).Value & ""
+                grid.CurrentCell = grid.Rows(0).Cells(2)
+                GetType(DataGridView).GetMethod("OnCellMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New DataGridViewCellMouseEventArgs(2, 0, 1, 1, New MouseEventArgs(MouseButtons.Left, 2, 1, 1, 0))})
+                chosen = employeeID.Text
+                ' Reopened, F7 four times: Telephone, Mobile, Alias, None
+                openList()
+                For i As Integer = 1 To 4
+                    PressKey(searchText, Keys.F7)
+                Next
+                reload()
+                ledgerHeaders = grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).Select(Function(c) c.HeaderText).ToArray
+                For Each row As DataRow In CType(grid.DataSource, DataTable).Rows
+                    ledgerListed.Add(row("fldid") & "")
+                Next
+                PressKey(grid, Keys.Escape)
+            End Sub)
         Assert.Empty(messages)
         Assert.Equal({"Locate", "Code", "Name", "Balance"}, headers)
         Assert.Equal(phone, located)
