@@ -214,12 +214,12 @@ Public Class ActivationTests
         Assert.Equal("ACTIVATED-PC", shown)
     End Sub
 
-    <Fact>
-    Public Sub ServiceCentreRegistrationOfANewClientFails()
-        Dim prodNo As String = "P7" & Now.ToString("HHmmssfff")
+    ' A dealer and a product record of the test's own at the control panel; the service centre
+    ' (menu 9626) signs in as that dealer and uploads the product (btnUpdate), then the work goes
+    ' on. The records are removed after.
+    Private Shared Function UploadAtServiceCentre(prodNo As String, sysFlag As String, work As Action(Of Form)) As List(Of String)
         StoreRow("users", New Dictionary(Of String, String) From {{"AUserName", "dealer" & prodNo}, {"AUserPassword", "secret"}, {"AUserPermission", "activate"}, {"AUserNote", ""}})
-        StoreRow("activate", New Dictionary(Of String, String) From {{"prodNo", prodNo}, {"sysFlag", "ActivateNew"}, {"clientId", "standin;0001;2;SV"}})
-        Dim asked As String = Nothing, shown As String = Nothing
+        StoreRow("activate", New Dictionary(Of String, String) From {{"prodNo", prodNo}, {"sysFlag", sysFlag}, {"clientId", "standin;0001;2;SV"}})
         Dim messages As List(Of String) = Nothing
         Try
             RunForm("9626", Sub(centre)
@@ -228,15 +228,25 @@ Public Class ActivationTests
                                 Find(Of TextBox)(centre, "txtPassWord").Text = "secret"
                                 Find(Of TextBox)(centre, "txtUploadProductId").Text = prodNo
                                 Find(Of Button)(centre, "btnUpdate").PerformClick()
-                                asked = Find(Of Label)(centre, "lblMessage").Text
-                                Find(Of TextBox)(centre, "txtCompName").Text = "Stand-in Traders"
-                                Find(Of Button)(centre, "btnAddress").PerformClick()
-                                shown = Find(Of Label)(centre, "lblMessage").Text
+                                work(centre)
                             End Sub, messages)
         Finally
             Forget("users", "AUserName", "dealer" & prodNo)
             Forget("activate", "prodNo", prodNo)
         End Try
+        Return messages
+    End Function
+
+    <Fact>
+    Public Sub ServiceCentreRegistrationOfANewClientFails()
+        Dim asked As String = Nothing, shown As String = Nothing
+        Dim messages As List(Of String) = UploadAtServiceCentre("P7" & Now.ToString("HHmmssfff"), "ActivateNew",
+            Sub(centre)
+                asked = Find(Of Label)(centre, "lblMessage").Text
+                Find(Of TextBox)(centre, "txtCompName").Text = "Stand-in Traders"
+                Find(Of Button)(centre, "btnAddress").PerformClick()
+                shown = Find(Of Label)(centre, "lblMessage").Text
+            End Sub)
         Assert.EndsWith("Client not registered................", asked)
         Assert.EndsWith("Registration Failed.................", shown)
         Assert.DoesNotContain("New Client Registered", shown)
@@ -245,24 +255,9 @@ Public Class ActivationTests
 
     <Fact>
     Public Sub ServiceCentreUploadOfAnActivatedProductIsNotRegistered()
-        Dim prodNo As String = "P8" & Now.ToString("HHmmssfff")
-        StoreRow("users", New Dictionary(Of String, String) From {{"AUserName", "dealer" & prodNo}, {"AUserPassword", "secret"}, {"AUserPermission", "activate"}, {"AUserNote", ""}})
-        StoreRow("activate", New Dictionary(Of String, String) From {{"prodNo", prodNo}, {"sysFlag", "Activate"}, {"clientId", "standin;0001;2;SV"}})
         Dim shown As String = Nothing
-        Dim messages As List(Of String) = Nothing
-        Try
-            RunForm("9626", Sub(centre)
-                                ClickLink(Find(Of LinkLabel)(centre, "LLblUpload"))
-                                Find(Of TextBox)(centre, "txtUserName").Text = "dealer" & prodNo
-                                Find(Of TextBox)(centre, "txtPassWord").Text = "secret"
-                                Find(Of TextBox)(centre, "txtUploadProductId").Text = prodNo
-                                Find(Of Button)(centre, "btnUpdate").PerformClick()
-                                shown = Find(Of Label)(centre, "lblMessage").Text
-                            End Sub, messages)
-        Finally
-            Forget("users", "AUserName", "dealer" & prodNo)
-            Forget("activate", "prodNo", prodNo)
-        End Try
+        Dim messages As List(Of String) = UploadAtServiceCentre("P8" & Now.ToString("HHmmssfff"), "Activate",
+            Sub(centre) shown = Find(Of Label)(centre, "lblMessage").Text)
         Assert.Contains("Verifying Files", shown)
         Assert.EndsWith("Unable to upload. ................", shown)
         Assert.Contains(messages, Function(m) m.Contains(NotImplementedBox))
