@@ -8,7 +8,8 @@ set -e
 here=$(cd "$(dirname "$0")" && pwd)
 run=/var/lib/standin-mail
 command -v exim4 >/dev/null || DEBIAN_FRONTEND=noninteractive apt-get install -y exim4-daemon-light
-mkdir -p "$run/spool" "$run/log" "$run/Maildir"
+# Exim makes the Maildir's folders only at its first delivery; readers expect them before.
+mkdir -p "$run/spool" "$run/log" "$run/Maildir"/{new,cur,tmp}
 chown -R Debian-exim:Debian-exim "$run"
 if [ ! -f "$run/cert.pem" ]; then
   openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=ipsupport mail stand-in" \
