@@ -18,13 +18,26 @@ if ! listening 8642; then
   for i in $(seq 30); do listening 8642 && break; sleep 1; done
 fi
 bash "$here/stubs/mail/start-mail.sh"
+# The program lower-cases the server path (ipnpath serverpath) before it writes there: each folder
+# on the way to a root whose name has capitals gets a lower-case link beside it, so that the
+# lower-cased path names the same folder (a stray lower-case tree in this checkout is replaced).
+lowerLinks() {
+  local at="" part parts
+  IFS=/ read -ra parts <<< "${1#/}"
+  for part in "${parts[@]}"; do
+    if [ "${part,,}" != "$part" ] && [ ! -L "$at/${part,,}" ]; then
+      case "$at/" in "$here"/*) rm -rf "${at:?}/${part,,}";; esac
+      [ -e "$at/${part,,}" ] || ln -s "$part" "$at/${part,,}"
+    fi
+    at="$at/$part"
+  done
+}
 # The program's folders (RootPath is the folder of the running exe): tools (with the Scripts folder
-# that the workbench writes to), backups, and the database tools under ServerPathDBS\bin with the
-# backup certificate (SSLKey).
-# The program lower-cases some of these paths, so bin/debug names the same folder as bin/Debug.
+# that the workbench writes to), backups, the server folder with the sync folders that the file
+# manager writes to, and the database tools under ServerPathDBS\bin with the backup certificate (SSLKey).
 for root in "$here/003_IPSupport/src/bin/Debug" "$here/tests/bin/Debug"; do
-  mkdir -p "$root"/{tools/Scripts,backup,server,dbs/bin}
-  [ -L "$root/../debug" ] || { rm -rf "$root/../debug"; ln -s Debug "$root/../debug"; }
+  mkdir -p "$root"/{tools/Scripts,backup,server/ipdatasync/{uploadClient,downloadClient},dbs/bin}
+  lowerLinks "$root"
   for tool in mysqldump mysql openssl; do ln -sf "$(command -v $tool)" "$root/dbs/bin/$tool.exe"; done
   if [ ! -f "$root/talderexssl.pem" ]; then
     openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=talderex backup" \
@@ -32,5 +45,9 @@ for root in "$here/003_IPSupport/src/bin/Debug" "$here/tests/bin/Debug"; do
     cat "$root/ssl.crt" "$root/ssl.key" > "$root/talderexssl.pem" && rm "$root/ssl.crt" "$root/ssl.key"
     cp "$root/talderexssl.pem" "$root/dbs/bin/"
   fi
+done
+# The file manager's web folders: the version list's SystemPath rows, with their sync folders.
+for web in $(sed -n '/<fldDescription>SystemPath</{n;s/.*<fldValue>\(.*\)<\/fldValue>.*/\1/p}' "$here/003_IPSupport/settings/versionT2.xml"); do
+  mkdir -p "$web"ipdatasync/{uploadClient,downloadClient}
 done
 export MONO_IOMAP=all LANG=en_GB.UTF-8

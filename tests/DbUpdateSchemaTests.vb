@@ -133,7 +133,8 @@ Public Class DbUpdateSchemaTests
                                        OnScratchServer(Sub()
                                                            Query("INSERT INTO srv_01_mst.mst_01_customer_balance (fldclbal) VALUES (120.5), (5)")
                                                            Query("INSERT INTO srv_01_trd.trd_20_salesinvoice_mst (mtno, mdate, mamt) VALUES ('T1', CURDATE(), 40)")
-                                                           Dim folder As String = renriZaVariables.talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "ipnpath", "serverpath").ToLower & "/ref/reffiles/"
+                                                           ' The program's own server folder, which the lower-cased server path names.
+                                                           Dim folder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "server", "ref", "reffiles")
                                                            If Directory.Exists(folder) Then Directory.Delete(folder, True)
                                                            ClickLink(Find(Of LinkLabel)(console, "lnklblBalance_Font_7"))
                                                            log = Find(Of RichTextBox)(console, "rtbLog").Text
