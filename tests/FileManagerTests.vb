@@ -5,8 +5,22 @@ Imports MySql.Data.MySqlClient
 ''' form against the control-panel stand-in, its store (cpanel_standin) and MariaDB.
 ''' </summary>
 Public Class FileManagerTests
+    Implements IDisposable
 
     Private Const StandinData As String = "/var/lib/standin-cpanel"
+
+    ' The ids the running test made (Id); Dispose, which xunit calls after each test, removes the
+    ' store records that carry them.
+    Private Shared ReadOnly made As New List(Of String)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each madeId In made
+            For Each key In {"activate prodNo", "system prodNo", "activatecount prodNo", "activatereg prodNo", "validate prodNo", "log prodNo", "users AUserName", "flag talderexClass"}
+                Sql("DELETE FROM `" & key.Split(" "c)(0) & "` WHERE " & key.Split(" "c)(1) & " LIKE CONCAT(@p0, '%')", madeId)
+            Next
+        Next
+        made.Clear()
+    End Sub
 
     Private Shared Function WithManager(action As Action(Of Form), ParamArray answers() As String) As List(Of String)
         Return RunUi(Sub()
@@ -67,7 +81,8 @@ Public Class FileManagerTests
     End Sub
 
     Private Shared Function Id() As String
-        Return "FM" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
+        made.Add("FM" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper)
+        Return made.Last
     End Function
 
     Private Shared Sub PutActivation(prodNo As String, name As String)
@@ -334,29 +349,48 @@ Public Class FileManagerTests
         End Using
     End Sub
 
+    Private Shared ReadOnly ShopTables As String() = {"categories", "categories_en_gb", "category_categories", "category_medias", "manufacturer_medias", "manufacturercategories",
+                                                      "manufacturercategories_en_gb", "manufacturers", "manufacturers_en_gb", "product_categories", "product_customfields",
+                                                      "product_manufacturers", "product_medias", "product_prices", "product_shoppergroups", "products", "products_en_gb"}
+
+    ' A download button clicked with the web shop's tables that it fetches, one with a row (name);
+    ' the shop is dropped again when this test made it.
+    Private Shared Function Download(button As String, tables As IEnumerable(Of String), name As String) As List(Of String)
+        Dim madeShop As Boolean = Sql("SHOW DATABASES LIKE 'ipweb_shop'").Rows.Count = 0
+        Db("CREATE DATABASE IF NOT EXISTS ipweb_shop")
+        Try
+            For Each table In tables
+                Db("CREATE TABLE IF NOT EXISTS ipweb_shop.jml01_virtuemart_" & table & " (id INT PRIMARY KEY, name VARCHAR(50))")
+            Next
+            Db("REPLACE INTO ipweb_shop.jml01_virtuemart_products VALUES (1, '" & name & "')")
+            Return WithManager(Sub(m) Click(m, button))
+        Finally
+            If madeShop Then Db("DROP DATABASE ipweb_shop")
+        End Try
+    End Function
+
     <Fact>
     Public Sub DownloadLocalhostRunsTheShopDumpIntoMySQL()
-        ' The web shop's tables that the download fetches, one with a row.
-        Db("CREATE DATABASE IF NOT EXISTS ipweb_shop")
-        For Each table In {"categories", "categories_en_gb", "category_categories", "category_medias", "manufacturer_medias", "manufacturercategories",
-                           "manufacturercategories_en_gb", "manufacturers", "manufacturers_en_gb", "product_categories", "product_customfields",
-                           "product_manufacturers", "product_medias", "product_prices", "product_shoppergroups", "products", "products_en_gb"}
-            Db("CREATE TABLE IF NOT EXISTS ipweb_shop.jml01_virtuemart_" & table & " (id INT PRIMARY KEY, name VARCHAR(50))")
-        Next
         Dim name As String = Id()
-        Db("REPLACE INTO ipweb_shop.jml01_virtuemart_products VALUES (1, '" & name & "')")
-        Dim folder As String = "/var/lib/ipsupport/localhost/ipdatasync/downloadClient"
-        Directory.CreateDirectory(folder)
-        Dim messages = WithManager(Sub(m) Click(m, "Button1"))
+        Dim messages = Download("Button1", ShopTables, name)
         Assert.Contains("Over!", messages.Single)
-        Assert.Contains(name, File.ReadAllText(Path.Combine(folder, "jml01_virtuemart_products.sql")))
+        Assert.Contains(name, File.ReadAllText("/var/lib/ipsupport/localhost/ipdatasync/downloadClient/jml01_virtuemart_products.sql"))
         Assert.Equal("0 / 1", renriZaVariables.galreniaDictionary("statusString"))
+    End Sub
+
+    ' Download Web fetches the shop's dump, orders too, with the web server's credentials into the
+    ' folder of the settings' IPWEB SystemPath.
+    <Fact>
+    Public Sub DownloadWebFetchesTheShopDumpIntoTheWebFolder()
+        Dim name As String = Id()
+        Dim messages = Download("Button2", ShopTables.Concat({"order_calc_rules", "order_histories", "order_items", "order_userinfos", "orders", "orderstates"}), name)
+        Assert.Contains("Over!", messages.Single)
+        Assert.Contains(name, File.ReadAllText("/var/lib/ipsupport/ipweb/ipdatasync/downloadClient/jml01_virtuemart_products.sql"))
     End Sub
 
     <Fact>
     Public Sub UploadWebPostsTheUploadFolderToTheWebServer()
         Dim folder As String = "/var/lib/ipsupport/ipweb/ipdatasync/uploadClient"
-        Directory.CreateDirectory(folder)
         Dim fileName As String = Id() & ".sql"
         File.WriteAllText(Path.Combine(folder, fileName), "SELECT 1;" & vbLf)
         Try
@@ -371,6 +405,7 @@ Public Class FileManagerTests
     <Fact>
     Public Sub ContractPushRefusesDuplicatesThenRestoresTheContractsOnTheServer()
         Dim grano As String = Id()
+        Dim madeTables As Boolean = Sql("SHOW TABLES FROM srv_01_ctv LIKE 'ctv_j7_contract_mst'").Rows.Count = 0
         Db("CREATE TABLE IF NOT EXISTS srv_01_ctv.ctv_j7_contract_mst (mautono INT NOT NULL DEFAULT 1, mtno VARCHAR(15) NOT NULL, mdate DATE NOT NULL, " &
            "mgrano VARCHAR(20) NOT NULL DEFAULT '', mcode VARCHAR(12) NOT NULL DEFAULT '', mname VARCHAR(100) NOT NULL DEFAULT '', mcompany VARCHAR(100) NOT NULL DEFAULT '', " &
            "mstdate DATE NOT NULL DEFAULT '2000-01-01', meddate DATE NOT NULL DEFAULT '2000-01-01', mpost VARCHAR(6) NOT NULL DEFAULT 'Post', mstat VARCHAR(6) NOT NULL DEFAULT 'Active')")
@@ -380,7 +415,6 @@ Public Class FileManagerTests
         Dim listed As Integer
         Try
             Dim messages = WithManager(Sub(m)
-                                           Directory.CreateDirectory(renriZaVariables.talderexListObject(renriZaVariables.mlistInitialize, , , "ipnpath", "serverpath").ToLower & "/ipdatasync/uploadClient")
                                            ShowTab(m, "tabContract")
                                            Click(m, "btnContractFetch")
                                            listed = Find(Of DataGridView)(m, "dgvContract").Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow AndAlso Convert.ToString(r.Cells("mgrano").Value) = grano)
@@ -397,8 +431,11 @@ Public Class FileManagerTests
                 cn.Open()
                 Assert.Equal("Client A", New MySqlCommand("SELECT mname FROM web_01_ctv.ctv_j7_contract_mst WHERE mgrano = '" & grano & "'", cn).ExecuteScalar)
             End Using
+            ' The pushed script is kept in the program's own server folder.
+            Assert.Contains(grano, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "server", "ipdatasync", "uploadClient", "ctv_j7_contract_mst.sql")))
         Finally
-            Db("DELETE FROM srv_01_ctv.ctv_j7_contract_mst WHERE mgrano = '" & grano & "'")
+            Db("DELETE FROM srv_01_ctv.ctv_j7_contract_mst WHERE mgrano = '" & grano & "'; DELETE FROM web_01_ctv.ctv_j7_contract_mst WHERE mgrano = '" & grano & "'")
+            If madeTables Then Db("DROP TABLE srv_01_ctv.ctv_j7_contract_mst, web_01_ctv.ctv_j7_contract_mst")
         End Try
     End Sub
 
