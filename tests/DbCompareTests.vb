@@ -5,6 +5,12 @@ Imports MySql.Data.MySqlClient
 ''' against two databases that the tests make on MariaDB.
 ''' </summary>
 Public Class DbCompareTests
+    Implements IDisposable
+
+    ' xunit disposes the class after each test: the two databases and their log_tables rows go.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Scalar("DROP DATABASE IF EXISTS cmp_current_9915; DROP DATABASE IF EXISTS cmp_client_9915; DELETE FROM srv_01_def.def_0044_log_tables WHERE mautono IN (99151, 99152)")
+    End Sub
 
     Private Shared Function Scalar(text As String) As Object
         Using cn As New MySqlConnection("Server=127.0.0.1;Uid=talderex;Pwd=talderex;AllowUserVariables=True"), cmd As New MySqlCommand(text, cn)

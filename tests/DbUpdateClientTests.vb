@@ -109,7 +109,8 @@ Public Class DbUpdateClientTests
             Assert.Throws(Of MySqlException)(Sub() Sql("UPDATE srv_01_def." & tbl & " SET fldvalue = 'blocked'"))
             Assert.Contains("IF EXISTS BACKUPLOG_INSERT_" & tbl & ";", File.ReadAllText(Path.Combine(folder, "log_trigger_drop.sql")))
         Finally
-            Sql("DROP TABLE IF EXISTS srv_01_def." & tbl & "; DROP DATABASE IF EXISTS " & logDb & "; DELETE FROM srv_01_def.def_0044_log_default")
+            Sql("DROP TABLE IF EXISTS srv_01_def." & tbl & "; DROP DATABASE IF EXISTS " & logDb & "; DELETE FROM srv_01_def.def_0044_log_default;" &
+                "DELETE FROM srv_01_def.def_0044_log_tables WHERE fldtblname = '" & tbl & "'")
         End Try
     End Sub
 

@@ -75,10 +75,14 @@ Public Class LibraryTests
         done = tools.talderexExecuteSQL("DROP TABLE IF EXISTS " & table)
         done = tools.talderexExecuteSQL("CREATE TABLE " & table & " (fldid VARCHAR(10), fldvalue INT)")
 
-        Assert.Equal(2, tools.talderexExecuteSQL("INSERT INTO " & table & " VALUES ('a', 1), ('b', 2)"))
-        Assert.Equal(3, CInt(tools.talderexScalarQueryValue("SELECT SUM(fldvalue) FROM " & table)))
-        Dim rows As DataTable = tools.GetListTable("SELECT fldid FROM " & table & " ORDER BY fldid")
-        Assert.Equal({"a", "b"}, rows.AsEnumerable.Select(Function(r) r("fldid").ToString).ToArray)
+        Try
+            Assert.Equal(2, tools.talderexExecuteSQL("INSERT INTO " & table & " VALUES ('a', 1), ('b', 2)"))
+            Assert.Equal(3, CInt(tools.talderexScalarQueryValue("SELECT SUM(fldvalue) FROM " & table)))
+            Dim rows As DataTable = tools.GetListTable("SELECT fldid FROM " & table & " ORDER BY fldid")
+            Assert.Equal({"a", "b"}, rows.AsEnumerable.Select(Function(r) r("fldid").ToString).ToArray)
+        Finally
+            done = tools.talderexExecuteSQL("DROP TABLE " & table)
+        End Try
     End Sub
 
 End Class

@@ -6,6 +6,20 @@ Imports MySql.Data.MySqlClient
 ''' set) and the control-panel stand-in.
 ''' </summary>
 Public Class SyncToolTests
+    Implements IDisposable
+
+    ' xunit makes the class anew for each test and disposes it after: the remote sync defaults are
+    ' kept before the test and put back after it, and the test table and its sync_tables rows removed.
+    Public Sub New()
+        Sql("CREATE OR REPLACE TABLE srv_tmp.sync_defaults_kept AS SELECT * FROM web_01_def.def_0002_sync_defaults")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Sql("DELETE FROM web_01_def.def_0002_sync_defaults; INSERT INTO web_01_def.def_0002_sync_defaults SELECT * FROM srv_tmp.sync_defaults_kept; DROP TABLE srv_tmp.sync_defaults_kept;" &
+            "DELETE FROM srv_01_def.def_0001_sync_tables WHERE mautono = 901; DELETE FROM web_01_def.def_0001_sync_tables WHERE mautono = 901;" &
+            "DROP TABLE IF EXISTS srv_01_mst.mst_0901_synctest, web_01_mst.mst_0901_synctest, srv_local_tables.mst_0901_synctest, srv_remote_tables.mst_0901_synctest," &
+            " srv_lsync_tables.mst_0901_synctest, srv_rsync_tables.mst_0901_synctest, srv_lsyncdel_tables.mst_0901_synctest, srv_rsyncdel_tables.mst_0901_synctest")
+    End Sub
 
     Private Shared Sub Sql(text As String)
         Using cn As New MySqlConnection("Server=127.0.0.1;Uid=talderex;Pwd=talderex;AllowUserVariables=True")

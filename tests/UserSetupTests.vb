@@ -5,6 +5,7 @@ Imports MySql.Data.MySqlClient
 ''' categories (61) and password reset (62), against MariaDB and the client folder's files.
 ''' </summary>
 Public Class UserSetupTests
+    Implements IDisposable
 
     Private Const UserTable As String = "srv_talderex_6500.talderex_0043_defaults"
     ' The program's own cipher with the key of the shipped settings (CKValue), to find the rows.
@@ -22,6 +23,11 @@ Public Class UserSetupTests
     Private Shared Sub MakeEmployees()
         Scalar("REPLACE INTO srv_01_mst.mst_03_employees (mautono, fldemployeeid, fldemployeename, mstatus) VALUES (9141, 'E9141', 'Tess Tester', 'Active'), (9142, 'E9142', 'Nora Nouser', 'Active');" &
                "REPLACE INTO srv_01_mst.mst_03_employees_feature (dautono, fldftremployeeid, fldftruser) VALUES (9141, 'E9141', 'ENABLE'), (9142, 'E9142', 'DISABLE');")
+    End Sub
+
+    ' xunit disposes the class after each test: the employees go again.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Scalar("DELETE FROM srv_01_mst.mst_03_employees WHERE fldemployeeid IN ('E9141', 'E9142'); DELETE FROM srv_01_mst.mst_03_employees_feature WHERE fldftremployeeid IN ('E9141', 'E9142')")
     End Sub
 
     Private Function UserRow(id As String, field As String) As String
