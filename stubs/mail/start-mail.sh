@@ -12,7 +12,9 @@ command -v exim4 >/dev/null || DEBIAN_FRONTEND=noninteractive apt-get install -y
 mkdir -p "$run/spool" "$run/log" "$run/Maildir"/{new,cur,tmp}
 chown -R Debian-exim:Debian-exim "$run"
 if [ ! -f "$run/cert.pem" ]; then
-  openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=ipsupport mail stand-in" \
+  # Each certificate gets a subject of its own: cert-sync does not add a certificate whose subject
+  # one already in the store has (a certificate made anew, as after removing $run, went untrusted).
+  openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=ipsupport mail stand-in/serialNumber=$(date +%s)" \
     -addext "subjectAltName=IP:127.0.0.1,DNS:127.0.0.1,DNS:localhost" -keyout "$run/key.pem" -out "$run/cert.pem" 2>/dev/null
   chown Debian-exim "$run/key.pem" "$run/cert.pem"
 fi
