@@ -34,3 +34,6 @@ for root in "$here/003_IPSupport/src/bin/Debug" "$here/tests/bin/Debug"; do
   fi
 done
 export MONO_IOMAP=all LANG=en_GB.UTF-8
+# Windows names its system volume in SystemDrive (galreniaSystemPara reads that volume's serial);
+# on Linux that is the root.
+export SystemDrive=/
