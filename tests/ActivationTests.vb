@@ -2,13 +2,11 @@ Imports MySql.Data.MySqlClient
 
 ''' <summary>
 ''' vallaDex.galreniaActivate (menu key 9625) and galreniaServiceCentre (9626): every licence job
-''' ends in its refusal here. The control-panel stand-in refuses every grant, and on this machine
-''' galreniaSystemPara.sysPara gives Nothing (Mono has no WMI), as its Catch says. Licence files go
-''' to %windir%\System32: a folder of the test's own.
+''' ends in its refusal here. The control-panel stand-in refuses every grant; this machine's
+''' identity comes from the System.Management stand-in (stubs/Management). Licence files go to
+''' %windir%\System32: a folder of the test's own.
 ''' </summary>
 Public Class ActivationTests
-
-    Private Const NotImplementedBox As String = "The method or operation is not implemented."
 
     ' Runs form work with %windir% at an empty folder of its own; returns that folder's System32.
     ' config: the client's config folder (galreniaConfig) that SC reads its activation files from.
@@ -91,7 +89,7 @@ Public Class ActivationTests
         Assert.Equal("Invalid", renriZaVariables.galreniaDictionary("startupString"))
         Assert.Equal("Configure Application", heading)
         Assert.True(askShown)
-        Assert.All(messages, Sub(m) Assert.Contains(NotImplementedBox, m))
+        Assert.Empty(messages)
     End Sub
 
     <Fact>
@@ -117,7 +115,7 @@ Public Class ActivationTests
         Assert.Contains("Configuring as New", shown)
         Assert.EndsWith("New Configure Failed  ................", shown)
         Assert.DoesNotContain("Extracting New Files", shown)
-        Assert.Contains(messages, Function(m) m.Contains(NotImplementedBox))
+        Assert.Empty(messages)
         Assert.Empty(Directory.GetFiles(system32))
         Assert.Empty(Directory.GetFiles(config))
     End Sub
@@ -162,6 +160,30 @@ Public Class ActivationTests
         Assert.DoesNotContain("Validation Completed!", shown)
     End Sub
 
+    ' Disconnected: nothing is validated; this machine's details go to the offline file for the vendor.
+    <Fact>
+    Public Sub ValidateDisconnectedWritesThisMachinesDetailsToTheOfflineFile()
+        Dim shown As String = Nothing, written As String = Nothing
+        Dim messages As List(Of String) = Nothing
+        RunForm("9625", Sub(activate)
+                            Dim offline As String = renriZaVariables.talderexFileName("activateOffline", 2, 2, "talderex", "").Replace(".TALDEREX", ".@#$").Replace(".talderex", ".@#$")
+                            Try
+                                ClickLink(Find(Of LinkLabel)(activate, "LLblValidate"))
+                                Find(Of CheckBox)(activate, "chkboxConnection").Checked = True
+                                Find(Of Button)(activate, "btnValidate").PerformClick()
+                                shown = Find(Of Label)(activate, "lblMessage").Text
+                                written = File.ReadAllText(offline)
+                            Finally
+                                File.Delete(offline)
+                            End Try
+                        End Sub, messages)
+        Assert.Empty(messages)
+        Assert.EndsWith("Validation Completed!", shown)
+        Assert.Contains("System Details", written)
+        Assert.Contains("systemName : " & My.Computer.Name, written)
+        Assert.Matches("procId : \S{3}", written)
+    End Sub
+
     <Fact>
     Public Sub GenerateKeyGetsNoKey()
         Dim key As String = Nothing
@@ -175,10 +197,12 @@ Public Class ActivationTests
         Assert.Equal("", key)
     End Sub
 
+    ' Configure Client sends this machine's details to the server (appServer, here this program's
+    ' own listener), which answers ~ClientCannotActivate: the form shows no answer, and the client's
+    ' system file that an activation writes beside the licence file stays unwritten.
     <Fact>
-    Public Sub ClientActivateRequestReachesTheServerAndIsRefusedWithoutAFreeClientLine()
+    Public Sub ConfigureClientIsRefusedByTheServerWithoutAFreeClientLine()
         ' The server's licence file: its own line and a client line already taken by another machine.
-        Dim answer As String = Nothing
         Dim messages As List(Of String) = Nothing
         Dim licence As String = Nothing, before As Byte() = Nothing
         Dim system32 As String = RunForm("9625", Sub(activate)
@@ -190,11 +214,9 @@ Public Class ActivationTests
                                                      licence = Path.Combine(Environment.GetEnvironmentVariable("windir"), "System32", "ipnlic" & renriZaVariables.galreniaDictionary("clientName") & ".talderex")
                                                      vallaDex.galreniaActivateItem.systemParaWrite(licence, lines)
                                                      before = File.ReadAllBytes(licence)
-                                                     Dim fields = String.Join(",", Enumerable.Range(1, 17).Select(Function(i) "c" & i & "~c" & i))
-                                                     answer = New vallaDex.galreniaUDBClientServer().sendData("CLIENTPC~ClientActivateRequest," & fields, "127.0.0.1")
+                                                     ClickLink(Find(Of LinkLabel)(activate, "LLblActivateClient"))
                                                  End Sub, messages)
         Assert.Empty(messages)
-        Assert.Equal(My.Computer.Name & "~ClientCannotActivate", answer)
         Assert.Equal(before, File.ReadAllBytes(licence))
         Assert.Equal({licence}, Directory.GetFiles(system32).Select(Function(f) Path.Combine(Path.GetDirectoryName(licence), Path.GetFileName(f))))
     End Sub
@@ -238,7 +260,7 @@ Public Class ActivationTests
     End Function
 
     <Fact>
-    Public Sub ServiceCentreRegistrationOfANewClientFails()
+    Public Sub ServiceCentreRegistrationOfANewClientIsRefused()
         Dim asked As String = Nothing, shown As String = Nothing
         Dim messages As List(Of String) = UploadAtServiceCentre("P7" & Now.ToString("HHmmssfff"), "ActivateNew",
             Sub(centre)
@@ -248,19 +270,18 @@ Public Class ActivationTests
                 shown = Find(Of Label)(centre, "lblMessage").Text
             End Sub)
         Assert.EndsWith("Client not registered................", asked)
-        Assert.EndsWith("Registration Failed.................", shown)
-        Assert.DoesNotContain("New Client Registered", shown)
-        Assert.Contains(messages, Function(m) m.Contains(NotImplementedBox))
+        Assert.Contains("Updating client detail", shown)
+        ' The control panel's answer is shown, not evaluated (cPanelClass.initActivateCount).
+        Assert.Contains("Registration Refused", Assert.Single(messages))
     End Sub
 
     <Fact>
-    Public Sub ServiceCentreUploadOfAnActivatedProductIsNotRegistered()
+    Public Sub ServiceCentreUploadOfAnActivatedProductIsRefused()
         Dim shown As String = Nothing
         Dim messages As List(Of String) = UploadAtServiceCentre("P8" & Now.ToString("HHmmssfff"), "Activate",
             Sub(centre) shown = Find(Of Label)(centre, "lblMessage").Text)
         Assert.Contains("Verifying Files", shown)
-        Assert.EndsWith("Unable to upload. ................", shown)
-        Assert.Contains(messages, Function(m) m.Contains(NotImplementedBox))
+        Assert.Contains("Registration Refused", Assert.Single(messages))
     End Sub
 
 End Class

@@ -129,7 +129,7 @@ Public Class DbUpdateClientTests
             Return WithConsole(Sub(console)
                                    renriZaVariables.fixdetTable.Rows.Add("flag", "clientcheck", "ENABLE", "", "ipnsupport")
                                    Call New vallaDex.activateMethods().listTOfile(renriZaVariables.talderexFileName("activate", 2, 2, "talderex", client),
-                                       New List(Of vallaDex.galreniaActivateItem) From {New vallaDex.galreniaActivateItem With {.systemName = My.Computer.Name, .clientId = "standin;01;1;CQ", .systemType = "SERVER"}})
+                                       New List(Of vallaDex.galreniaActivateItem) From {New vallaDex.galreniaActivateItem With {.systemName = My.Computer.Name, .prodNo = prodNo, .clientId = "standin;01;1;CQ", .systemType = "SERVER"}})
                                    Dim init As String = renriZaVariables.talderexFileName("initialize", 1, 2, "", client)
                                    Dim rows = talderexRAFiles.talderexStreamRead(init)
                                    rows.First(Function(r) r.fldId = "CounterNo").fldValue = "T9"
@@ -147,12 +147,6 @@ Public Class DbUpdateClientTests
         End Try
     End Function
 
-    ' Only the activation check's own reports under Mono, if any: WMI not implemented, then no
-    ' system line.
-    Private Shared Sub AssertOnlyTheMonoActivationReports(messages As List(Of String))
-        Assert.All(messages, Sub(m) Assert.True(m.Contains("not implemented") OrElse m.Contains("Object reference"), m))
-    End Sub
-
     Private Shared Function RunTask(console As Form, task As String, Optional value As String = Nothing) As String
         Find(Of ComboBox)(console, "cmbUpdate").Text = task
         If value IsNot Nothing Then Find(Of TextBox)(console, "txtValue").Text = value
@@ -166,10 +160,10 @@ Public Class DbUpdateClientTests
     End Function
 
     ' Client Status: the client's details are logged and the worker validates the client's
-    ' activation (on this machine the check answers invalid: WMI is missing under Mono, so no
-    ' client status passes and Client Update stays closed). With the support server's clientcheck
-    ' flag the chain goes on: the product's fix log, the client's own details, and the log mailed
-    ' to the admin and the user.
+    ' activation: the client's file names this machine but holds none of its identifiers, so the
+    ' check answers PathFileOk, not ServerOk, and Client Update stays closed. With the support
+    ' server's clientcheck flag the chain goes on: the product's fix log, the client's own details,
+    ' and the log mailed to the admin and the user.
     <Fact>
     Public Sub ClientStatusChecksTheClientAndMailsTheLog()
         Dim before = Directory.GetFiles(Mails)
@@ -181,7 +175,8 @@ Public Class DbUpdateClientTests
                                              ClickLink(Link(console, "lnklblClientUpdate_Font_7"))
                                              status &= "," & RunTask(console, "Update System Date")
                                          End Sub)
-        AssertOnlyTheMonoActivationReports(messages)
+        Assert.Empty(messages)
+        Assert.Contains("PathFileOk" & vbLf & "False", log)
         Assert.Equal("Completed!,Verify Client Status to Proceed", status)
         Assert.Contains("DValue - 2026-01-01", log)
         ' Exim files each accepted message in the Maildir right after the SMTP session.
@@ -218,7 +213,7 @@ Public Class DbUpdateClientTests
                                                  results.Add(RunTask(console, "Terminal Initialize", "T8 | 0101 | " & product & " | 01 | Test Company"))
                                                  results.Add(RunTask(console, "Transaction Post/ Cancel Status Update", voucher & " | Cancel"))
                                              End Sub)
-            AssertOnlyTheMonoActivationReports(messages)
+            Assert.Empty(messages)
             Assert.Equal({"16", "", "2099-12-31|" & Now.ToString("yyyy-MM-dd") & "|1", "Menu Updated!", "Terminal Initialize - Completed!", "Transaction Post/ Cancel Status Update - Completed!"}, results)
             Assert.Equal("Cancel|Cancel", Sql("SELECT CONCAT(m.mpost, '|', d.dpost) FROM srv_01_acc.acc_40_paymentvoucher_mst m JOIN srv_01_acc.acc_40_paymentvoucher_det d ON d.dtno = m.mtno WHERE m.mtno = '" & voucher & "'"))
             Assert.Equal(talderexRAFiles.talderexStreamRead(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "menulistT1.xml")).Count, talderexRAFiles.talderexStreamRead(Path.Combine(client, "menulisttmlT1.xml")).Count)
