@@ -1,13 +1,14 @@
 ''' <summary>
-''' The posting jobs that the main window runs by reflection (assembly code 6519, class
-''' galreniaPostingMethods): its worker (talderexMdiParent.9.vb bw_DoWork) for menus 0030, 0031,
-''' 0035, 6801, SR01, J001 and 9611, and menu 6501 (talderexMdiParent.5.vb). Each posting returns
-''' "TRUE" or the text for the status bar. Only the members those callers call are here.
+''' Stands for the posting engine of the larger product, which is not part of this project: the
+''' posting jobs that the main window runs by reflection (assembly code 6519, the version list's
+''' Posting.dll, class galreniaPostingMethods): its worker (talderexMdiParent.9.vb bw_DoWork) for
+''' menus 0030, 0031, 0035, 6801, SR01, J001 and 9611, and menu 6501 (talderexMdiParent.5.vb). It
+''' posts nothing: no file of this project holds what these postings do (no stored procedure, no
+''' bulk posting SQL), so each answers "<name>: posting not available" for the status bar instead
+''' of "TRUE". Only the members those callers call are here.
 ''' </summary>
 Public Class galreniaPostingMethods
 
-    'No file holds what these postings do (no stored procedure, no bulk posting SQL): each says so
-    'on the status bar instead of posting
     Private Function notPosted(ByVal methodOf As String) As String
         Return methodOf & ": posting not available"
     End Function
