@@ -51,3 +51,6 @@ for web in $(sed -n '/<fldDescription>SystemPath</{n;s/.*<fldValue>\(.*\)<\/fldV
   mkdir -p "$web"ipdatasync/{uploadClient,downloadClient}
 done
 export MONO_IOMAP=all LANG=en_GB.UTF-8
+# Windows names its system volume in SystemDrive (galreniaSystemPara reads that volume's serial);
+# on Linux that is the root.
+export SystemDrive=/
