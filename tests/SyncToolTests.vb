@@ -6,6 +6,7 @@ Imports MySql.Data.MySqlClient
 ''' set) and the control-panel stand-in.
 ''' </summary>
 Public Class SyncToolTests
+    Implements IDisposable
 
     Private Shared Sub Sql(text As String)
         Using cn As New MySqlConnection("Server=127.0.0.1;Uid=talderex;Pwd=talderex;AllowUserVariables=True")
@@ -117,33 +118,40 @@ Public Class SyncToolTests
         Assert.Equal("2", Scalar("SELECT fldvalue FROM web_01_def.def_0002_sync_defaults WHERE fldgroup = 'syncdate' AND fldid = 'activeCounters'"))
     End Sub
 
-    ' A synced table (key fldid) in the local set srv_01_def, the remote set web_01_def and the
-    ' client's working copies, listed in both sync_tables; one row changed on each side.
+    Private Shared ReadOnly SyncSchemas As String() = {"srv_local_tables", "srv_remote_tables", "srv_lsync_tables", "srv_rsync_tables", "srv_lsyncdel_tables", "srv_rsyncdel_tables"}
+
+    ' A shipped synced table (clc_38_patient, whose key column the shipped settings list) in the
+    ' local set srv_01_clc and the remote set web_01_clc, with the client's working copies, listed
+    ' in both sync_tables; one row changed on each side.
     Private Shared Sub PrepareSyncTable()
-        Dim cols = "(`fldid` varchar(20) NOT NULL, `fldvalue` varchar(50) DEFAULT NULL, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, PRIMARY KEY (`fldid`)) ENGINE=InnoDB DEFAULT CHARSET=utf8"
-        Dim script As New Text.StringBuilder
-        For Each db In {"srv_01_mst", "web_01_mst", "srv_local_tables", "srv_remote_tables", "srv_lsync_tables", "srv_rsync_tables", "srv_lsyncdel_tables", "srv_rsyncdel_tables"}
-            script.Append("DROP TABLE IF EXISTS `" & db & "`.`mst_0901_synctest`; CREATE TABLE `" & db & "`.`mst_0901_synctest` " & cols & ";")
+        Dim script As New Text.StringBuilder("DELETE FROM srv_01_def.def_0001_sync_tables WHERE mautono = 901; DELETE FROM web_01_def.def_0001_sync_tables WHERE mautono = 901;")
+        For Each db In SyncSchemas
+            script.Append("DROP TABLE IF EXISTS `" & db & "`.`clc_38_patient`; CREATE TABLE `" & db & "`.`clc_38_patient` LIKE srv_01_clc.clc_38_patient;")
         Next
         For Each db In {"srv_lsync_tables", "srv_rsync_tables"}
-            script.Append("ALTER TABLE `" & db & "`.`mst_0901_synctest` ADD COLUMN `cud_status` varchar(10) NOT NULL DEFAULT 'NIL';")
+            script.Append("ALTER TABLE `" & db & "`.`clc_38_patient` ADD COLUMN `cud_status` varchar(10) NOT NULL DEFAULT 'NIL';")
         Next
-        script.Append("DELETE FROM srv_01_def.def_0001_sync_tables WHERE mautono = 901;" &
-                      "DELETE FROM web_01_def.def_0001_sync_tables WHERE mautono = 901;" &
-                      "INSERT INTO srv_01_def.def_0001_sync_tables (mautono, flddbname, fldtblname) VALUES (901, 'srv_01_mst', 'mst_0901_synctest');" &
-                      "INSERT INTO web_01_def.def_0001_sync_tables (mautono, flddbname, fldtblname) VALUES (901, 'web_01_mst', 'mst_0901_synctest');" &
-                      "INSERT INTO srv_01_mst.mst_0901_synctest (fldid, fldvalue, updated_at) VALUES ('L1', 'made here', '2025-01-01 10:00:00'), ('OLD', 'old', '2023-01-01 00:00:00');" &
-                      "INSERT INTO web_01_mst.mst_0901_synctest (fldid, fldvalue, updated_at) VALUES ('R1', 'made there', '2025-01-02 10:00:00'), ('OLD', 'old', '2023-01-01 00:00:00');")
+        script.Append("INSERT INTO srv_01_def.def_0001_sync_tables (mautono, flddbname, fldtblname) VALUES (901, 'srv_01_clc', 'clc_38_patient');" &
+                      "INSERT INTO web_01_def.def_0001_sync_tables (mautono, flddbname, fldtblname) VALUES (901, 'web_01_clc', 'clc_38_patient');" &
+                      "INSERT INTO srv_01_clc.clc_38_patient (fldpatientid, fldpatientregno, fldpatientname, updated_at) VALUES ('S901L', 'S901L', 'made here', '2025-01-01 10:00:00'), ('S901O', 'S901O', 'old', '2023-01-01 00:00:00');" &
+                      "INSERT INTO web_01_clc.clc_38_patient (fldpatientid, fldpatientregno, fldpatientname, updated_at) VALUES ('S901R', 'S901R', 'made there', '2025-01-02 10:00:00'), ('S901O', 'S901O', 'old', '2023-01-01 00:00:00');")
         Sql(script.ToString)
     End Sub
 
-    ' The key columns of the test table, as the settings list them for the sync code.
-    Private Shared Sub ListSyncTableKeys()
-        renriZaVariables.dlistDBupdate.RemoveAll(Function(r) r.fldId = "mst_0901_synctest")
-        For Each spec In {"fldid,VarChar,20,True", "fldvalue,VarChar,50,False"}
-            renriZaVariables.dlistDBupdate.Add(New talderexRAFiles With {.fldGroup = "0901", .fldType = spec.Split(","c)(0), .fldId = "mst_0901_synctest", .fldDescription = spec.Split(","c)(0), .fldValue = spec})
+    ' After each test: the rows and working tables that PrepareSyncTable adds.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dim script As New Text.StringBuilder("DELETE FROM srv_01_def.def_0001_sync_tables WHERE mautono = 901; DELETE FROM web_01_def.def_0001_sync_tables WHERE mautono = 901;" &
+                                             "DELETE FROM srv_01_clc.clc_38_patient WHERE fldpatientid LIKE 'S901%'; DELETE FROM web_01_clc.clc_38_patient WHERE fldpatientid LIKE 'S901%';")
+        For Each db In SyncSchemas
+            script.Append("DROP TABLE IF EXISTS `" & db & "`.`clc_38_patient`;")
         Next
+        Sql(script.ToString)
     End Sub
+
+    ' A patient's name in a set (srv or web), by the test's id.
+    Private Shared Function NameIn(db As String, id As String) As String
+        Return Scalar("SELECT fldpatientname FROM " & db & "_01_clc.clc_38_patient WHERE fldpatientid = '" & id & "'")
+    End Function
 
     <Fact>
     Public Sub SynchroniseMovesAChangedRowBothWays()
@@ -151,15 +159,14 @@ Public Class SyncToolTests
         PrepareSyncTable()
         Dim log As String = Nothing
         Dim messages = WithTool(Sub(tool)
-                                    ListSyncTableKeys()
                                     Find(Of TextBox)(tool, "txtConfirm").Text = "PROCEED"
                                     ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
                                     log = LogOf(tool)
                                 End Sub)
         Assert.Empty(messages)
         Assert.Contains("Sync Completed", log)
-        Assert.Equal("made there", Scalar("SELECT fldvalue FROM srv_01_mst.mst_0901_synctest WHERE fldid = 'R1'"))
-        Assert.Equal("made here", Scalar("SELECT fldvalue FROM web_01_mst.mst_0901_synctest WHERE fldid = 'L1'"))
+        Assert.Equal("made there", NameIn("srv", "S901R"))
+        Assert.Equal("made here", NameIn("web", "S901L"))
         Assert.Equal("Completed", Scalar("SELECT fldvalue FROM web_01_def.def_0002_sync_defaults WHERE fldgroup = 'pushStatus' AND fldid = 'Status'"))
         Assert.Equal("OPEN", Scalar("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear"))
     End Sub
@@ -171,18 +178,17 @@ Public Class SyncToolTests
         Dim uploaded As String = Nothing, downloaded As String = Nothing, log As String = Nothing
         Dim backups As String = Nothing, before As String() = Nothing
         Dim messages = WithToolAs("User", Sub(tool)
-                                    ListSyncTableKeys()
                                     ' A user's sync is backed up first (mysqldump into openssl) under the server folder.
                                     backups = Path.Combine(CStr(renriZaVariables.talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "ipnpath", "serverpath")).ToLower, "ipdatasync", "backup")
                                     Directory.CreateDirectory(backups)
                                     before = Directory.GetDirectories(backups)
                                     Find(Of TextBox)(tool, "txtConfirm").Text = "PROCEED"
                                     ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
-                                    uploaded = Scalar("SELECT fldvalue FROM web_01_mst.mst_0901_synctest WHERE fldid = 'L1'")
-                                    Assert.Equal("", Scalar("SELECT fldvalue FROM srv_01_mst.mst_0901_synctest WHERE fldid = 'R1'"))
+                                    uploaded = NameIn("web", "S901L")
+                                    Assert.Equal("", NameIn("srv", "S901R"))
                                     PrepareDefaults("Download")
                                     ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
-                                    downloaded = Scalar("SELECT fldvalue FROM srv_01_mst.mst_0901_synctest WHERE fldid = 'R1'")
+                                    downloaded = NameIn("srv", "S901R")
                                     log = LogOf(tool)
                                 End Sub)
         Assert.Empty(messages)
@@ -190,7 +196,7 @@ Public Class SyncToolTests
         Assert.Equal("made there", downloaded)
         Dim made = Directory.GetDirectories(backups).Except(before).Select(Function(d) Path.GetFileName(d)).ToList
         Assert.Equal(2, made.Count)
-        Dim upload = Path.Combine(backups, made.Single(Function(d) d.StartsWith("standinU")), "srv_local_tables.mst_0901_synctest.@#$")
+        Dim upload = Path.Combine(backups, made.Single(Function(d) d.StartsWith("standinU")), "srv_local_tables.clc_38_patient.@#$")
         Assert.True(New FileInfo(upload).Length > 0)
         Assert.DoesNotContain("made here", File.ReadAllText(upload))
         Assert.Contains("Sync Completed", log)
@@ -207,10 +213,9 @@ Public Class SyncToolTests
         Dim cancelled As String = Nothing, yearAfterCancel As String = Nothing, pushAfterCancel As String = Nothing
         Dim closed As Boolean
         Dim messages = WithTool(Sub(tool)
-                                    ListSyncTableKeys()
                                     ' Where Simulate writes: the settings' server folder as the program lower-cases it.
                                     script = Path.Combine(CStr(renriZaVariables.talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "ipnpath", "serverpath")).ToLower,
-                                                          "ipdatasync", "uploadClient", "dumpexportrsync", "mst_0901_synctest.sql")
+                                                          "ipdatasync", "uploadClient", "dumpexportrsync", "clc_38_patient.sql")
                                     If File.Exists(script) Then File.Delete(script)
                                     Dim cancel = Find(Of Button)(tool, "btnCancel")
                                     Dim act = Find(Of RichTextBox)(tool, "actlog")
@@ -280,7 +285,6 @@ Public Class SyncToolTests
         PrepareSyncTable()
         Dim log As String = Nothing
         Dim messages = WithTool(Sub(tool)
-                                    ListSyncTableKeys()
                                     renriZaVariables.mlistInitialize.First(Function(r) r.fldId = "talderexDbsDisconnectRemote").fldValue = "ENABLE"
                                     Try
                                         Find(Of TextBox)(tool, "txtConfirm").Text = "PROCEED"
@@ -292,8 +296,8 @@ Public Class SyncToolTests
                                 End Sub)
         Assert.Empty(messages)
         Assert.Contains("Sync Completed", log)
-        Assert.Equal("made there", Scalar("SELECT fldvalue FROM srv_01_mst.mst_0901_synctest WHERE fldid = 'R1'"))
-        Assert.Equal("made here", Scalar("SELECT fldvalue FROM web_01_mst.mst_0901_synctest WHERE fldid = 'L1'"))
+        Assert.Equal("made there", NameIn("srv", "S901R"))
+        Assert.Equal("made here", NameIn("web", "S901L"))
     End Sub
 
 End Class
