@@ -13,14 +13,15 @@ Public Class DbCompareTests
         End Using
     End Function
 
-    ' Two databases with a logged table (named in def_0044_log_tables): the current one has a
-    ' column the client lacks (fldextra) and one of another type (fldname).
+    ' Two databases with two logged tables (named in def_0044_log_tables): the shipped
+    ' mst_01_customer, and a test table of which the current one has a column the client lacks
+    ' (fldextra) and one of another type (fldname).
     Private Shared Sub MakeDatabases()
         Scalar("DROP DATABASE IF EXISTS cmp_current_9915; DROP DATABASE IF EXISTS cmp_client_9915; CREATE DATABASE cmp_current_9915; CREATE DATABASE cmp_client_9915;" &
                "CREATE TABLE cmp_current_9915.mst_9915_cmptest (fldid varchar(10) NOT NULL, fldname varchar(40), fldextra varchar(5), PRIMARY KEY (fldid));" &
                "CREATE TABLE cmp_client_9915.mst_9915_cmptest (fldid varchar(10) NOT NULL, fldname varchar(20), PRIMARY KEY (fldid));" &
-               "CREATE TABLE cmp_current_9915.def_0018_partition LIKE srv_01_def.def_0018_partition; CREATE TABLE cmp_client_9915.def_0018_partition LIKE srv_01_def.def_0018_partition;" &
-               "REPLACE INTO srv_01_def.def_0044_log_tables (mautono, flddbname, fldtblname) VALUES (99151, 'mst', 'mst_9915_cmptest'), (99152, 'def', 'def_0018_partition');")
+               "CREATE TABLE cmp_current_9915.mst_01_customer LIKE srv_01_mst.mst_01_customer; CREATE TABLE cmp_client_9915.mst_01_customer LIKE srv_01_mst.mst_01_customer;" &
+               "REPLACE INTO srv_01_def.def_0044_log_tables (mautono, flddbname, fldtblname) VALUES (99151, 'mst', 'mst_9915_cmptest'), (99152, 'mst', 'mst_01_customer');")
     End Sub
 
     ' Opens the tool, compares the two databases and runs the work on the open form.
@@ -68,7 +69,7 @@ Public Class DbCompareTests
                                 End Sub)
         Assert.Empty(messages)
         Assert.Equal("n/a", Scalar("SELECT column_value FROM srv_tmp.tmp_9903_compare WHERE table_name = 'mst_9915_cmptest' AND column_name = 'fldextra'"))
-        Assert.Equal({"mst_9915_cmptest"}, tables)
+        Assert.Equal({"mst_01_customer", "mst_9915_cmptest"}, tables)
     End Sub
 
     <Fact>
@@ -76,31 +77,32 @@ Public Class DbCompareTests
         MakeDatabases()
         Dim folder As String = Path.Combine(Path.GetTempPath(), "dbcompare_9915")
         If Directory.Exists(folder) Then Directory.Delete(folder, True)
-        Scalar("DELETE FROM srv_01_def.def_0018_partition WHERE fldtype = 'T9915';" &
-               "DROP TABLE IF EXISTS srv_01_log.def_0018_partition; CREATE TABLE srv_01_log.def_0018_partition (fldgroup varchar(255), fldtype varchar(255), fldid varchar(255), flddescription varchar(255), fldvalue varchar(255), " &
-               "mautono int(11), updated_at timestamp NULL, update_flag timestamp NULL, cud_autono int(11) UNSIGNED NOT NULL AUTO_INCREMENT PRIMARY KEY, cud_status varchar(20) NOT NULL DEFAULT '', cud_updated timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP);" &
-               "DELETE FROM srv_01_log.def_0018_partition WHERE fldtype = 'T9915';" &
-               "INSERT INTO srv_01_log.def_0018_partition (fldgroup, fldtype, fldid, flddescription, fldvalue, cud_status) VALUES ('G', 'T9915', 'restored', 'D', 'V9915', 'INSERT');")
+        ' A shipped table (mst_01_customer, whose key column the shipped settings list) with its log
+        ' table: the table's columns and the log's own.
+        Scalar("DELETE FROM srv_01_mst.mst_01_customer WHERE flddebtorid = 'C9915';" &
+               "DROP TABLE IF EXISTS srv_01_log.mst_01_customer; CREATE TABLE srv_01_log.mst_01_customer SELECT * FROM srv_01_mst.mst_01_customer WHERE FALSE;" &
+               "ALTER TABLE srv_01_log.mst_01_customer ADD cud_autono int(11) UNSIGNED NOT NULL AUTO_INCREMENT PRIMARY KEY, ADD cud_status varchar(20) NOT NULL DEFAULT '', ADD cud_updated timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP;" &
+               "INSERT INTO srv_01_log.mst_01_customer (mautono, flddebtorid, flddebtorname, cud_status) VALUES (9915, 'C9915', 'restored', 'INSERT');")
         ' The Generate link's own steps for one schema (its closing log line runs Application.DoEvents,
         ' which under Mono loops in this form's layout): the schema double-clicked, then the scripts.
         Dim messages = Compared(Sub(compare)
                                     Dim schemas = Find(Of DataGridView)(compare, "dgvSchema")
-                                    schemas.CurrentCell = schemas.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells(0).Value = "srv_01_def").Cells(0)
+                                    schemas.CurrentCell = schemas.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells(0).Value = "srv_01_mst").Cells(0)
                                     GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(schemas, {New DataGridViewCellEventArgs(0, schemas.CurrentCell.RowIndex)})
-                                    CallByName(compare, "procedureImportData", CallType.Method, "srv_01_def", folder)
+                                    CallByName(compare, "procedureImportData", CallType.Method, "srv_01_mst", folder)
                                 End Sub)
         Assert.Empty(messages)
         Assert.True(File.Exists(Path.Combine(folder, "drop_log_triggers.sql")))
-        Dim script As String = Path.Combine(folder, "def_0018_partition_import_log_data.sql")
+        Dim script As String = Path.Combine(folder, "mst_01_customer_import_log_data.sql")
         Using mysql As Process = Process.Start(New ProcessStartInfo("mysql", "-h127.0.0.1 -utalderex -ptalderex") With {.RedirectStandardInput = True, .UseShellExecute = False})
             mysql.StandardInput.Write(File.ReadAllText(script))
             mysql.StandardInput.Close()
             mysql.WaitForExit()
             Assert.Equal(0, mysql.ExitCode)
         End Using
-        Dim flag = Scalar("CALL srv_talderex_6500.log_restore_def_0018_partition('', @flag); SELECT @flag")
-        Dim restored = Scalar("SELECT fldid FROM srv_01_def.def_0018_partition WHERE fldtype = 'T9915' AND fldvalue = 'V9915'")
-        Scalar("DELETE FROM srv_01_def.def_0018_partition WHERE fldtype = 'T9915'; DROP TABLE srv_01_log.def_0018_partition; DROP PROCEDURE srv_talderex_6500.log_restore_def_0018_partition")
+        Dim flag = Scalar("CALL srv_talderex_6500.log_restore_mst_01_customer('', @flag); SELECT @flag")
+        Dim restored = Scalar("SELECT flddebtorname FROM srv_01_mst.mst_01_customer WHERE flddebtorid = 'C9915'")
+        Scalar("DELETE FROM srv_01_mst.mst_01_customer WHERE flddebtorid = 'C9915'; DROP TABLE srv_01_log.mst_01_customer; DROP PROCEDURE srv_talderex_6500.log_restore_mst_01_customer")
         Assert.Equal("TRUE", flag)
         Assert.Equal("restored", restored)
     End Sub
