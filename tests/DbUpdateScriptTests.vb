@@ -193,6 +193,21 @@ Public Class DbUpdateScriptTests
         Assert.Equal("t3_77_sync:k1:fldid= k1:1", result)
     End Sub
 
+    ' The journal's aging tables with the shipped field lists (key atno, atsno, ajno, ajsno), as
+    ' the update's CreateUpdateFlag leaves a table (updated_at added).
+    <Fact>
+    Public Sub SyncTrackingScriptOfTheJournalRecordsAnAgingDelete()
+        Dim tables As New Text.StringBuilder("CREATE TABLE def_0001_sync_tables (flddbname VARCHAR(100), fldtblname VARCHAR(100), update_flag TIMESTAMP NULL); " &
+            "CREATE TABLE def_0003_sync_delete (flddbname VARCHAR(100), fldtblname VARCHAR(100), fldid VARCHAR(25), fldwhere VARCHAR(255), update_flag TIMESTAMP NULL, updated_at TIMESTAMP NULL, PRIMARY KEY (flddbname, fldtblname, fldid)); CREATE SCHEMA srv_{c}_mjl; ")
+        For Each aging In {"mjl_01_debtoraging", "mjl_02_creditoraging", "mjl_03_employeeaging"}
+            tables.Append("CREATE TABLE srv_{c}_mjl." & aging & " LIKE srv_01_mjl." & aging & "; ALTER TABLE srv_{c}_mjl." & aging & " ADD updated_at TIMESTAMP DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP; ")
+        Next
+        Dim result As String = Generated("lnklblSynckTracking_Font_7", tables.ToString, "srv_{c}_mjl_",
+            "INSERT INTO srv_{c}_mjl.mjl_01_debtoraging (atno, atsno, ajno, ajsno) VALUES ('T1', 1, 'J1', 2); DELETE FROM srv_{c}_mjl.mjl_01_debtoraging; " &
+            "SELECT CONCAT((SELECT COUNT(*) FROM information_schema.TRIGGERS WHERE TRIGGER_SCHEMA = 'srv_{c}_mjl'), ':', d.fldtblname, ':', d.fldid, ':', d.fldwhere) FROM `{s}`.def_0003_sync_delete d", AddressOf OpenYear)
+        Assert.Equal("9:mjl_01_debtoraging:T1:atno= T1, atsno= 1, ajno= J1, ajsno= 2", result)
+    End Sub
+
     ' A schema ticked in the schema grid of the dump/workbench lists (all its tables marked).
     Private Shared Sub TickSchema(console As Form, schema As String)
         Dim schemas = Find(Of DataGridView)(console, "dgvSchema")
