@@ -234,33 +234,46 @@ Public Class SettingsPanelTests
         Assert.Equal("settings panel text", decrypted)
     End Sub
 
+    ' SC reads the shipped client pair of the settings folder (clientO1/clientO2.talderex) and this
+    ' machine's line of the activate file (client name and edition code).
     <Fact>
-    Public Sub SetDefaultsTogglesAnEntryAndSavesItWithItsMirror()
-        ' SC reads its config folder: the client files and this machine's line of the activate file
-        ' (client name and edition code).
-        Dim folder As String = TempFolder()
-        talderexRAFiles.talderexStreamWrite(Path.Combine(folder, "clientO1.talderex"), New List(Of talderexRAFiles) From {Row("Inventory", "0", "Inventory", "Inventory", "Inventory")})
-        talderexRAFiles.talderexStreamWrite(Path.Combine(folder, "clientO2.talderex"), New List(Of talderexRAFiles) From {
-            Row("Inventory", "Barcode", "Inventory", "Barcode", "ENABLE"), Row("2001", "0", "SalesInvoiceReports", "Invoice", "a,b,0,c,d,e")})
-        vallaDex.galreniaActivateItem.systemParaWrite(Path.Combine(folder, "activateT2.talderex"), New List(Of vallaDex.galreniaActivateItem) From {
-            New vallaDex.galreniaActivateItem With {.systemName = My.Computer.Name, .clientId = "standin;0001;2;RT"}})
-        Dim groups As String() = Nothing
-        Dim messages = RunPanel("SC", Sub(panel)
-                                          Dim groupBox = Find(Of ComboBox)(panel, "cmbDefGroup")
-                                          groups = groupBox.Items.Cast(Of String).ToArray
-                                          groupBox.SelectedItem = "Inventory - Inventory"
-                                          Dim grid = Find(Of DataGridView)(panel, "dgvDefDetail")
-                                          grid.Rows(0).Selected = True
-                                          Find(Of Button)(panel, "btnDefSet").PerformClick()
-                                          Find(Of Button)(panel, "btnDefUpdate").PerformClick()
-                                      End Sub, folder)
-        Assert.Contains("File Updated!", Assert.Single(messages))
-        Assert.Contains("75 - DinerPOS", groups)
-        For Each saved As String In {"clientO2.talderex", "clientT2.talderex"}
-            Dim list = talderexRAFiles.talderexStreamRead(Path.Combine(folder, saved))
-            Assert.Equal("DISABLE", renriZaVariables.talderexListObject(list, "=", "Value", "Inventory", "Inventory", "Barcode"))
-            Assert.Equal(2, list.Count)
-        Next
+    Public Sub SetDefaultsListsTheShippedDefaultsAndSavesTheChosenOneWithItsMirror()
+        Dim folder As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim detail As String = Path.Combine(folder, "clientO2.talderex"), mirror As String = Path.Combine(folder, "clientT2.talderex")
+        Dim shipped As Byte() = File.ReadAllBytes(detail)
+        Dim groups As String() = Nothing, inventory As String() = Nothing, reports As String() = Nothing
+        Try
+            Dim messages = RunUi(Sub()
+                                     Dim window As talderexMdiParent = MainWindow.Open()
+                                     PassedActivation()
+                                     Dim panel As Form = ClickMenu(window, "9624")
+                                     Dim groupBox = Find(Of ComboBox)(panel, "cmbDefGroup")
+                                     Dim grid = Find(Of DataGridView)(panel, "dgvDefDetail")
+                                     Dim listed = Function() grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("fldvalue").Value)).ToArray
+                                     groups = groupBox.Items.Cast(Of String).ToArray
+                                     groupBox.SelectedItem = "Inventory - Inventory"
+                                     inventory = listed()
+                                     groupBox.SelectedItem = "2001 - SalesInvoiceReports"
+                                     reports = listed()
+                                     grid.Rows(1).Selected = True
+                                     Find(Of Button)(panel, "btnDefSet").PerformClick()
+                                     Find(Of Button)(panel, "btnDefUpdate").PerformClick()
+                                     panel.Close()
+                                     window.Dispose()
+                                 End Sub)
+            Assert.Contains("File Updated!", Assert.Single(messages))
+            Assert.Contains("2001 - SalesInvoiceReports", groups)
+            Assert.Equal({"DISABLE", "DISABLE", "DISABLE", "ENABLE", "ENABLE"}, inventory)
+            Assert.Equal(2, reports.Length)
+            For Each saved As String In {detail, mirror}
+                Dim list = talderexRAFiles.talderexStreamRead(saved)
+                Assert.Equal({"1", "1"}, list.Where(Function(r) r.fldGroup = "2001").Select(Function(r) r.fldValue.Split(","c)(2)))
+                Assert.Equal(5, list.Where(Function(r) r.fldGroup = "Inventory").Count)
+            Next
+        Finally
+            File.WriteAllBytes(detail, shipped)
+            File.Delete(mirror)
+        End Try
     End Sub
 
 End Class
