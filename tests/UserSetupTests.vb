@@ -66,17 +66,21 @@ Public Class UserSetupTests
         Scalar("DELETE FROM " & UserTable & " WHERE fldgroup = '" & crypt.EncryptData("tstuser1") & "'")
         Dim code As String = Nothing, folder As String = Nothing
         Dim listed As New List(Of String), shown As String = "", results As New List(Of String)
+        Dim menus As String = Nothing, rights As String = Nothing
         Dim messages = RunUi(Sub()
                                  Dim window As talderexMdiParent = MainWindow.Open()
                                  folder = Path.Combine(ClientFolder(), "01660")
                                  Dim setup As Form = ClickMenu(window, "60")
                                  StartWith(setup, "linklblCreate", "tstuser1")
                                  Find(Of ComboBox)(setup, "cmbCategory").SelectedIndex = 2
+                                 ' The category's menu items (shipped categoryuserT1) in the rights tree.
+                                 menus = String.Join(",", Find(Of TreeView)(setup, "menuTree").Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).Select(Function(n) n.Text))
                                  Fill(setup, "userPW", "pw1", "userRPW", "pw1", "employeeID", "E9141")
                                  PressKey(Find(Of TextBox)(setup, "employeeID"), Keys.Enter)
                                  shown = Find(Of TextBox)(setup, "employeeName").Text
                                  results.Add(Submit(setup))
                                  code = UserRow("tstuser1", "fldvalue")
+                                 rights = String.Join(",", talderexRAFiles.talderexStreamRead(Path.Combine(folder, code & "_1.XML")).Where(Function(r) r.fldValue.Split(","c).Length > 2).Select(Function(r) r.fldValue.Split(","c)(2)).Distinct)
                                  ClickLink(Find(Of LinkLabel)(setup, "linklblUserlist"))
                                  Dim list = Find(Of ListBox)(setup, "lstUsers")
                                  listed.AddRange(list.Items.Cast(Of String))
@@ -108,6 +112,8 @@ Public Class UserSetupTests
                              End Sub)
         Assert.Empty(messages)
         Assert.Equal("Tess Tester", shown)
+        Assert.Equal("Support,Sync Database,Connect to Host,Reset User Password,Login,Exit,Activate,Financial Year", menus)
+        Assert.Equal("9621,0023,62,0036,0037,9625,0011", rights)
         Assert.Contains("tstuser1", listed)
         Assert.Equal({" New User Created!", "pw1,User,E9141", "User Details Updated!", "UserId and Password do not match",
                       "User Password Changed!", "pw3", "True,True,True", "deleted", "True"}, results)
