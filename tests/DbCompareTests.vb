@@ -5,6 +5,7 @@ Imports MySql.Data.MySqlClient
 ''' against two databases that the tests make on MariaDB.
 ''' </summary>
 Public Class DbCompareTests
+    Implements IDisposable
 
     Private Shared Function Scalar(text As String) As Object
         Using cn As New MySqlConnection("Server=127.0.0.1;Uid=talderex;Pwd=talderex;AllowUserVariables=True"), cmd As New MySqlCommand(text, cn)
@@ -22,6 +23,11 @@ Public Class DbCompareTests
                "CREATE TABLE cmp_client_9915.mst_9915_cmptest (fldid varchar(10) NOT NULL, fldname varchar(20), PRIMARY KEY (fldid));" &
                "CREATE TABLE cmp_current_9915.mst_01_customer LIKE srv_01_mst.mst_01_customer; CREATE TABLE cmp_client_9915.mst_01_customer LIKE srv_01_mst.mst_01_customer;" &
                "REPLACE INTO srv_01_def.def_0044_log_tables (mautono, flddbname, fldtblname) VALUES (99151, 'mst', 'mst_9915_cmptest'), (99152, 'mst', 'mst_01_customer');")
+    End Sub
+
+    ' After each test: the databases and log-list rows that MakeDatabases adds.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Scalar("DELETE FROM srv_01_def.def_0044_log_tables WHERE mautono IN (99151, 99152); DROP DATABASE IF EXISTS cmp_current_9915; DROP DATABASE IF EXISTS cmp_client_9915")
     End Sub
 
     ' Opens the tool, compares the two databases and runs the work on the open form.
