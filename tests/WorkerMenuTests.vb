@@ -167,6 +167,8 @@ Public Class WorkerMenuTests
     <Fact>
     Public Sub DefaultsMenusWriteTheMissingTerminalCompanyAndSettingRows()
         Dim mark As String = "W9" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        ' The company details (0012): stored once, under branchNo, as the main window reads them.
+        Dim details As String = "SELECT CONCAT(SUM(fldid = ''), '/', COUNT(*)) FROM srv_01_def.def_0000_defaults WHERE fldgroup = '0012'", before As String = Nothing
         Dim messages = RunUi(Sub()
                                  Dim window As talderexMdiParent = MainWindow.Open()
                                  Dim dict = renriZaVariables.galreniaDictionary
@@ -180,6 +182,7 @@ Public Class WorkerMenuTests
                                  dict("companyId") = companyOf
                                  Dim row As New talderexRAFiles With {.fldGroup = "0034", .fldType = "Boolean", .fldId = "01", .fldDescription = mark, .fldValue = "ENABLE"}
                                  renriZaVariables.mlistCustom.Add(row)
+                                 before = Scalar(details)
                                  MenuItem(window, "0038").PerformClick()
                                  renriZaVariables.mlistCustom.Remove(row)
                                  window.Dispose()
@@ -187,12 +190,14 @@ Public Class WorkerMenuTests
         Dim terminal As String = Scalar("SELECT CONCAT_WS(',', fldgroup, fldtype, flddescription) FROM srv_talderex_6500.talderex_6500_terminal WHERE fldid = @p0", mark)
         Dim company As String = Scalar("SELECT CONCAT_WS(',', fldgroup, fldtype) FROM srv_talderex_6500.talderex_6500_company WHERE fldid = @p0", mark)
         Dim setting As String = Scalar("SELECT fldvalue FROM srv_01_def.def_0000_defaults WHERE fldgroup = '0034' AND flddescription = @p0", mark)
+        Dim after As String = Scalar(details)
         Scalar("DELETE FROM srv_talderex_6500.talderex_6500_terminal WHERE fldid = @p0; DELETE FROM srv_talderex_6500.talderex_6500_company WHERE fldid = @p0; " &
-               "DELETE FROM srv_01_def.def_0000_defaults WHERE flddescription = @p0", mark)
+               "DELETE FROM srv_01_def.def_0000_defaults WHERE flddescription = @p0 OR (fldgroup = '0012' AND fldid <> '')", mark)
         Assert.Empty(messages)
         Assert.Equal("50,SC,01", terminal)
         Assert.Equal("SC,Options", company)
         Assert.Equal("ENABLE", setting)
+        Assert.Equal("8/" & before.Split("/"c)(1), after)
     End Sub
 
 End Class

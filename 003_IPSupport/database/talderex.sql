@@ -60,9 +60,10 @@ CREATE TABLE IF NOT EXISTS `srv_talderex_6500`.`talderex_6500_defaults` (`defgro
 CREATE TABLE IF NOT EXISTS `srv_talderex_6500`.`talderex_6500_company` (`fldgroup` varchar(255) DEFAULT NULL, `fldtype` varchar(255) DEFAULT NULL, `fldid` varchar(255) DEFAULT NULL, `flddescription` varchar(255) DEFAULT NULL, `fldvalue` varchar(255) DEFAULT NULL, `mautono` int(11) NOT NULL AUTO_INCREMENT, PRIMARY KEY (`mautono`), UNIQUE KEY `ind_UNIQUE` (`fldid`) USING BTREE, KEY `ind_group` (`fldgroup`) USING BTREE, KEY `ind_id` (`fldid`) USING BTREE, KEY `ind_type` (`fldtype`) USING BTREE, KEY `ind_description` (`flddescription`) USING BTREE, KEY `ind_value` (`fldvalue`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
 INSERT INTO `srv_talderex_6500`.`talderex_6500_company` (`fldgroup`, `fldtype`, `fldid`, `flddescription`, `fldvalue`) VALUES ('SC', 'Options', '01', '', 'Stand-in Company') ON DUPLICATE KEY UPDATE mautono = mautono;
 
--- TableTerminal (0010 Company): terminal (CounterNo 50), company, product id, company id, company name.
+-- TableTerminal (0010 Company): terminal (CounterNo 50), its branch (company 01's branch 01, four
+-- characters, as the branch-number triggers read it), product id, company id, company name.
 CREATE TABLE IF NOT EXISTS `srv_talderex_6500`.`talderex_6500_terminal` (`fldgroup` varchar(255) DEFAULT NULL, `fldtype` varchar(255) DEFAULT NULL, `fldid` varchar(255) DEFAULT NULL, `flddescription` varchar(255) DEFAULT NULL, `fldvalue` varchar(255) DEFAULT NULL, `mautono` int(11) NOT NULL AUTO_INCREMENT, PRIMARY KEY (`mautono`), UNIQUE KEY `ind_UNIQUE` (`fldid`) USING BTREE, KEY `ind_group` (`fldgroup`) USING BTREE, KEY `ind_id` (`fldid`) USING BTREE, KEY `ind_type` (`fldtype`) USING BTREE, KEY `ind_description` (`flddescription`) USING BTREE, KEY `ind_value` (`fldvalue`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-INSERT INTO `srv_talderex_6500`.`talderex_6500_terminal` (`fldgroup`, `fldtype`, `fldid`, `flddescription`, `fldvalue`) VALUES ('50', 'SC', '', '01', 'Stand-in Company') ON DUPLICATE KEY UPDATE mautono = mautono;
+INSERT INTO `srv_talderex_6500`.`talderex_6500_terminal` (`fldgroup`, `fldtype`, `fldid`, `flddescription`, `fldvalue`) VALUES ('50', '0101', '', '01', 'Stand-in Company') ON DUPLICATE KEY UPDATE mautono = mautono;
 
 -- TableFinancialYear (0011): the current year of company 01, OPEN (the tools mark it SYNC while they run).
 CREATE TABLE IF NOT EXISTS `srv_talderex_6500`.`talderex_0011_financialyear` (`fldgroup` varchar(255) DEFAULT NULL, `fldid` varchar(255) DEFAULT NULL, `fldtype` varchar(255) DEFAULT NULL, `flddescription` varchar(255) DEFAULT NULL, `fldvalue` varchar(255) DEFAULT NULL, `mautono` int(11) NOT NULL AUTO_INCREMENT, PRIMARY KEY (`mautono`), UNIQUE KEY `fldid_UNIQUE` (`fldtype`,`fldvalue`) USING BTREE, KEY `ind_group` (`fldgroup`) USING BTREE, KEY `ind_id` (`fldid`) USING BTREE, KEY `ind_type` (`fldtype`) USING BTREE, KEY `ind_description` (`flddescription`) USING BTREE, KEY `ind_value` (`fldvalue`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
@@ -74,16 +75,17 @@ CREATE TABLE IF NOT EXISTS `srv_talderex_6500`.`talderex_0043_defaults` (`fldgro
 -- TableDefaults (0012-0016, 0034, 0040, 0041, 3600, 6800, 7000, 7100, J600): the main window's defaultTbl.
 CREATE TABLE IF NOT EXISTS `srv_01_def`.`def_0000_defaults` (`fldgroup` varchar(255) DEFAULT NULL, `fldtype` varchar(255) DEFAULT NULL, `fldid` varchar(255) DEFAULT NULL, `flddescription` varchar(255) DEFAULT NULL, `fldvalue` varchar(255) DEFAULT NULL, `mautono` int(11) NOT NULL AUTO_INCREMENT, PRIMARY KEY (`mautono`), UNIQUE KEY `ind_UNIQUE` (`fldgroup`,`fldid`,`flddescription`) USING BTREE, KEY `ind_group` (`fldgroup`) USING BTREE, KEY `ind_id` (`fldid`) USING BTREE, KEY `ind_type` (`fldtype`) USING BTREE, KEY `ind_value` (`fldvalue`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
 
--- The rows that Update Database I seeds for company 01 (group 0012 under branchNo, which is empty).
+-- The rows that Update Database I seeds for company 01 (group 0012, the company details, under
+-- branchNo, which is empty, as the main window reads them and the settings editor writes them).
 INSERT INTO `srv_01_def`.`def_0000_defaults` (`fldgroup`, `fldtype`, `fldid`, `flddescription`, `fldvalue`) VALUES
   ('0012', 'Text', '', 'Company Name', 'Stand-in Company'),
-  ('0012', 'Text', '', 'Address 1', '") & "'),
-  ('0012', 'Text', '', 'Address 2', '") & "'),
-  ('0012', 'Text', '', 'Address 3', '") & "'),
-  ('0012', 'Text', '', 'Telephone1', '") & "'),
-  ('0012', 'Text', '', 'Telephone2', '") & "'),
-  ('0012', 'Text', '', 'Email', '") & "'),
-  ('0012', 'Options', '', 'Emirate', '") & "'),
+  ('0012', 'Text', '', 'Address 1', ''),
+  ('0012', 'Text', '', 'Address 2', ''),
+  ('0012', 'Text', '', 'Address 3', ''),
+  ('0012', 'Text', '', 'Telephone1', ''),
+  ('0012', 'Text', '', 'Telephone2', ''),
+  ('0012', 'Text', '', 'Email', ''),
+  ('0012', 'Options', '', 'Emirate', ''),
   ('0013', 'Period', '01', 'Default Period', '01/01/2019 to 31/12/2020'),
   ('0013', 'Period', '01', 'Financial Year', '01/01/2019 to 31/12/2020'),
   ('0013', 'Date', '01', 'Closing Date', '31/12/2018'),
