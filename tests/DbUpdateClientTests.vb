@@ -116,7 +116,8 @@ Public Class DbUpdateClientTests
     Private Const Mails As String = "/var/lib/standin-mail/Maildir/new"
 
     ' A client checked with Client Status from the open console: this machine activated for
-    ' edition CQ in the client folder, on a terminal of no company of the server (so that the
+    ' edition AM in the client folder (the status counts the rows of its accounts, trading and
+    ' service transaction tables), on a terminal of no company of the server (so that the
     ' activation's edition counts), its users' folder, the product's fix log on the FixTool
     ' server and the server's clientcheck flag. Then the work of the test; the server rows made
     ' here are removed after. Returns the messages shown.
@@ -129,7 +130,7 @@ Public Class DbUpdateClientTests
             Return WithConsole(Sub(console)
                                    renriZaVariables.fixdetTable.Rows.Add("flag", "clientcheck", "ENABLE", "", "ipnsupport")
                                    Call New vallaDex.activateMethods().listTOfile(renriZaVariables.talderexFileName("activate", 2, 2, "talderex", client),
-                                       New List(Of vallaDex.galreniaActivateItem) From {New vallaDex.galreniaActivateItem With {.systemName = My.Computer.Name, .clientId = "standin;01;1;CQ", .systemType = "SERVER"}})
+                                       New List(Of vallaDex.galreniaActivateItem) From {New vallaDex.galreniaActivateItem With {.systemName = My.Computer.Name, .clientId = "standin;01;1;AM", .systemType = "SERVER"}})
                                    Dim init As String = renriZaVariables.talderexFileName("initialize", 1, 2, "", client)
                                    Dim rows = talderexRAFiles.talderexStreamRead(init)
                                    rows.First(Function(r) r.fldId = "CounterNo").fldValue = "T9"

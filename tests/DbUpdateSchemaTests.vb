@@ -10,7 +10,7 @@ Public Class DbUpdateSchemaTests
 
     ' Opens the console from the main window for an edition (the activation file's row of this
     ' computer, as a passed activation leaves it), runs the action on it and closes it.
-    Private Shared Function WithConsole(action As Action(Of Form), edition As String, ParamArray answers() As String) As List(Of String)
+    Friend Shared Function WithConsole(action As Action(Of Form), edition As String, ParamArray answers() As String) As List(Of String)
         Return RunUi(Sub()
                          Dim window As talderexMdiParent = MainWindow.Open()
                          Dim activation As String = renriZaVariables.talderexFileName("activate", 2, 2, "talderex", "")
@@ -30,7 +30,7 @@ Public Class DbUpdateSchemaTests
 
     ' An empty MariaDB with the shipped scripts; the program's host settings point at it until
     ' the action ends, then the server is stopped by its process id.
-    Private Shared Sub OnScratchServer(action As Action)
+    Friend Shared Sub OnScratchServer(action As Action)
         Dim scripts As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "003_IPSupport", "database"))
         Shell("([ -f {0}/pid ] && kill $(cat {0}/pid) && sleep 2; true) && rm -rf {0} && mkdir -p {0} && mariadb-install-db --user=root --datadir={0}/data --skip-test-db >/dev/null 2>&1 && " &
               "(setsid mariadbd --user=root --datadir={0}/data --port=3410 --bind-address=127.0.0.1 --socket={0}/sock --pid-file={0}/pid >{0}/log 2>&1 &) && " &
@@ -61,7 +61,7 @@ Public Class DbUpdateSchemaTests
     End Function
 
     ' A statement run as root on the scratch server; its first column's values, one a line.
-    Private Shared Function Query(sql As String) As String
+    Friend Shared Function Query(sql As String) As String
         Dim start As New ProcessStartInfo("mysql", "-uroot -N -S " & scratch & "/sock") With {.UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True}
         Using p As Process = Process.Start(start)
             p.StandardInput.WriteLine(sql)
@@ -90,14 +90,15 @@ Public Class DbUpdateSchemaTests
     ' Update Database I, then II, for every edition (XX) on an empty MariaDB with the shipped
     ' scripts and a settings row (TableSettings) as a client's activation leaves it. The only
     ' errors I logs are its legacy steps, which rename or change tables of an older release that
-    ' its own CREATE statements (and the start's talderex.sql) already make in the new form.
+    ' its own CREATE statements (and the start's talderex.sql) already make in the new form, and
+    ' its CREATE (without IF NOT EXISTS) of the quotations that the shipped scripts already hold.
     <Fact>
     Public Sub UpdateDatabaseOneThenTwoRunOnTheShippedScripts()
         Dim legacy As String() = {
             "RENAME srv_talderex_6500.`def_6500_defaults`", "RENAME `def_0011_financialyear`", "ALTER `talderex_0011_financialyear`",
             "RENAME srv_talderex_6500.`talderex_6500_user`", "ALTER `def_0000_defaults` - fldautono_UNIQUE", "ALTER `def_0000_defaults` - ind_description",
             "ALTER `def_0000_defaults`.", "ALTER `def_0018_partition` - `fldautono_UNIQUE`", "ALTER `def_0018_partition` - `fldautono_UNIQUE`",
-            "ALTER `def_0018_partition`.", "ALTER `def_0019_autonumber`."}
+            "ALTER `def_0018_partition`.", "ALTER `def_0019_autonumber`.", "CREATE `acc_95_quotation_mst`"}
         Dim errors1 As String = Nothing, log1 As String = Nothing, version1 As String = Nothing, errors2 As String = Nothing
         Dim version2 As String = Nothing, columns As String = Nothing
         Dim messages = WithConsole(Sub(console)
@@ -165,20 +166,25 @@ Public Class DbUpdateSchemaTests
         Assert.Equal("C1|0", left)
     End Sub
 
+    ' In a service edition (AM) after Update Database I, which makes the service tables
+    ' (svc_J5_jobtype among them) where the shipped ones are not there yet.
     <Fact>
     Public Sub CreateSyncDefaultTablesListsTheTablesToSync()
         Dim listed As String = Nothing
         Dim messages = WithConsole(Sub(console)
                                        OnScratchServer(Sub()
+                                                           Query("INSERT INTO srv_talderex_6500.talderex_6500_defaults (defgroup, defid) VALUES ('0000', 'standin')")
+                                                           RunConfirmed(console, "lnklblStructure_Font_7")
                                                            ' The state that the Trigger Autono script (issue 11) leaves on the table it fills.
                                                            Query("DELIMITER $$" & vbLf & "CREATE TRIGGER srv_01_def.def_0001_sync_tables_bi_autono BEFORE INSERT ON srv_01_def.def_0001_sync_tables FOR EACH ROW " &
                                                                  "BEGIN DECLARE newautono INT; SELECT COALESCE(MAX(mautono), 0) + 1 INTO newautono FROM srv_01_def.def_0001_sync_tables; SET NEW.mautono = newautono; END$$")
                                                            ClickLink(Find(Of LinkLabel)(console, "lnklblSyncDefTbl_Font_7"))
                                                            listed = Query("SELECT GROUP_CONCAT(CONCAT(flddbname, '.', fldtblname) ORDER BY fldtblname) FROM srv_01_def.def_0001_sync_tables")
                                                        End Sub)
-                                   End Sub, "SC")
+                                   End Sub, "AM")
         Assert.Empty(messages)
         Assert.Contains("srv_01_def.def_0000_defaults", listed)
+        Assert.Contains("srv_01_svc.svc_J5_jobtype", listed)
         Assert.DoesNotContain("def_0001_sync_tables", listed)
     End Sub
 

@@ -143,15 +143,11 @@ Public Class DbUpdateScriptTests
                                     "INSERT INTO srv_{c}_doc.t3_m (mcash) VALUES ('Cash'), ('Card'), ('Cash'); SELECT GROUP_CONCAT(mino ORDER BY mino) FROM srv_{c}_doc.t3_m", AddressOf OpenYear, "DC"))
     End Sub
 
+    ' Two transactions of the shipped terminal 50 (its number in mtno), numbered within its branch.
     <Fact>
     Public Sub BrTnoScriptNumbersByTheTerminalsBranch()
-        Try
-            Assert.Equal("AAB0Zq-00000001,BBB0Zq-00000002", Generated("lnklblBrTno_Font_7", "CREATE TABLE t3_b (mtno VARCHAR(20), mbrtno VARCHAR(15)); " &
-                                        "INSERT INTO srv_talderex_6500.talderex_6500_terminal (fldgroup, fldtype, fldid, flddescription, fldvalue) VALUES ('Zq', 'B0Zq', '{c}', '{c}', 'branch of a test')", Nothing,
-                                        "INSERT INTO `{s}`.t3_b (mtno) VALUES ('AAZq01'), ('BBZq02'); SELECT GROUP_CONCAT(mbrtno ORDER BY mbrtno) FROM `{s}`.t3_b"))
-        Finally
-            Sql("DELETE FROM srv_talderex_6500.talderex_6500_terminal WHERE fldgroup = 'Zq'")
-        End Try
+        Assert.Equal("AA0101-00000001,BB0101-00000002", Generated("lnklblBrTno_Font_7", "CREATE TABLE t3_b (mtno VARCHAR(20), mbrtno VARCHAR(15))", Nothing,
+                                    "INSERT INTO `{s}`.t3_b (mtno) VALUES ('AA5001'), ('BB5002'); SELECT GROUP_CONCAT(mbrtno ORDER BY mbrtno) FROM `{s}`.t3_b"))
     End Sub
 
     ' The ledger fields of the account masters (01-04) that the posting triggers read; the shipped
@@ -294,30 +290,36 @@ Public Class DbUpdateScriptTests
         Return Find(Of RichTextBox)(console, "rtbQuery").Text
     End Function
 
+    ' The data operations on the shipped company 01, on a server of its own (the scripts empty
+    ' and refill the masters), behind the autono triggers that number the masters' rows: default
+    ' masters, then the barcode of the default product, the masters' balances zeroed, and the
+    ' control accounts moved to the shipped branch.
     <Fact>
     Public Sub WorkbenchDataOperationsWriteScriptsThatRun()
+        Dim folder As String = NewFolder()
         Dim results As New List(Of String)
-        Dim messages = WithCompany("CREATE SCHEMA srv_{c}_prd; CREATE SCHEMA srv_{c}_mst; " &
-            "CREATE TABLE srv_{c}_prd.prd_05_product_unit (fldunitproductid VARCHAR(20), fldunitdsno INT, fldunitproductunit VARCHAR(10)); INSERT INTO srv_{c}_prd.prd_05_product_unit VALUES ('0550-000001', 1, 'PCS'); " &
-            "CREATE TABLE srv_{c}_prd.prd_05_product_barcode (fldbcodeproductid VARCHAR(20), fldbcodedsno INT, fldbcodeunit VARCHAR(10), fldbarcode VARCHAR(20), fldbcodedefault CHAR(1), fldbcodedispsno INT); " &
-            "CREATE TABLE srv_{c}_mst.mst_01_customer (fldid VARCHAR(20), flddebtorclbal DECIMAL(18,3), flddebtordtbal DECIMAL(18,3)); INSERT INTO srv_{c}_mst.mst_01_customer VALUES ('c1', 5, 7); " &
-            "CREATE TABLE srv_{c}_mst.mst_19_branch (fldbranchid VARCHAR(20), fldbranchname VARCHAR(40), fldbranchvalue VARCHAR(10)); INSERT INTO srv_{c}_mst.mst_19_branch VALUES ('B1', 'Main', '0101'), ('B2', 'Second', '0102'); " &
-            "CREATE TABLE def_0000_defaults (fldgroup VARCHAR(10), fldid VARCHAR(10), fldtype VARCHAR(20), flddescription VARCHAR(40), fldvalue VARCHAR(40)); INSERT INTO def_0000_defaults VALUES ('0014', '01', 'Control', 'Sales', '0450-000006')",
-            Sub(console, schema)
-                Dim c As String = schema.Split("_"c)(1)
-                Click(console, "lnklblWB_Font_7")
-                Choose(console, "cmbType", "QRY")
-                Generate(console, "GENERATEBARCODE") : Go(console)
-                results.Add(CStr(Sql("SELECT fldbarcode FROM srv_" & c & "_prd.prd_05_product_barcode")))
-                Generate(console, "INITIALIZEMASTERS") : Go(console)
-                results.Add(CStr(Sql("SELECT CONCAT(flddebtorclbal, '/', flddebtordtbal) FROM srv_" & c & "_mst.mst_01_customer")))
-                Generate(console, "BRANCHCONTROLACCOUNTS") : Go(console)
-                results.Add(CStr(Sql("SELECT GROUP_CONCAT(CONCAT(fldid, ':', fldvalue) ORDER BY fldid) FROM " & schema & ".def_0000_defaults")))
-                Dim masters As String = Generate(console, "DEFAULTMASTERS")
-                results.Add(masters.Split(ControlChars.Lf)(0).Trim.Replace(c, "{c}") & masters.Contains("'General Customer'").ToString)
-            End Sub, Nothing)
+        Dim messages = DbUpdateSchemaTests.WithConsole(
+            Sub(console)
+                DbUpdateSchemaTests.OnScratchServer(
+                    Sub()
+                        ' An edition with the masters' modules (the autono script writes those of the edition).
+                        renriZaVariables.galreniaDictionary("versionName") = "AM"
+                        Click(console, "lnklblAutono_Font_7")
+                        RunScripts(console, "srv_01_")
+                        Click(console, "lnklblWB_Font_7")
+                        Choose(console, "cmbType", "QRY")
+                        Generate(console, "DEFAULTMASTERS") : results.Add(Go(console))
+                        results.Add(DbUpdateSchemaTests.Query("SELECT CONCAT(COUNT(*), ':', MAX(flddebtorname)) FROM srv_01_mst.mst_01_customer") & "/" &
+                                    DbUpdateSchemaTests.Query("SELECT COUNT(*) FROM srv_01_mst.mst_04_accounts"))
+                        Generate(console, "GENERATEBARCODE") : Go(console)
+                        results.Add(DbUpdateSchemaTests.Query("SELECT fldbarcode FROM srv_01_prd.prd_05_product_barcode"))
+                        results.Add(Generate(console, "INITIALIZEMASTERS").Contains("UPDATE prd_08_stores_balance SET").ToString & Go(console))
+                        Generate(console, "BRANCHCONTROLACCOUNTS") : Go(console)
+                        results.Add(DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(DISTINCT fldid ORDER BY fldid) FROM srv_01_def.def_0000_defaults WHERE fldgroup = '0014'"))
+                    End Sub)
+            End Sub, "SC", folder, folder)
         Assert.Empty(messages)
-        Assert.Equal({"1550000000016", "0.000/0.000", "0101:0450-000006,0102:0450-000006", "USE `srv_{c}_mst`;True"}, results.ToArray)
+        Assert.Equal({"Executed!", "1:General Customer/24", "1550000000016", "TrueExecuted!", ",0101"}, results.ToArray)
     End Sub
 
     ' New Company asks the control panel (stand-in) for the product's activation record; a product

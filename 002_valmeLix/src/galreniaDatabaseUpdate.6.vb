@@ -202,8 +202,8 @@ Partial Public Class galreniaDatabaseUpdate
         Try
             Dim dbs As String = talderexGV.talderexDatabaseName("svc", False, "")
 
-            ra = talderexDB.addToList("ALTER `svc_j5_jobtype` - mstatus", _
-                                 "ALTER TABLE " & dbs & ".`svc_j5_jobtype` " & _
+            ra = talderexDB.addToList("ALTER `svc_J5_jobtype` - mstatus", _
+                                 "ALTER TABLE " & dbs & ".`svc_J5_jobtype` " & _
                                  "ADD COLUMN `mstatus` varchar(8) NOT NULL DEFAULT 'Active' " & _
                                  "AFTER `mcounter`")
             mbrtnoUpdate(dbs)

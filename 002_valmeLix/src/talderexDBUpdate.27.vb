@@ -25,6 +25,9 @@ Partial Public Class talderexDBUpdate
             ' and control goes straight to the Catch.
             SQLCon = talderexGV.talderexDbsConnection
             SQLCon.Open()
+            ' A command of its own, as Update Database I and II make theirs: each of them (and this
+            ' job) leaves cmd Nothing at its end.
+            cmd = New MySql.Data.MySqlClient.MySqlCommand
             cmd.Connection = SQLCon
             cmd.CommandType = CommandType.Text
             cmd.CommandText = ""

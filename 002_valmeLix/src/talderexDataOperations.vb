@@ -804,7 +804,6 @@ Public Class talderexDataOperations
                 sw.WriteLine("'50','0350-000001','" & Format(Now.Date, "yyyy-MM-dd") & "', '" & Format(TimeOfDay, "HH:mm:ss") & "');")
 
                 sw.WriteLine("TRUNCATE `prd_05_product`;")
-                sw.WriteLine("TRUNCATE `mst_03_employees`;")
 
                 s32 = talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_SCHEMA = '" & strDbName & "' AND TABLE_NAME = 'prd_05_product_balance'")
                 If s32 > 0 Then

@@ -356,6 +356,17 @@ CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_01_customer` (
   `fldtel` varchar(100) NOT NULL DEFAULT '',
   `fldmobile` varchar(100) NOT NULL DEFAULT '',
   `fldremark` varchar(100) NOT NULL DEFAULT '',
+  `flddebtorremark` varchar(100) NOT NULL DEFAULT '',
+  `flddebtorgroup` varchar(100) NOT NULL DEFAULT '',
+  `flddebtoradd1` varchar(100) NOT NULL DEFAULT '',
+  `flddebtoradd2` varchar(100) NOT NULL DEFAULT '',
+  `flddebtoradd3` varchar(100) NOT NULL DEFAULT '',
+  `flddebtortel` varchar(100) NOT NULL DEFAULT '',
+  `flddebtormobile` varchar(100) NOT NULL DEFAULT '',
+  `flddebtoremail` varchar(100) NOT NULL DEFAULT '',
+  `muser` varchar(100) NOT NULL DEFAULT '',
+  `msdate` date NOT NULL DEFAULT '2000-01-01',
+  `mstime` time NOT NULL DEFAULT '00:00:00',
   `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`),
@@ -366,6 +377,10 @@ CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_01_customer_feature` (
   `fldftrcreditdays` smallint(6) NOT NULL DEFAULT 0,
   `fldftrcreditlimit` varchar(100) NOT NULL DEFAULT '',
   `fldftrdebtorid` varchar(100) NOT NULL DEFAULT '',
+  `fldftrsalesmanid` varchar(100) NOT NULL DEFAULT '',
+  `fldftrlocation` varchar(100) NOT NULL DEFAULT '',
+  `fldvatregno` varchar(100) NOT NULL DEFAULT '',
+  `fldemirate` varchar(100) NOT NULL DEFAULT '',
   `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`),
@@ -382,6 +397,18 @@ CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_02_supplier` (
   `fldtel` varchar(100) NOT NULL DEFAULT '',
   `fldmobile` varchar(100) NOT NULL DEFAULT '',
   `fldremark` varchar(100) NOT NULL DEFAULT '',
+  `fldcreditorremark` varchar(100) NOT NULL DEFAULT '',
+  `fldcreditorgroup` varchar(100) NOT NULL DEFAULT '',
+  `fldcreditoradd1` varchar(100) NOT NULL DEFAULT '',
+  `fldcreditoradd2` varchar(100) NOT NULL DEFAULT '',
+  `fldcreditoradd3` varchar(100) NOT NULL DEFAULT '',
+  `fldcreditortel` varchar(100) NOT NULL DEFAULT '',
+  `fldcreditormobile` varchar(100) NOT NULL DEFAULT '',
+  `fldcreditoremail` varchar(100) NOT NULL DEFAULT '',
+  `fldcreditorledgertype` varchar(100) NOT NULL DEFAULT '',
+  `muser` varchar(100) NOT NULL DEFAULT '',
+  `msdate` date NOT NULL DEFAULT '2000-01-01',
+  `mstime` time NOT NULL DEFAULT '00:00:00',
   `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`),
@@ -397,6 +424,11 @@ CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_04_accounts` (
   `fldaccountname` varchar(100) NOT NULL DEFAULT '',
   `fldaccounttype` varchar(100) NOT NULL DEFAULT '',
   `fldaccgroupnature` varchar(100) NOT NULL DEFAULT '',
+  `fldaccountremark` varchar(100) NOT NULL DEFAULT '',
+  `fldaccountgroup` varchar(100) NOT NULL DEFAULT '',
+  `muser` varchar(100) NOT NULL DEFAULT '',
+  `msdate` date NOT NULL DEFAULT '2000-01-01',
+  `mstime` time NOT NULL DEFAULT '00:00:00',
   `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`),
@@ -406,11 +438,35 @@ CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_06_group` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `mstatus` varchar(8) NOT NULL DEFAULT 'Active',
   `mcounter` char(2) NOT NULL DEFAULT '50',
+  `fldaccgroupid` varchar(100) NOT NULL DEFAULT '',
+  `fldaccgroupname` varchar(100) NOT NULL DEFAULT '',
+  `fldaccgroupremark` varchar(100) NOT NULL DEFAULT '',
+  `fldaccgroupunder` varchar(100) NOT NULL DEFAULT '',
+  `fldaccgroupnature` varchar(100) NOT NULL DEFAULT '',
+  `fldaccgroupgroupof` varchar(100) NOT NULL DEFAULT '',
+  `fldaccgroupgroup` varchar(100) NOT NULL DEFAULT '',
+  `fldaccgrouptype` varchar(100) NOT NULL DEFAULT '',
+  `muser` varchar(100) NOT NULL DEFAULT '',
+  `msdate` date NOT NULL DEFAULT '2000-01-01',
+  `mstime` time NOT NULL DEFAULT '00:00:00',
   `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_10_location` LIKE `srv_01_mst`.`mst_06_group`;
+CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_10_location` (
+  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
+  `mstatus` varchar(8) NOT NULL DEFAULT 'Active',
+  `mcounter` char(2) NOT NULL DEFAULT '50',
+  `fldlocationid` varchar(100) NOT NULL DEFAULT '',
+  `fldlocationname` varchar(100) NOT NULL DEFAULT '',
+  `fldlocationremark` varchar(100) NOT NULL DEFAULT '',
+  `muser` varchar(100) NOT NULL DEFAULT '',
+  `msdate` date NOT NULL DEFAULT '2000-01-01',
+  `mstime` time NOT NULL DEFAULT '00:00:00',
+  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
+  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
+  UNIQUE KEY `mautono_UNIQUE` (`mautono`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8;
 CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_05_product` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `mstatus` varchar(8) NOT NULL DEFAULT 'Active',
@@ -420,6 +476,12 @@ CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_05_product` (
   `fldproductclbal` decimal(13,4) NOT NULL DEFAULT 0,
   `fldstoreid` varchar(100) NOT NULL DEFAULT '',
   `fldproductname` varchar(100) NOT NULL DEFAULT '',
+  `fldproductgroup` varchar(100) NOT NULL DEFAULT '',
+  `fldproductbrand` varchar(100) NOT NULL DEFAULT '',
+  `fldproductremark` varchar(100) NOT NULL DEFAULT '',
+  `muser` varchar(100) NOT NULL DEFAULT '',
+  `msdate` date NOT NULL DEFAULT '2000-01-01',
+  `mstime` time NOT NULL DEFAULT '00:00:00',
   `fldclbal` decimal(13,4) NOT NULL DEFAULT 0,
   `flddtbal` decimal(13,4) NOT NULL DEFAULT 0,
   `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
@@ -437,21 +499,56 @@ CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_05_product_unit` (
   `fldunitdefault` varchar(100) NOT NULL DEFAULT '',
   `fldunitdsno` smallint(6) NOT NULL DEFAULT 0,
   `fldunitrelation` decimal(13,4) NOT NULL DEFAULT 0,
+  `fldunitcode` varchar(100) NOT NULL DEFAULT '',
+  `fldunitdispsno` smallint(6) NOT NULL DEFAULT 0,
   `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_07_productgroup` LIKE `srv_01_mst`.`mst_06_group`;
+CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_07_productgroup` (
+  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
+  `mstatus` varchar(8) NOT NULL DEFAULT 'Active',
+  `mcounter` char(2) NOT NULL DEFAULT '50',
+  `fldprdgroupid` varchar(100) NOT NULL DEFAULT '',
+  `fldprdgroupname` varchar(100) NOT NULL DEFAULT '',
+  `fldprdgroupremark` varchar(100) NOT NULL DEFAULT '',
+  `fldprdgroupunder` varchar(100) NOT NULL DEFAULT '',
+  `fldprdgroupgroup` varchar(100) NOT NULL DEFAULT '',
+  `muser` varchar(100) NOT NULL DEFAULT '',
+  `msdate` date NOT NULL DEFAULT '2000-01-01',
+  `mstime` time NOT NULL DEFAULT '00:00:00',
+  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
+  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
+  UNIQUE KEY `mautono_UNIQUE` (`mautono`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8;
 CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_08_stores` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `mstatus` varchar(8) NOT NULL DEFAULT 'Active',
   `mcounter` char(2) NOT NULL DEFAULT '50',
   `fldstoreid` varchar(100) NOT NULL DEFAULT '',
+  `fldstorename` varchar(100) NOT NULL DEFAULT '',
+  `fldstoreremark` varchar(100) NOT NULL DEFAULT '',
+  `muser` varchar(100) NOT NULL DEFAULT '',
+  `msdate` date NOT NULL DEFAULT '2000-01-01',
+  `mstime` time NOT NULL DEFAULT '00:00:00',
   `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_09_productbrand` LIKE `srv_01_mst`.`mst_06_group`;
+CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_09_productbrand` (
+  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
+  `mstatus` varchar(8) NOT NULL DEFAULT 'Active',
+  `mcounter` char(2) NOT NULL DEFAULT '50',
+  `fldbrandid` varchar(100) NOT NULL DEFAULT '',
+  `fldbrandname` varchar(100) NOT NULL DEFAULT '',
+  `fldbrandremark` varchar(100) NOT NULL DEFAULT '',
+  `muser` varchar(100) NOT NULL DEFAULT '',
+  `msdate` date NOT NULL DEFAULT '2000-01-01',
+  `mstime` time NOT NULL DEFAULT '00:00:00',
+  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
+  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
+  UNIQUE KEY `mautono_UNIQUE` (`mautono`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8;
 CREATE TABLE IF NOT EXISTS `srv_01_rst`.`rst_75_invoice_det` (
   `dautono` int(11) unsigned NOT NULL DEFAULT 1,
   `dtno` varchar(20) NOT NULL DEFAULT '',
@@ -514,7 +611,21 @@ CREATE TABLE IF NOT EXISTS `srv_01_rst`.`rst_75_invoice_mst` (
   KEY `ind_date` (`mdate`) USING BTREE
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8
 PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
-CREATE TABLE IF NOT EXISTS `srv_01_svc`.`svc_j5_jobtype` LIKE `srv_01_mst`.`mst_06_group`;
+-- Job types under the name Update Database I gives the table (svc_J5_jobtype), with the columns of its default row.
+CREATE TABLE IF NOT EXISTS `srv_01_svc`.`svc_J5_jobtype` (
+  `mautono` int(10) unsigned NOT NULL DEFAULT 1,
+  `fldjobtypeid` varchar(12) NOT NULL DEFAULT 'J550-000001',
+  `fldjobtypename` varchar(50) NOT NULL DEFAULT '',
+  `fldjobtyperemark` varchar(100) NOT NULL DEFAULT '',
+  `mcounter` char(2) NOT NULL DEFAULT '50',
+  `mstatus` varchar(8) NOT NULL DEFAULT 'Active',
+  `muser` varchar(12) NOT NULL DEFAULT '',
+  `mstime` time NOT NULL DEFAULT '00:00:00',
+  `msdate` date NOT NULL DEFAULT '2000-01-01',
+  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
+  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
+  PRIMARY KEY (`fldjobtypeid`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8;
 CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_20_salesinvoice_det` (
   `dautono` int(11) unsigned NOT NULL DEFAULT 1,
   `dtno` varchar(20) NOT NULL DEFAULT '',
@@ -1057,6 +1168,9 @@ PARTITION BY RANGE (to_days(ddate)) (PARTITION popening VALUES LESS THAN (to_day
 CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_02_supplier_feature` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `fldftrcreditorid` varchar(100) NOT NULL DEFAULT '',
+  `fldftrlocation` varchar(100) NOT NULL DEFAULT '',
+  `fldvatregno` varchar(100) NOT NULL DEFAULT '',
+  `fldemirate` varchar(100) NOT NULL DEFAULT '',
   `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`),
@@ -1261,6 +1375,9 @@ CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_05_product_feature` (
   `fldftrpacking` varchar(100) NOT NULL DEFAULT '',
   `fldftrinputvat` decimal(13,4) NOT NULL DEFAULT 0,
   `fldftroutputvat` decimal(13,4) NOT NULL DEFAULT 0,
+  `fldftrsupplierid` varchar(100) NOT NULL DEFAULT '',
+  `fldftrlocation` varchar(100) NOT NULL DEFAULT '',
+  `fldftrstocklevel` decimal(13,4) NOT NULL DEFAULT 0,
   `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`),
@@ -1271,6 +1388,9 @@ CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_05_product_barcode` (
   `fldbcodeproductid` varchar(100) NOT NULL DEFAULT '',
   `fldbarcode` varchar(100) NOT NULL DEFAULT '',
   `fldbcodeunit` varchar(100) NOT NULL DEFAULT '',
+  `fldbcodedsno` smallint(6) NOT NULL DEFAULT 0,
+  `fldbcodedefault` char(1) NOT NULL DEFAULT 'N',
+  `fldbcodedispsno` smallint(6) NOT NULL DEFAULT 0,
   `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`)
@@ -1279,6 +1399,8 @@ CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_05_product_partno` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `fldpartnoproductid` varchar(100) NOT NULL DEFAULT '',
   `fldpartnoid` varchar(100) NOT NULL DEFAULT '',
+  `fldpartnounder` varchar(100) NOT NULL DEFAULT '',
+  `fldpartnosuperid` varchar(100) NOT NULL DEFAULT '',
   `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`)
@@ -1322,6 +1444,36 @@ CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_20_salesinvoice_not` (`nTno` char(1
 -- The employees' feature rows (user and sales rights) that the 02_20220201 mst step creates and
 -- that the code lookup and the user setup read with the employees.
 CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_03_employees_feature` ( `dautono` int(11) unsigned NOT NULL DEFAULT '0', `fldftremployeeid` varchar(12) NOT NULL, `fldftrsales` varchar(7) NOT NULL DEFAULT 'DISABLE', `fldftruser` varchar(7) NOT NULL DEFAULT 'DISABLE', `fldftrconfig` varchar(7) NOT NULL DEFAULT 'DISABLE', `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, UNIQUE KEY `id_unique` (`fldftremployeeid`) USING BTREE, UNIQUE KEY `dautono_UNIQUE` (`dautono`), KEY `ind_sales` (`fldftrsales`) USING BTREE, KEY `ind_user` (`fldftruser`) USING BTREE ) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+
+-- ---------------------------------------------------------------- tables the workbench and Client Status read
+-- The branches (TableMaster 19) that the workbench's branch control accounts read, as Update
+-- Database II makes the table, with its main branch: the branch of terminal 50 (talderex.sql).
+CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_19_branch` ( `mautono` int(11) unsigned NOT NULL DEFAULT '0', `fldbranchid` varchar(12) NOT NULL, `fldbranchname` varchar(100) DEFAULT NULL, `fldbranchvalue` varchar(100) DEFAULT NULL, `mcounter` varchar(2) DEFAULT NULL, `muser` varchar(12) DEFAULT NULL, `msdate` date DEFAULT NULL, `mstime` time DEFAULT NULL, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, UNIQUE KEY `fldbranchid_UNIQUE` (`fldbranchid`) USING BTREE, UNIQUE KEY `fldbranchvalue_UNIQUE` (`fldbranchvalue`) USING BTREE, UNIQUE KEY `mautono_UNIQUE` (`mautono`) ) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+INSERT INTO `srv_01_mst`.`mst_19_branch` (`mautono`, `fldbranchid`, `fldbranchname`, `fldbranchvalue`, `mcounter`, `muser`, `msdate`, `mstime`) VALUES (1, '1950-000001', 'MAIN BRANCH', '0101', '50', '0350-000001', '2023-09-01', '10:10:10') ON DUPLICATE KEY UPDATE mautono = mautono;
+-- The store balances (TableBalance 08) that the workbench's masters scripts empty, as Update
+-- Database I makes them.
+CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_08_stores_balance` (`mautono` int(11) unsigned NOT NULL DEFAULT '1', `fldstorid` varchar(12) NOT NULL, `fldprodid` varchar(12) NOT NULL, `popening` decimal(13,2) NOT NULL DEFAULT '0.00', `pcurrent` decimal(13,2) NOT NULL DEFAULT '0.00', `fldclbal` decimal(13,2) NOT NULL DEFAULT '0.00', `flddtbal` decimal(13,2) NOT NULL DEFAULT '0.00', `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, PRIMARY KEY (`fldprodid`, `fldstorid`), UNIQUE KEY `mautono_UNIQUE` (`mautono`) ) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+-- The transaction masters (TableMaster 95, 97, J1, J2, J4, T1, T4) whose rows since a date
+-- Client Status counts for the service editions (AM, SV); mstatus is what Update Database I adds after.
+CREATE TABLE IF NOT EXISTS `srv_01_svc`.`svc_97_jobcard_mst` (
+  `mautono` int(11) unsigned NOT NULL DEFAULT 1,
+  `mtno` varchar(15) NOT NULL DEFAULT '',
+  `mdate` date NOT NULL DEFAULT '2000-01-01',
+  `mcounter` char(2) NOT NULL DEFAULT '50',
+  `mstatus` varchar(8) NOT NULL DEFAULT 'Active',
+  `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
+  `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
+  UNIQUE KEY `mtno_UNIQUE` (`mtno`,`mdate`) USING BTREE,
+  UNIQUE KEY `mautono_UNIQUE` (`mautono`,`mdate`),
+  KEY `ind_date` (`mdate`) USING BTREE
+) ENGINE=InnoDB DEFAULT CHARSET=utf8
+PARTITION BY RANGE (to_days(mdate)) (PARTITION popening VALUES LESS THAN (to_days('2020-01-01')), PARTITION pcurrent VALUES LESS THAN MAXVALUE);
+CREATE TABLE IF NOT EXISTS `srv_01_svc`.`svc_j1_jobcard_mst` LIKE `srv_01_svc`.`svc_97_jobcard_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_svc`.`svc_j2_jobexpense_mst` LIKE `srv_01_svc`.`svc_97_jobcard_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_svc`.`svc_j4_jobcard_mst` LIKE `srv_01_svc`.`svc_97_jobcard_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_95_quotation_mst` LIKE `srv_01_svc`.`svc_97_jobcard_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_t1_salesinvoice_mst` LIKE `srv_01_svc`.`svc_97_jobcard_mst`;
+CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_t4_salesreturn_mst` LIKE `srv_01_svc`.`svc_97_jobcard_mst`;
 
 -- ---------------------------------------------------------------- web set
 -- The remote set (prefix web, databaseHost) is kept on this server in the form of the srv set:
