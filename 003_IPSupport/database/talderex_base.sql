@@ -1454,7 +1454,8 @@ INSERT INTO `srv_01_mst`.`mst_19_branch` (`mautono`, `fldbranchid`, `fldbranchna
 -- Database I makes them.
 CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_08_stores_balance` (`mautono` int(11) unsigned NOT NULL DEFAULT '1', `fldstorid` varchar(12) NOT NULL, `fldprodid` varchar(12) NOT NULL, `popening` decimal(13,2) NOT NULL DEFAULT '0.00', `pcurrent` decimal(13,2) NOT NULL DEFAULT '0.00', `fldclbal` decimal(13,2) NOT NULL DEFAULT '0.00', `flddtbal` decimal(13,2) NOT NULL DEFAULT '0.00', `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, PRIMARY KEY (`fldprodid`, `fldstorid`), UNIQUE KEY `mautono_UNIQUE` (`mautono`) ) ENGINE=InnoDB DEFAULT CHARSET=utf8;
 -- The transaction masters (TableMaster 95, 97, J1, J2, J4, T1, T4) whose rows since a date
--- Client Status counts for the service editions (AM, SV); mstatus is what Update Database I adds after.
+-- Client Status counts for the service editions (AM, SV), with the mstatus after which Update
+-- Database I adds the job card's status columns.
 CREATE TABLE IF NOT EXISTS `srv_01_svc`.`svc_97_jobcard_mst` (
   `mautono` int(11) unsigned NOT NULL DEFAULT 1,
   `mtno` varchar(15) NOT NULL DEFAULT '',
