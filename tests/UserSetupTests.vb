@@ -18,10 +18,10 @@ Public Class UserSetupTests
     End Function
 
     ' Employees to give user IDs to:
-    ' E9141 may be a user, E9142 may not (fldftruser DISABLE).
+    ' E9141 and E9143 may be users, E9142 may not (fldftruser DISABLE).
     Private Shared Sub MakeEmployees()
-        Scalar("REPLACE INTO srv_01_mst.mst_03_employees (mautono, fldemployeeid, fldemployeename, mstatus) VALUES (9141, 'E9141', 'Tess Tester', 'Active'), (9142, 'E9142', 'Nora Nouser', 'Active');" &
-               "REPLACE INTO srv_01_mst.mst_03_employees_feature (dautono, fldftremployeeid, fldftruser) VALUES (9141, 'E9141', 'ENABLE'), (9142, 'E9142', 'DISABLE');")
+        Scalar("REPLACE INTO srv_01_mst.mst_03_employees (mautono, fldemployeeid, fldemployeename, mstatus) VALUES (9141, 'E9141', 'Tess Tester', 'Active'), (9142, 'E9142', 'Nora Nouser', 'Active'), (9143, 'E9143', 'Lou Login', 'Active');" &
+               "REPLACE INTO srv_01_mst.mst_03_employees_feature (dautono, fldftremployeeid, fldftruser) VALUES (9141, 'E9141', 'ENABLE'), (9142, 'E9142', 'DISABLE'), (9143, 'E9143', 'ENABLE');")
     End Sub
 
     Private Function UserRow(id As String, field As String) As String
@@ -112,6 +112,86 @@ Public Class UserSetupTests
         Assert.Equal({" New User Created!", "pw1,User,E9141", "User Details Updated!", "UserId and Password do not match",
                       "User Password Changed!", "pw3", "True,True,True", "deleted", "True"}, results)
         Assert.Empty(Directory.GetFiles(folder, code & "*"))
+    End Sub
+
+    ' Two users made here (the second given a new password in 62) log in at the main window's
+    ' Login (0036), the first after a wrong password.
+    <Fact>
+    Public Sub UsersMadeHereLogInAtTheMainWindow()
+        MakeEmployees()
+        Dim users = {"tstlogin1", "tstlogin2"}
+        Dim results As New List(Of String), codes As New List(Of String), folder As String = Nothing
+        Try
+            Dim messages = RunUi(Sub()
+                                     Dim window As talderexMdiParent = MainWindow.Open()
+                                     folder = Path.Combine(ClientFolder(), "01660")
+                                     Dim setup As Form = ClickMenu(window, "60")
+                                     For Each u In {({users(0), "E9141"}), ({users(1), "E9143"})}
+                                         StartWith(setup, "linklblCreate", u(0))
+                                         Find(Of ComboBox)(setup, "cmbCategory").SelectedIndex = 2
+                                         Fill(setup, "userPW", "old", "userRPW", "old", "employeeID", u(1))
+                                         PressKey(Find(Of TextBox)(setup, "employeeID"), Keys.Enter)
+                                         Submit(setup)
+                                         codes.Add(UserRow(u(0), "fldvalue"))
+                                     Next
+                                     setup.Close()
+                                     Dim reset As Form = ClickMenu(window, "62")
+                                     StartWith(reset, "linklblEdit", users(1))
+                                     Fill(reset, "userOPW", "old", "userPW", "new2", "userRPW", "new2")
+                                     Submit(reset)
+                                     reset.Close()
+                                     For Each u In users
+                                         MenuItem(window, "0036").PerformClick()
+                                         results.Add(renriZaVariables.galreniaDictionary("userCode") & "," & window.Text.Contains(u))
+                                         window.Dispose()
+                                         window = MainWindow.Open()
+                                     Next
+                                     window.Dispose()
+                                 End Sub, "tstlogin1|wrong", "tstlogin1|old", "tstlogin2|new2")
+            Assert.Empty(messages)
+            Assert.Equal({"E9141,True", "E9143,True"}, results)
+        Finally
+            For Each u In users
+                Scalar("DELETE FROM " & UserTable & " WHERE fldgroup = '" & crypt.EncryptData(u) & "'")
+            Next
+            For Each code In codes.Where(Function(c) c IsNot Nothing)
+                For Each f In Directory.GetFiles(folder, code & "*") : File.Delete(f) : Next
+            Next
+        End Try
+    End Sub
+
+    ' Two categories made in 61 are offered in the category box of a user (60).
+    <Fact>
+    Public Sub CategoriesMadeHereAreOfferedForAUser()
+        Dim listFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "categorylistT1.xml")
+        Dim original As Byte() = File.ReadAllBytes(listFile)
+        Dim offered As New List(Of String), folder As String = Nothing
+        Try
+            Dim messages = RunUi(Sub()
+                                     Dim window As talderexMdiParent = MainWindow.Open()
+                                     folder = Path.Combine(ClientFolder(), "02660")
+                                     Dim setup As Form = ClickMenu(window, "61")
+                                     For Each name In {"tstcatA", "tstcatB"}
+                                         StartWith(setup, "linklblCreate", name)
+                                         Find(Of RadioButton)(setup, "rbUser").Checked = True
+                                         Submit(setup)
+                                     Next
+                                     setup.Close()
+                                     setup = ClickMenu(window, "60")
+                                     offered.AddRange(Find(Of ComboBox)(setup, "cmbCategory").Items.Cast(Of String))
+                                     setup.Close()
+                                     window.Dispose()
+                                 End Sub)
+            Assert.Empty(messages)
+            Assert.Equal({"Administrator", "Supervisor", "User", "tstcatA", "tstcatB"}, offered)
+        Finally
+            For Each made In talderexRAFiles.talderexStreamRead(listFile).Where(Function(r) r.fldGroup.StartsWith("tstcat"))
+                If folder IsNot Nothing Then
+                    For Each f In Directory.GetFiles(folder, made.fldValue & "*") : File.Delete(f) : Next
+                End If
+            Next
+            File.WriteAllBytes(listFile, original)
+        End Try
     End Sub
 
     ' A check box in the menu tree clicked as by the mouse: the check, then AfterCheck ByMouse.

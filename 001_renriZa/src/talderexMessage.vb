@@ -2,9 +2,9 @@
 ''' The main window's input dialog, opened as New talderexMessage({kind, menuKey}) with kind
 ''' "Index" (posting: the partition index, offered as the last partition), "BackUp" (mode
 ''' ENCRYPT / SECURE / DUMP and the backup folder) or "Login" (user ID and password, checked against
-''' mlistUsers). OK closes with DialogResult.Yes and leaves the answer in talderexMsgString: for
-''' Index {index}, for BackUp {mode, folder}, for Login the user record's {group, type, id,
-''' description, value}.
+''' the users that user setup keeps). OK closes with DialogResult.Yes and leaves the answer in
+''' talderexMsgString: for Index {index}, for BackUp {mode, folder}, for Login the user record's
+''' {group, type, id, description, value}.
 ''' </summary>
 Public Class talderexMessage
 
@@ -49,13 +49,15 @@ Public Class talderexMessage
                 Case "BackUp".ToLower
                     talderexMsgString = New String() {cmbMode.Text, txtFolder.Text.Trim}
                 Case "Login".ToLower
-                    ' The user ID and the password must both match a record of the user list exactly.
-                    Dim userRecord As talderexRAFiles = renriZaVariables.mlistUsers.Where(Function(u) u.fldGroup = txtUserId.Text.Trim AndAlso u.fldId = txtPassword.Text).FirstOrDefault
-                    If userRecord Is Nothing Then
+                    ' The users that user setup keeps (registry 0043 TableUser, encrypted), read and
+                    ' matched as user setup reads them: the user ID and the password must both match.
+                    Dim crypt As New talderexCrypt(talderexGV.talderexListObject(renriZaVariables.dlistInfoplus, "=", "Value", "0000", "Internal", "CKValue", "", ""))
+                    Dim userRecord As DataRow = New talderexDatabaseTools().GetListTable("SELECT * FROM " & talderexGV.talderexDatabaseName("talderex", False) & "." & talderexGV.talderexListObject(renriZaVariables.dlistInfoplus, "=", "Value", "0043", "UserManage", "TableUser", "", ""), 1).Select("fldGroup = '" & crypt.EncryptData(txtUserId.Text.Trim) & "'").FirstOrDefault
+                    If userRecord Is Nothing OrElse crypt.DecryptData(userRecord("fldId").ToString) <> txtPassword.Text Then
                         lblMessage.Text = "UserId and Password do not match"
                         Exit Sub
                     End If
-                    talderexMsgString = New String() {userRecord.fldGroup, userRecord.fldType, userRecord.fldId, userRecord.fldDescription, userRecord.fldValue}
+                    talderexMsgString = (From field In {"fldGroup", "fldType", "fldId", "fldDescription", "fldValue"} Select crypt.DecryptData(userRecord(field).ToString)).ToArray
             End Select
             Me.DialogResult = DialogResult.Yes
         Catch ex As Exception
