@@ -12,7 +12,7 @@ Partial Public Class talderexSetup
 
     Private Sub updateCategoryList()
         Try
-            For Each item As String In From n In categoryList Select n.fldType
+            For Each item As String In From n In categoryList Select n.fldGroup
                 Select Case item.ToLower
                     Case "administrator", "supervisor", "user"
                     Case Else
