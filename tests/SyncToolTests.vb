@@ -169,7 +169,7 @@ Public Class SyncToolTests
         PrepareDefaults("Upload")
         PrepareSyncTable()
         Dim uploaded As String = Nothing, downloaded As String = Nothing, log As String = Nothing
-        Dim backups As String = Nothing, before As String() = Nothing
+        Dim backups As String = Nothing, before As String() = Nothing, serverYear As String = Nothing
         Dim messages = WithToolAs("User", Sub(tool)
                                     ListSyncTableKeys()
                                     ' A user's sync is backed up first (mysqldump into openssl) under the server folder.
@@ -179,6 +179,7 @@ Public Class SyncToolTests
                                     Find(Of TextBox)(tool, "txtConfirm").Text = "PROCEED"
                                     ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
                                     uploaded = Scalar("SELECT fldvalue FROM web_01_mst.mst_0901_synctest WHERE fldid = 'L1'")
+                                    serverYear = Scalar("SELECT flddescription FROM web_talderex_6500.talderex_0011_financialyear")
                                     Assert.Equal("", Scalar("SELECT fldvalue FROM srv_01_mst.mst_0901_synctest WHERE fldid = 'R1'"))
                                     PrepareDefaults("Download")
                                     ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
@@ -195,6 +196,9 @@ Public Class SyncToolTests
         Assert.DoesNotContain("made here", File.ReadAllText(upload))
         Assert.Contains("Sync Completed", log)
         Assert.Equal("OPEN", Scalar("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear"))
+        ' The server's year, set to SYNC by both runs, is open again after each.
+        Assert.Equal("OPEN", serverYear)
+        Assert.Equal("OPEN", Scalar("SELECT flddescription FROM web_talderex_6500.talderex_0011_financialyear"))
     End Sub
 
     ' Cancel during a run leaves the year marked SYNC and the push Running; Reset Sync Status

@@ -537,18 +537,8 @@ Partial Public Class dbSyncTool
             pb1.Value = pb1.Maximum
             pb2.Value = pb2.Maximum
 
-            logString = "Set talderex Status - OPEN"
-            rtbWrite(logString, False, True, "actlog")
-            ra = talderexDbsTool.talderexExecuteSQL("UPDATE " & talderexGV.talderexDatabaseName("talderex", False, "") & "." & _
-                                          talderexGV.talderexListObject(renriZaVariables.dlistInfoplus, "=", "Value", "0011", "", _
-                                                              "TableFinancialYear", "", "") & " " & _
-                                          "SET `flddescription`= " & "'OPEN' " & _
-                                          "WHERE " & _
-                                          "fldtype = " & "'" & renriZaVariables.galreniaDictionary("companyId") & "' AND " & _
-                                          "fldid = " & "'" & renriZaVariables.galreniaDictionary("databaseYear") & "'", 0, False)
-
-            logString = " --> Done"
-            rtbWrite(logString, True, False, "actlog")
+            ' Both years back to OPEN, as the other completion paths of this run do.
+            openSyncFlag(tableSyncYN)
 
             logString = "Sync Completed.........."
             rtbWrite(logString, True, True, "actlog")
