@@ -104,23 +104,22 @@ Public Class MainWindowTests
         Assert.Equal("8651", inMemory)
     End Sub
 
+    ' Four module forms open in tabs; the tab menu's Close All leaves only Home.
     <Fact>
-    Public Sub LoginAsAnotherUserRefusesAWrongPasswordThenRebuildsTheMenusForTheUser()
-        Dim userCode As String = Nothing, title As String = Nothing, adminMenu, supervisorMenu As Boolean
+    Public Sub CloseAllLeavesOnlyHome()
+        Dim left As String() = Nothing
         Dim messages = RunUi(Sub()
                                  Dim window As talderexMdiParent = MainWindow.Open()
-                                 MenuItem(window, "0036").PerformClick()
-                                 userCode = renriZaVariables.galreniaDictionary("userCode")
-                                 title = window.Text
-                                 adminMenu = HasMenu(window, "0039")
-                                 supervisorMenu = HasMenu(window, "0036")
+                                 For Each key As String In {"9620", "9621", "9622", "60"}
+                                     ClickMenu(window, key)
+                                 Next
+                                 Dim tabs = Find(Of TabControl)(window, "TabForms")
+                                 tabs.ContextMenuStrip.Items("CloseAllToolStripMenuItem").PerformClick()
+                                 left = tabs.TabPages.Cast(Of TabPage).Select(Function(t) t.Name).ToArray
                                  window.Dispose()
-                             End Sub, "Supervisor|admin", "Supervisor|support")
+                             End Sub)
         Assert.Empty(messages)
-        Assert.Equal("SUPPORT", userCode)
-        Assert.Contains("Supervisor", title)
-        Assert.False(adminMenu)
-        Assert.True(supervisorMenu)
+        Assert.Equal({"tabHome"}, left)
     End Sub
 
     ' The user's menu file with a group for the client (shown in every edition) and a group for

@@ -263,7 +263,9 @@ Partial Public Class talderexMdiParent
             Dim tabPageToClose As TabPage
             Dim objectToClose As Form
 
-            For Each tbp As TabPage In TabForms.TabPages
+            ' Mono: TabPages enumerates the live collection, so a page disposed in the loop skips
+            ' the next one; the loop walks a copy.
+            For Each tbp As TabPage In TabForms.TabPages.Cast(Of TabPage).ToList
                 ' The home tab is found by name rather than by position and is always kept.
                 If tbp.Name <> "tabHome" Then
                     tabPageToClose = tbp
