@@ -183,7 +183,7 @@ Public Class SyncToolTests
         PrepareDefaults("Upload")
         PrepareSyncTable()
         Dim uploaded As String = Nothing, downloaded As String = Nothing, log As String = Nothing
-        Dim backups As String = Nothing, before As String() = Nothing
+        Dim backups As String = Nothing, before As String() = Nothing, serverYear As String = Nothing
         Dim messages = WithToolAs("User", Sub(tool)
                                     ' A user's sync is backed up first (mysqldump into openssl) under the server folder.
                                     backups = Path.Combine(CStr(renriZaVariables.talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "ipnpath", "serverpath")).ToLower, "ipdatasync", "backup")
@@ -192,6 +192,7 @@ Public Class SyncToolTests
                                     Find(Of TextBox)(tool, "txtConfirm").Text = "PROCEED"
                                     ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
                                     uploaded = NameIn("web", "S901L")
+                                    serverYear = Scalar("SELECT flddescription FROM web_talderex_6500.talderex_0011_financialyear")
                                     Assert.Equal("", NameIn("srv", "S901R"))
                                     PrepareDefaults("Download")
                                     ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
@@ -208,6 +209,9 @@ Public Class SyncToolTests
         Assert.DoesNotContain("made here", File.ReadAllText(upload))
         Assert.Contains("Sync Completed", log)
         Assert.Equal("OPEN", Scalar("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear"))
+        ' The server's year, set to SYNC by both runs, is open again after each.
+        Assert.Equal("OPEN", serverYear)
+        Assert.Equal("OPEN", Scalar("SELECT flddescription FROM web_talderex_6500.talderex_0011_financialyear"))
     End Sub
 
     ' Cancel during a run leaves the year marked SYNC and the push Running; Reset Sync Status
