@@ -181,6 +181,43 @@ Public Class FileManagerTests
         Assert.Equal({"PC" & prodNo, "SC", "BC", "TC", "RC", prodNo, "Count Co", "2026-03-02 " & prodNo}, psb)
     End Sub
 
+    ' Each list clicked twice in a row with the same product: the second click binds a new table
+    ' to the grid after the first turned AutoGenerateColumns off.
+    <Fact>
+    Public Sub EachListShowsItsRecordsAgainOnASecondClick()
+        Dim prodNo As String = Id()
+        Put("activatecount", "userName,updateDate,clientName,prodNo,procId,sigId,basId", "u1", "2026-03-02", "Count Co", prodNo, "PC" & prodNo, "SC", "BC")
+        Put("activatereg", "userName,updateDate,clientName,prodNo", "u2", "2026-04-02", "Reg Co", prodNo)
+        Put("validate", "prodNo,updateDate,clientName,entryId", prodNo, "2026-05-02", "Val Co", "E1")
+        Put("log", "autono,prodNo,clientName", "1", prodNo, "Log Co")
+        Dim shown As New List(Of String)
+        Try
+            Dim messages = WithManager(Sub(m)
+                                           For Each box In {"txtCPid", "txtRegPId", "txtValPId", "txtLogPId"}
+                                               Find(Of TextBox)(m, box).Text = prodNo
+                                           Next
+                                           Find(Of RadioButton)(m, "rbACount").Checked = True
+                                           Find(Of TextBox)(m, "txtProcId").Text = "PC" & prodNo
+                                           For Each list In {"tabPActivateCount btnACRefresh dgvACList colCName", "tabPRegisterList btnRegList dgvRegList colCName",
+                                                             "tabPValidate btnValidateList dgvValidate colClientName", "tabLog btnLogShow dgvLog clientName",
+                                                             "tabPPSBSearch btnPSBSearch dgvPSBList colClientName"}
+                                               Dim part As String() = list.Split(" "c)
+                                               ShowTab(m, part(0))
+                                               For i = 1 To 2
+                                                   Click(m, part(1))
+                                                   shown.Add(Convert.ToString(Find(Of DataGridView)(m, part(2)).Rows(0).Cells(part(3)).Value))
+                                               Next
+                                           Next
+                                       End Sub)
+            Assert.Empty(messages)
+            Assert.Equal({"Count Co", "Count Co", "Reg Co", "Reg Co", "Val Co", "Val Co", "Log Co", "Log Co", "Count Co", "Count Co"}, shown)
+        Finally
+            For Each table In {"activatecount", "activatereg", "validate", "log"}
+                Sql("DELETE FROM `" & table & "` WHERE prodNo = @p0", prodNo)
+            Next
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ValidateFlagAndPSBSearchReportTheStandinsRefusalAndEmptyResult()
         Dim psbRows As Integer = -1

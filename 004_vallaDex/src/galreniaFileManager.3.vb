@@ -256,7 +256,8 @@ Partial Public Class galreniaFileManager
             With dgvRegList
                 .RowsDefaultCellStyle.BackColor = Color.GhostWhite
                 .AlternatingRowsDefaultCellStyle.BackColor = Color.White
-                .AutoGenerateColumns = False
+                ' Mono: a new DataSource drops the generated columns, remade only with this on (.NET keeps them).
+                .AutoGenerateColumns = True
                 .Columns("colUserName").DisplayIndex = 0
                 .Columns("colUserName").HeaderText = "User"
                 .Columns("colUserName").Width = 40

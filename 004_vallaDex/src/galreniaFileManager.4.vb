@@ -36,7 +36,8 @@ Partial Public Class galreniaFileManager
             With dgvValidate
                 .RowsDefaultCellStyle.BackColor = Color.GhostWhite
                 .AlternatingRowsDefaultCellStyle.BackColor = Color.White
-                .AutoGenerateColumns = False
+                ' Mono: a new DataSource drops the generated columns, remade only with this on (.NET keeps them).
+                .AutoGenerateColumns = True
 
                 .Columns("colprodNo").DisplayIndex = 0
                 .Columns("colprodNo").HeaderText = "Product Id"

@@ -29,7 +29,8 @@ Partial Public Class galreniaFileManager
                 .RowsDefaultCellStyle.BackColor = Color.GhostWhite
                 .AlternatingRowsDefaultCellStyle.BackColor = Color.White
 
-                .AutoGenerateColumns = False
+                ' Mono: a new DataSource drops the generated columns, remade only with this on (.NET keeps them).
+                .AutoGenerateColumns = True
                 .Columns("autono").DisplayIndex = 0
                 .Columns("autono").HeaderText = "S.No"
                 .Columns("autono").Width = 30

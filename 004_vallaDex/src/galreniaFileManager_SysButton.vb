@@ -26,13 +26,13 @@ Partial Public Class galreniaFileManager
             dt.Columns.Add("colsystemType", GetType(String))
             ' The grid is bound before it is styled because binding creates grid columns named
             ' after the DataTable columns. The Columns("...") lookups below depend on those names.
-            ' Turning AutoGenerateColumns off afterwards keeps the columns already created.
             dgvACList.DataSource = dt
 
             With dgvACList
                 .RowsDefaultCellStyle.BackColor = Color.GhostWhite
                 .AlternatingRowsDefaultCellStyle.BackColor = Color.White
-                .AutoGenerateColumns = False
+                ' Mono: a new DataSource drops the generated columns, remade only with this on (.NET keeps them).
+                .AutoGenerateColumns = True
                 .Columns("colUserName").DisplayIndex = 0
                 .Columns("colUserName").HeaderText = "User"
                 .Columns("colUserName").Width = 40
@@ -383,7 +383,8 @@ Partial Public Class galreniaFileManager
             With dgvPSBList
                 .RowsDefaultCellStyle.BackColor = Color.GhostWhite
                 .AlternatingRowsDefaultCellStyle.BackColor = Color.White
-                .AutoGenerateColumns = False
+                ' Mono: a new DataSource drops the generated columns, remade only with this on (.NET keeps them).
+                .AutoGenerateColumns = True
                 .Columns("colprocId").DisplayIndex = 0
                 .Columns("colprocId").HeaderText = "procId"
                 .Columns("colprocId").Width = 120
