@@ -113,6 +113,49 @@ Public Class DbUpdateClientTests
         End Try
     End Sub
 
+    ' A schema's row clicked in the schema grid: its tables are listed in the table grid.
+    Private Shared Sub ListTables(console As Form, schema As String)
+        Dim schemas = Member(Of DataGridView)(console, "dgvSchema")
+        schemas.CurrentCell = schemas.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("tblschema").Value.ToString = schema).Cells("tblschema")
+        GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(schemas, {New DataGridViewCellEventArgs(0, schemas.CurrentCell.RowIndex)})
+    End Sub
+
+    ' Two tables ticked in the table grid by mouse clicks on their boxes (the grid's own mouse
+    ' handling), Refresh Link Fields then logs those two and lists their schema in its own mode.
+    <Fact>
+    Public Sub TablesTickedByTheUserAreTheLoggedOnes()
+        Dim tbl As String = "tsttick_" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim tables As String() = {tbl & "a", tbl & "b"}
+        Sql("CREATE TABLE srv_01_def." & tables(0) & " (id INT); CREATE TABLE srv_01_def." & tables(1) & " (id INT); CREATE TABLE srv_01_def." & tbl & "c (id INT)")
+        Dim listed As String = Nothing
+        Try
+            Dim messages = WithConsole(Sub(console)
+                                           ClickLink(Link(console, "lnklblLogResetFields_Font_7"))
+                                           ListTables(console, "srv_01_def")
+                                           Dim grid = Member(Of DataGridView)(console, "dgvTable")
+                                           Dim mouse = Sub(name As String, at As Point) GetType(DataGridView).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 1, at.X, at.Y, 0)})
+                                           For Each name In tables
+                                               Dim row = grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("tblname").Value.ToString = name)
+                                               grid.FirstDisplayedScrollingRowIndex = row.Index
+                                               Dim box As Rectangle = grid.GetCellDisplayRectangle(grid.Columns("chkBoxT").Index, row.Index, False)
+                                               Dim at As New Point(box.X + box.Width \ 2, box.Y + box.Height \ 2)
+                                               ' Mono's control raises these for a press and release of the left button.
+                                               For Each raise In {"OnMouseDown", "OnClick", "OnMouseClick", "OnMouseUp"}
+                                                   mouse(raise, at)
+                                               Next
+                                           Next
+                                           ClickLink(Link(console, "lnklblLogRefreshFields_Font_7"))
+                                           ListTables(console, "srv_01_def")
+                                           listed = String.Join(",", grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("tblname").Value.ToString).Where(Function(n) n.StartsWith(tbl)).OrderBy(Function(n) n))
+                                       End Sub)
+            Assert.Empty(messages)
+            Assert.Equal(String.Join(",", tables), Sql("SELECT GROUP_CONCAT(fldtblname ORDER BY fldtblname) FROM srv_01_def.def_0044_log_tables WHERE fldtblname LIKE '" & tbl & "%'"))
+            Assert.Equal(String.Join(",", tables), listed)
+        Finally
+            Sql("DROP TABLE srv_01_def." & tables(0) & ", srv_01_def." & tables(1) & ", srv_01_def." & tbl & "c; DELETE FROM srv_01_def.def_0044_log_tables WHERE fldtblname LIKE '" & tbl & "%'; DELETE FROM srv_tmp.schemaTables WHERE tblname LIKE '" & tbl & "%'")
+        End Try
+    End Sub
+
     Private Const Mails As String = "/var/lib/standin-mail/Maildir/new"
 
     ' A client checked with Client Status from the open console: this machine activated for

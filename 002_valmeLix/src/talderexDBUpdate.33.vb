@@ -264,7 +264,8 @@ Partial Public Class talderexDBUpdate
                     .Width = tptschmatbl.Width - dgvSchema.Width - 50
                     .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
                     .Columns("listSno").Visible = False
-                    .Columns("tblyn").Visible = False
+                    ' Mono: once chkBoxT is bound to tblyn, a new DataSource generates no tblyn column.
+                    If .Columns.Contains("tblyn") Then .Columns("tblyn").Visible = False
                     .Columns("tblschema").Visible = False
 
                     .Columns("tblname").Width = 175

@@ -105,7 +105,8 @@ Partial Public Class talderexDBUpdate
         End Try
     End Sub
 
-    Private Sub dgvTable_CurrentCellDirtyStateChanged(sender As Object, e As System.EventArgs) Handles dgvTable.CurrentCellDirtyStateChanged
+    ' Mono: a click on a check box raises no CurrentCellDirtyStateChanged, only CellContentClick.
+    Private Sub dgvTable_CurrentCellDirtyStateChanged(sender As Object, e As System.EventArgs) Handles dgvTable.CurrentCellDirtyStateChanged, dgvTable.CellContentClick
         Try
             Select Case linkClickedStr.ToLower
                 Case "lnklblDump".ToLower,
