@@ -115,9 +115,7 @@ Public Class DbUpdateClientTests
 
     ' A schema's row clicked in the schema grid: its tables are listed in the table grid.
     Private Shared Sub ListTables(console As Form, schema As String)
-        Dim schemas = Member(Of DataGridView)(console, "dgvSchema")
-        schemas.CurrentCell = schemas.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("tblschema").Value.ToString = schema).Cells("tblschema")
-        GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(schemas, {New DataGridViewCellEventArgs(0, schemas.CurrentCell.RowIndex)})
+        ClickCell(Member(Of DataGridView)(console, "dgvSchema").Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("tblschema").Value.ToString = schema).Cells("tblschema"))
     End Sub
 
     ' Two tables ticked in the table grid by mouse clicks on their boxes (the grid's own mouse
@@ -133,16 +131,8 @@ Public Class DbUpdateClientTests
                                            ClickLink(Link(console, "lnklblLogResetFields_Font_7"))
                                            ListTables(console, "srv_01_def")
                                            Dim grid = Member(Of DataGridView)(console, "dgvTable")
-                                           Dim mouse = Sub(name As String, at As Point) GetType(DataGridView).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 1, at.X, at.Y, 0)})
                                            For Each name In tables
-                                               Dim row = grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("tblname").Value.ToString = name)
-                                               grid.FirstDisplayedScrollingRowIndex = row.Index
-                                               Dim box As Rectangle = grid.GetCellDisplayRectangle(grid.Columns("chkBoxT").Index, row.Index, False)
-                                               Dim at As New Point(box.X + box.Width \ 2, box.Y + box.Height \ 2)
-                                               ' Mono's control raises these for a press and release of the left button.
-                                               For Each raise In {"OnMouseDown", "OnClick", "OnMouseClick", "OnMouseUp"}
-                                                   mouse(raise, at)
-                                               Next
+                                               ClickCell(grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("tblname").Value.ToString = name).Cells("chkBoxT"))
                                            Next
                                            ClickLink(Link(console, "lnklblLogRefreshFields_Font_7"))
                                            ListTables(console, "srv_01_def")

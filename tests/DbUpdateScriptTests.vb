@@ -197,11 +197,7 @@ Public Class DbUpdateScriptTests
     Private Shared Sub TickSchema(console As Form, schema As String)
         Dim schemas = Find(Of DataGridView)(console, "dgvSchema")
         Dim row = schemas.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("tblschema").Value) = schema)
-        schemas.CurrentCell = row.Cells("chkBoxS")
-        row.Cells("chkBoxS").Value = True
-        ' The grid's dirty-state event as a click on the check box raises it (Mono's grid raises
-        ' it for no programmatic change).
-        GetType(DataGridView).GetMethod("OnCurrentCellDirtyStateChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(schemas, {EventArgs.Empty})
+        ClickCell(row.Cells("chkBoxS"))
     End Sub
 
     <Fact>

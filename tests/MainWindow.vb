@@ -58,4 +58,18 @@ Public Module MainWindow
         raise("OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
     End Sub
 
+    ' A left click on a grid cell's content as Mono's grid takes it: the press picks the cell and
+    ' raises CellClick, the click raises CellContentClick (the cell's own part: a check box
+    ' toggles), then the release.
+    Public Sub ClickCell(cell As DataGridViewCell)
+        Dim grid As DataGridView = cell.DataGridView
+        grid.FirstDisplayedScrollingRowIndex = cell.RowIndex
+        Dim box As Rectangle = grid.GetCellDisplayRectangle(cell.ColumnIndex, cell.RowIndex, False)
+        Dim args As New MouseEventArgs(MouseButtons.Left, 1, box.X + box.Width \ 2, box.Y + box.Height \ 2, 0)
+        Dim raise = Sub(name As String, e As EventArgs) GetType(DataGridView).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {e})
+        raise("OnMouseDown", args)
+        raise("OnCellContentClick", New DataGridViewCellEventArgs(cell.ColumnIndex, cell.RowIndex))
+        raise("OnMouseUp", args)
+    End Sub
+
 End Module

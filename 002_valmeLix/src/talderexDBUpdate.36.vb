@@ -78,7 +78,8 @@ Partial Public Class talderexDBUpdate
         End Try
     End Sub
 
-    Private Sub dgvSchema_CurrentCellDirtyStateChanged(sender As Object, e As System.EventArgs) Handles dgvSchema.CurrentCellDirtyStateChanged
+    ' Mono: a click on a check box raises no CurrentCellDirtyStateChanged, only CellContentClick.
+    Private Sub dgvSchema_CurrentCellDirtyStateChanged(sender As Object, e As System.EventArgs) Handles dgvSchema.CurrentCellDirtyStateChanged, dgvSchema.CellContentClick
         Try
             With dgvSchema
                 If TypeOf (.CurrentCell) Is DataGridViewCheckBoxCell Then
