@@ -104,6 +104,37 @@ Public Class MainWindowTests
         Assert.Equal("8651", inMemory)
     End Sub
 
+    ' The editor opened again after an edit made with Enter on the last row (0015's Inventory
+    ' System, an option picked with Enter on the last option), then closed: 0013 opens whole.
+    <Fact>
+    Public Sub SettingsEditorOpensAgainAfterAnEditOnTheLastRow()
+        Dim before As String = Scalar("SELECT fldvalue FROM srv_01_def.def_0000_defaults WHERE fldgroup = '0015' AND flddescription = 'Inventory System'")
+        Dim chosen As String = Nothing, shown As String = Nothing
+        Try
+            Dim messages = RunUi(Sub()
+                                     Dim window As talderexMdiParent = MainWindow.Open()
+                                     MenuItem(window, "0015").PerformClick()
+                                     Dim grid = Find(Of DataGridView)(window.optionlist1, "dgvCurrent")
+                                     Dim options = Find(Of DataGridView)(window.optionlist1, "dgvOptions")
+                                     grid.CurrentCell = grid.Rows(grid.Rows.Count - 1).Cells("fldValue")
+                                     PressKey(grid, Keys.Enter)
+                                     options.CurrentCell = options.Rows(options.Rows.Count - 1).Cells("fldValue")
+                                     chosen = options.CurrentCell.Value
+                                     PressKey(options, Keys.Enter)
+                                     ExitEditor(window)
+                                     MenuItem(window, "0013").PerformClick()
+                                     shown = String.Join(",", grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("fldDescription").Value))
+                                     ExitEditor(window)
+                                     window.Dispose()
+                                 End Sub)
+            Assert.Empty(messages)
+            Assert.Equal("Default Period,Financial Year,Closing Date", shown)
+            Assert.Equal(chosen, Scalar("SELECT fldvalue FROM srv_01_def.def_0000_defaults WHERE fldgroup = '0015' AND flddescription = 'Inventory System'"))
+        Finally
+            Scalar("UPDATE srv_01_def.def_0000_defaults SET fldvalue = @p0 WHERE fldgroup = '0015' AND flddescription = 'Inventory System'", before)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub LoginAsAnotherUserRefusesAWrongPasswordThenRebuildsTheMenusForTheUser()
         Dim userCode As String = Nothing, title As String = Nothing, adminMenu, supervisorMenu As Boolean

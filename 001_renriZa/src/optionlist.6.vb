@@ -93,7 +93,9 @@ Partial Public Class optionlist
             ' cell, and before the cell is set again: Mono raises SelectionChanged for it once more.
             Dim wasEndEdit As DataGridViewCell = CurrentcelWasEndEdit
             CurrentcelWasEndEdit = Nothing
-            If Not wasEndEdit Is Nothing Then Me.dgvCurrent.CurrentCell = wasEndEdit
+            ' Mono: a new DataSource first clears the current cell and raises SelectionChanged while
+            ' the old rows are still there; a cell kept from an Enter on the last row is not put back then.
+            If Not wasEndEdit Is Nothing AndAlso Not dgvCurrent.CurrentCell Is Nothing Then Me.dgvCurrent.CurrentCell = wasEndEdit
             If dgvCurrent.SelectedRows.Count > 0 Then
                 Dim varFound As Boolean = True
 
@@ -193,7 +195,9 @@ Partial Public Class optionlist
             ' Cleared before the cell is set again: Mono raises SelectionChanged for it once more.
             Dim wasEndEdit As DataGridViewCell = OptionscelWasEndEdit
             OptionscelWasEndEdit = Nothing
-            If Not wasEndEdit Is Nothing Then Me.dgvOptions.CurrentCell = wasEndEdit
+            ' Mono: a new DataSource first clears the current cell and raises SelectionChanged while
+            ' the old rows are still there; a cell kept from an Enter on the last row is not put back then.
+            If Not wasEndEdit Is Nothing AndAlso Not dgvOptions.CurrentCell Is Nothing Then Me.dgvOptions.CurrentCell = wasEndEdit
         Catch ex As Exception
             talderexErrorHandler(ex)
         Finally
