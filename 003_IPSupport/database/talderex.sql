@@ -248,4 +248,14 @@ CREATE TABLE IF NOT EXISTS `srv_01_def`.`def_0019_autonumber` (`fldgroup` varcha
 -- TableLogDefault and TableLogTables (0044), and the log delete list.
 CREATE TABLE IF NOT EXISTS `srv_01_def`.`def_0044_log_default` (`mautono` int(11) unsigned NOT NULL DEFAULT '1', `logdb` varchar(255) NOT NULL DEFAULT '', `logflag` int(1) unsigned NOT NULL DEFAULT '0', `logtimestamp` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, `logclose` date NOT NULL DEFAULT '2000-01-01', `logdelete` int(1) unsigned NOT NULL DEFAULT '0', `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, UNIQUE KEY `mautono_UNIQUE` (`mautono`), UNIQUE KEY `ind_UNIQUE` (`logdb`) USING BTREE, KEY `ind_flag` (`logflag`) USING BTREE, KEY `ind_timestamp` (`logtimestamp`) USING BTREE, KEY `ind_close` (`logclose`) USING BTREE, KEY `ind_delete` (`logdelete`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
 CREATE TABLE IF NOT EXISTS `srv_01_def`.`def_0044_log_delete` (`mautono` int(11) NOT NULL DEFAULT '1', `flddbname` varchar(100) DEFAULT NULL, `fldtblname` varchar(100) DEFAULT NULL, `fldid` varchar(25) DEFAULT NULL, `fldwhere` varchar(255) DEFAULT NULL, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, UNIQUE KEY `mautono_UNIQUE` (`mautono`), UNIQUE KEY `ind_UNIQUE` (`fldwhere`) USING BTREE, KEY `ind_dbname` (`flddbname`) USING BTREE, KEY `ind_tblname` (`fldtblname`) USING BTREE, KEY `ind_id` (`fldid`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-CREATE TABLE IF NOT EXISTS `srv_01_def`.`def_0044_log_tables` (`mautono` int(11) NOT NULL AUTO_INCREMENT, `flddbname` varchar(100) DEFAULT NULL, `fldtblname` varchar(100) DEFAULT NULL, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, PRIMARY KEY (`mautono`), UNIQUE KEY `ind_UNIQUE` (`fldtblname`) USING BTREE, KEY `ind_dbname` (`flddbname`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+CREATE TABLE IF NOT EXISTS `srv_01_def`.`def_0044_log_tables` (`mautono` int(11) NOT NULL DEFAULT '1', `flddbname` varchar(100) DEFAULT NULL, `fldtblname` varchar(100) DEFAULT NULL, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, UNIQUE KEY `mautono_UNIQUE` (`mautono`), UNIQUE KEY `ind_UNIQUE` (`fldtblname`) USING BTREE, KEY `ind_dbname` (`flddbname`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+-- Its mautono as the database update tool's Trigger Autono script gives it (the next number), so
+-- that Refresh Link Fields can put more than one table in the list.
+DELIMITER $$
+CREATE OR REPLACE TRIGGER `srv_01_def`.`def_0044_log_tables_bi_autono` BEFORE INSERT ON `srv_01_def`.`def_0044_log_tables` FOR EACH ROW
+BEGIN
+DECLARE newautono INT;
+SELECT COALESCE(MAX(mautono), 0) + 1 INTO newautono FROM `srv_01_def`.`def_0044_log_tables`;
+SET NEW.mautono = newautono;
+END$$
+DELIMITER ;
