@@ -182,7 +182,7 @@ Public Class FileManagerTests
     End Sub
 
     ' Each list clicked twice in a row with the same product: the second click binds a new table
-    ' to the grid after the first turned AutoGenerateColumns off.
+    ' to the grid that the first click bound and styled.
     <Fact>
     Public Sub EachListShowsItsRecordsAgainOnASecondClick()
         Dim prodNo As String = Id()
