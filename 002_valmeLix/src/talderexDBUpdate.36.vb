@@ -78,7 +78,8 @@ Partial Public Class talderexDBUpdate
         End Try
     End Sub
 
-    Private Sub dgvSchema_CurrentCellDirtyStateChanged(sender As Object, e As System.EventArgs) Handles dgvSchema.CurrentCellDirtyStateChanged
+    ' Mono: a click on a check box raises no CurrentCellDirtyStateChanged, only CellContentClick.
+    Private Sub dgvSchema_CurrentCellDirtyStateChanged(sender As Object, e As System.EventArgs) Handles dgvSchema.CurrentCellDirtyStateChanged, dgvSchema.CellContentClick
         Try
             With dgvSchema
                 If TypeOf (.CurrentCell) Is DataGridViewCheckBoxCell Then
@@ -105,7 +106,8 @@ Partial Public Class talderexDBUpdate
         End Try
     End Sub
 
-    Private Sub dgvTable_CurrentCellDirtyStateChanged(sender As Object, e As System.EventArgs) Handles dgvTable.CurrentCellDirtyStateChanged
+    ' Mono: a click on a check box raises no CurrentCellDirtyStateChanged, only CellContentClick.
+    Private Sub dgvTable_CurrentCellDirtyStateChanged(sender As Object, e As System.EventArgs) Handles dgvTable.CurrentCellDirtyStateChanged, dgvTable.CellContentClick
         Try
             Select Case linkClickedStr.ToLower
                 Case "lnklblDump".ToLower,
