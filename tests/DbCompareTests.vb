@@ -27,7 +27,7 @@ Public Class DbCompareTests
 
     ' After each test: the databases and log-list rows that MakeDatabases adds.
     Public Sub Dispose() Implements IDisposable.Dispose
-        Scalar("DELETE FROM srv_01_def.def_0044_log_tables WHERE mautono IN (99151, 99152); DROP DATABASE IF EXISTS cmp_current_9915; DROP DATABASE IF EXISTS cmp_client_9915")
+        Scalar("DELETE FROM srv_01_def.def_0044_log_tables WHERE fldtblname IN ('mst_9915_cmptest', 'mst_01_customer'); DROP DATABASE IF EXISTS cmp_current_9915; DROP DATABASE IF EXISTS cmp_client_9915")
     End Sub
 
     ' Opens the tool, compares the two databases and runs the work on the open form.
