@@ -34,9 +34,10 @@ lowerLinks() {
 }
 # The program's folders (RootPath is the folder of the running exe): tools (with the Scripts folder
 # that the workbench writes to), backups, the server folder with the sync folders that the file
-# manager writes to, and the database tools under ServerPathDBS\bin with the backup certificate (SSLKey).
+# manager writes to (and the one that the sync tool's Upload writes its scripts to), and the
+# database tools under ServerPathDBS\bin with the backup certificate (SSLKey).
 for root in "$here/003_IPSupport/src/bin/Debug" "$here/tests/bin/Debug"; do
-  mkdir -p "$root"/{tools/Scripts,backup,server/ipdatasync/{uploadClient,downloadClient},dbs/bin}
+  mkdir -p "$root"/{tools/Scripts,backup,server/ipdatasync/{uploadClient/dumpexportrsync,downloadClient},dbs/bin}
   lowerLinks "$root"
   for tool in mysqldump mysql openssl; do ln -sf "$(command -v $tool)" "$root/dbs/bin/$tool.exe"; done
   if [ ! -f "$root/talderexssl.pem" ]; then

@@ -157,14 +157,15 @@ Public Class DbUpdateSchemaTests
                                                            Query("INSERT INTO srv_01_mst.mst_01_customer (mautono, flddebtorid) VALUES (1, 'C1')")
                                                            Query("INSERT INTO srv_01_mst.mst_01_customer_feature (mautono, fldftrdebtorid) VALUES (1, 'C1'), (2, 'GONE')")
                                                            Query("INSERT INTO srv_01_prd.prd_05_product_feature (mautono, fldftrproductid) VALUES (1, 'GONE')")
+                                                           ' Work units: U2 comes from U1, U3 from one that is gone, U4 hands on to one that is gone.
+                                                           Query("INSERT INTO srv_01_prd.prd_00_workunit (mtno, ftno, ctno) VALUES ('U1', NULL, NULL), ('U2', 'U1', NULL), ('U3', 'GONE', NULL), ('U4', NULL, 'GONE')")
                                                            ClickLink(Find(Of LinkLabel)(console, "lnklblRefresh_Font_7"))
-                                                           left = Query("SELECT GROUP_CONCAT(fldftrdebtorid) FROM srv_01_mst.mst_01_customer_feature") & "|" & Query("SELECT COUNT(*) FROM srv_01_prd.prd_05_product_feature")
+                                                           left = Query("SELECT GROUP_CONCAT(fldftrdebtorid) FROM srv_01_mst.mst_01_customer_feature") & "|" & Query("SELECT COUNT(*) FROM srv_01_prd.prd_05_product_feature") &
+                                                                  "|" & Query("SELECT GROUP_CONCAT(mtno ORDER BY mtno) FROM srv_01_prd.prd_00_workunit")
                                                        End Sub)
                                    End Sub, "XX")
-        ' The work-unit statements read table key 00 of the registry, which names mst_00_country:
-        ' no file tells which table holds mtno/ftno/ttno/dtno/jtno/ctno, so those fail as shipped.
-        Assert.All(messages, Sub(m) Assert.Contains("mst_00_country", m))
-        Assert.Equal("C1|0", left)
+        Assert.Empty(messages)
+        Assert.Equal("C1|0|U1,U2", left)
     End Sub
 
     ' In a service edition (AM) after Update Database I, which makes the service tables
@@ -176,9 +177,6 @@ Public Class DbUpdateSchemaTests
                                        OnScratchServer(Sub()
                                                            Query("INSERT INTO srv_talderex_6500.talderex_6500_defaults (defgroup, defid) VALUES ('0000', 'standin')")
                                                            RunConfirmed(console, "lnklblStructure_Font_7")
-                                                           ' The state that the Trigger Autono script (issue 11) leaves on the table it fills.
-                                                           Query("DELIMITER $$" & vbLf & "CREATE TRIGGER srv_01_def.def_0001_sync_tables_bi_autono BEFORE INSERT ON srv_01_def.def_0001_sync_tables FOR EACH ROW " &
-                                                                 "BEGIN DECLARE newautono INT; SELECT COALESCE(MAX(mautono), 0) + 1 INTO newautono FROM srv_01_def.def_0001_sync_tables; SET NEW.mautono = newautono; END$$")
                                                            ClickLink(Find(Of LinkLabel)(console, "lnklblSyncDefTbl_Font_7"))
                                                            listed = Query("SELECT GROUP_CONCAT(CONCAT(flddbname, '.', fldtblname) ORDER BY fldtblname) FROM srv_01_def.def_0001_sync_tables")
                                                        End Sub)

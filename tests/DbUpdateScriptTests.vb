@@ -143,11 +143,17 @@ Public Class DbUpdateScriptTests
                                     "INSERT INTO srv_{c}_doc.t3_m (mcash) VALUES ('Cash'), ('Card'), ('Cash'); SELECT GROUP_CONCAT(mino ORDER BY mino) FROM srv_{c}_doc.t3_m", AddressOf OpenYear, "DC"))
     End Sub
 
-    ' Two transactions of the shipped terminal 50 (its number in mtno), numbered within its branch.
+    ' Two transactions of a terminal T8 (its number in mtno) of branch 0101, as the client tool's
+    ' Terminal Initialize adds one, numbered within its branch.
     <Fact>
     Public Sub BrTnoScriptNumbersByTheTerminalsBranch()
-        Assert.Equal("AA0101-00000001,BB0101-00000002", Generated("lnklblBrTno_Font_7", "CREATE TABLE t3_b (mtno VARCHAR(20), mbrtno VARCHAR(15))", Nothing,
-                                    "INSERT INTO `{s}`.t3_b (mtno) VALUES ('AA5001'), ('BB5002'); SELECT GROUP_CONCAT(mbrtno ORDER BY mbrtno) FROM `{s}`.t3_b"))
+        Try
+            Sql("INSERT INTO srv_talderex_6500.talderex_6500_terminal (fldgroup, fldtype, fldid, flddescription, fldvalue) VALUES ('T8', '0101', 'T8', '01', 'Test Company')")
+            Assert.Equal("AA0101-00000001,BB0101-00000002", Generated("lnklblBrTno_Font_7", "CREATE TABLE t3_b (mtno VARCHAR(20), mbrtno VARCHAR(15))", Nothing,
+                                        "INSERT INTO `{s}`.t3_b (mtno) VALUES ('AAT801'), ('BBT802'); SELECT GROUP_CONCAT(mbrtno ORDER BY mbrtno) FROM `{s}`.t3_b"))
+        Finally
+            Sql("DELETE FROM srv_talderex_6500.talderex_6500_terminal WHERE fldgroup = 'T8'")
+        End Try
     End Sub
 
     ' The ledger fields of the account masters (01-04) that the posting triggers read; the shipped
@@ -187,21 +193,6 @@ Public Class DbUpdateScriptTests
             "INSERT INTO `{s}`.t3_77_sync (fldid, fldvalue) VALUES ('k1', 'a'); DELETE FROM `{s}`.t3_77_sync; " &
             "SELECT CONCAT(d.fldtblname, ':', d.fldid, ':', d.fldwhere, ':', t.update_flag IS NOT NULL) FROM `{s}`.def_0003_sync_delete d, `{s}`.def_0001_sync_tables t", AddressOf SyncFields)
         Assert.Equal("t3_77_sync:k1:fldid= k1:1", result)
-    End Sub
-
-    ' The journal's aging tables with the shipped field lists (key atno, atsno, ajno, ajsno), as
-    ' the update's CreateUpdateFlag leaves a table (updated_at added).
-    <Fact>
-    Public Sub SyncTrackingScriptOfTheJournalRecordsAnAgingDelete()
-        Dim tables As New Text.StringBuilder("CREATE TABLE def_0001_sync_tables (flddbname VARCHAR(100), fldtblname VARCHAR(100), update_flag TIMESTAMP NULL); " &
-            "CREATE TABLE def_0003_sync_delete (flddbname VARCHAR(100), fldtblname VARCHAR(100), fldid VARCHAR(25), fldwhere VARCHAR(255), update_flag TIMESTAMP NULL, updated_at TIMESTAMP NULL, PRIMARY KEY (flddbname, fldtblname, fldid)); CREATE SCHEMA srv_{c}_mjl; ")
-        For Each aging In {"mjl_01_debtoraging", "mjl_02_creditoraging", "mjl_03_employeeaging"}
-            tables.Append("CREATE TABLE srv_{c}_mjl." & aging & " LIKE srv_01_mjl." & aging & "; ALTER TABLE srv_{c}_mjl." & aging & " ADD updated_at TIMESTAMP DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP; ")
-        Next
-        Dim result As String = Generated("lnklblSynckTracking_Font_7", tables.ToString, "srv_{c}_mjl_",
-            "INSERT INTO srv_{c}_mjl.mjl_01_debtoraging (atno, atsno, ajno, ajsno) VALUES ('T1', 1, 'J1', 2); DELETE FROM srv_{c}_mjl.mjl_01_debtoraging; " &
-            "SELECT CONCAT((SELECT COUNT(*) FROM information_schema.TRIGGERS WHERE TRIGGER_SCHEMA = 'srv_{c}_mjl'), ':', d.fldtblname, ':', d.fldid, ':', d.fldwhere) FROM `{s}`.def_0003_sync_delete d", AddressOf OpenYear)
-        Assert.Equal("9:mjl_01_debtoraging:T1:atno= T1, atsno= 1, ajno= J1, ajsno= 2", result)
     End Sub
 
     ' A schema ticked in the schema grid of the dump/workbench lists (all its tables marked).
@@ -302,9 +293,9 @@ Public Class DbUpdateScriptTests
     End Function
 
     ' The data operations on the shipped company 01, on a server of its own (the scripts empty
-    ' and refill the masters), behind the autono triggers that number the masters' rows: default
-    ' masters, then the barcode of the default product, the masters' balances zeroed, and the
-    ' control accounts moved to the shipped branch.
+    ' and refill the masters, whose rows the shipped autono triggers number): default masters,
+    ' then the barcodes of the default product's two units, the masters' balances zeroed, and
+    ' the control accounts moved to the shipped branch.
     <Fact>
     Public Sub WorkbenchDataOperationsWriteScriptsThatRun()
         Dim folder As String = NewFolder()
@@ -313,24 +304,51 @@ Public Class DbUpdateScriptTests
             Sub(console)
                 DbUpdateSchemaTests.OnScratchServer(
                     Sub()
-                        ' An edition with the masters' modules (the autono script writes those of the edition).
-                        renriZaVariables.galreniaDictionary("versionName") = "AM"
-                        Click(console, "lnklblAutono_Font_7")
-                        RunScripts(console, "srv_01_")
                         Click(console, "lnklblWB_Font_7")
                         Choose(console, "cmbType", "QRY")
                         Generate(console, "DEFAULTMASTERS") : results.Add(Go(console))
                         results.Add(DbUpdateSchemaTests.Query("SELECT CONCAT(COUNT(*), ':', MAX(flddebtorname)) FROM srv_01_mst.mst_01_customer") & "/" &
                                     DbUpdateSchemaTests.Query("SELECT COUNT(*) FROM srv_01_mst.mst_04_accounts"))
+                        ' A second unit of the default product (a box of 12), as a user adds one.
+                        DbUpdateSchemaTests.Query("INSERT INTO srv_01_prd.prd_05_product_unit (fldunitproductid, fldunitdsno, fldunitproductunit, fldunitrelation) VALUES ('0550-000001', 2, 'BOX', 12)")
                         Generate(console, "GENERATEBARCODE") : Go(console)
-                        results.Add(DbUpdateSchemaTests.Query("SELECT fldbarcode FROM srv_01_prd.prd_05_product_barcode"))
+                        results.Add(DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(CONCAT(mautono, ':', fldbarcode) ORDER BY mautono) FROM srv_01_prd.prd_05_product_barcode"))
                         results.Add(Generate(console, "INITIALIZEMASTERS").Contains("UPDATE prd_08_stores_balance SET").ToString & Go(console))
                         Generate(console, "BRANCHCONTROLACCOUNTS") : Go(console)
                         results.Add(DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(DISTINCT fldid ORDER BY fldid) FROM srv_01_def.def_0000_defaults WHERE fldgroup = '0014'"))
                     End Sub)
             End Sub, "SC", folder, folder)
         Assert.Empty(messages)
-        Assert.Equal({"Executed!", "1:General Customer/24", "1550000000016", "TrueExecuted!", ",0101"}, results.ToArray)
+        Assert.Equal({"Executed!", "1:General Customer/24", "1:1550000000016,2:2550000000015", "TrueExecuted!", ",0101"}, results.ToArray)
+    End Sub
+
+    ' Sync Tracking (SC: def and the journal) on the shipped company 01, on a server of its own:
+    ' the tables listed by Create Sync Default Tables, the scripts run, then a change to two def
+    ' tables stamps their rows of the list, and an aging row's delete is recorded (and stamped).
+    <Fact>
+    Public Sub SyncTrackingScriptsRunOnTheShippedTables()
+        Dim folder As String = NewFolder()
+        Dim stamped As String = Nothing, deleted As String = Nothing
+        Dim messages = DbUpdateSchemaTests.WithConsole(
+            Sub(console)
+                DbUpdateSchemaTests.OnScratchServer(
+                    Sub()
+                        ' The year that choosing company 01 (menu 0010, Current Year) leaves, which the delete triggers read.
+                        renriZaVariables.galreniaDictionary("databaseYear") = "talderex_curr"
+                        Click(console, "lnklblSyncDefTbl_Font_7")
+                        Click(console, "lnklblSynckTracking_Font_7")
+                        RunScripts(console, "srv_01_")
+                        DbUpdateSchemaTests.Query("UPDATE srv_01_def.def_0001_sync_tables SET update_flag = '2001-01-01'; " &
+                                                  "INSERT INTO srv_01_def.def_0018_partition (fldgroup, fldtype, fldid, flddescription, fldvalue) VALUES ('0018', '01', 'ptest', 'Partition', 'TEST'); " &
+                                                  "UPDATE srv_01_def.def_0000_defaults SET fldvalue = 'tracked' WHERE fldgroup = '0012' LIMIT 1; " &
+                                                  "INSERT INTO srv_01_mjl.mjl_01_debtoraging (atno, atsno, ajno, ajsno) VALUES ('T1', 1, 'J1', 2); DELETE FROM srv_01_mjl.mjl_01_debtoraging")
+                        stamped = DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(fldtblname ORDER BY fldtblname) FROM srv_01_def.def_0001_sync_tables WHERE update_flag > '2001-01-01'")
+                        deleted = DbUpdateSchemaTests.Query("SELECT CONCAT(fldtblname, ':', fldid, ':', fldwhere) FROM srv_01_def.def_0003_sync_delete")
+                    End Sub)
+            End Sub, "SC", folder, folder)
+        Assert.Empty(messages)
+        Assert.Equal("def_0000_defaults,def_0003_sync_delete,def_0018_partition", stamped)
+        Assert.Equal("mjl_01_debtoraging:T1:atno= T1, atsno= 1, ajno= J1, ajsno= 2", deleted)
     End Sub
 
     ' New Company asks the control panel (stand-in) for the product's activation record; a product

@@ -135,6 +135,44 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    ' Company 01 chosen twice (0010: the terminal's row shown, then Exit, which saves it): the
+    ' edition that the terminal row holds comes back, and the menus of that edition stay.
+    <Fact>
+    Public Sub ChoosingTheCompanyTwiceKeepsTheMenus()
+        Dim kept As New List(Of String)
+        Dim messages = RunUi(Sub()
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 For i As Integer = 1 To 2
+                                     MenuItem(window, "0010").PerformClick()
+                                     Dim row = Find(Of DataGridView)(window.optionlist1, "dgvCurrent").Rows(0)
+                                     ExitEditor(window)
+                                     kept.Add(row.Cells("fldValue").Value & "," & renriZaVariables.galreniaDictionary("companyId") & "," &
+                                              renriZaVariables.galreniaDictionary("versionName") & "," & HasMenu(window, "9620"))
+                                 Next
+                                 window.Dispose()
+                             End Sub)
+        Assert.Empty(messages)
+        Assert.Equal({"Stand-in Company,01,SC,True", "Stand-in Company,01,SC,True"}, kept)
+    End Sub
+
+    ' 6800 Textile Settings opens with its rows, the group rows (type 06) looked up by the
+    ' group table's field list, and closes.
+    <Fact>
+    Public Sub TextileSettingsOpenWithTheirGroupRows()
+        Dim shown As String = Nothing
+        Dim messages = RunUi(Sub()
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 MenuItem(window, "6800").PerformClick()
+                                 Dim grid = Find(Of DataGridView)(window.optionlist1, "dgvCurrent")
+                                 grid.CurrentCell = grid.Rows(0).Cells("fldValue")
+                                 shown = String.Join(",", grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("fldType").Value & ":" & r.Cells("fldDescription").Value))
+                                 ExitEditor(window)
+                                 window.Dispose()
+                             End Sub)
+        Assert.Empty(messages)
+        Assert.StartsWith("06:Cutting Master,06:Tailor,", shown)
+    End Sub
+
     ' Four module forms open in tabs; the tab menu's Close All leaves only Home.
     <Fact>
     Public Sub CloseAllLeavesOnlyHome()

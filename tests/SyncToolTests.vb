@@ -126,31 +126,48 @@ Public Class SyncToolTests
 
     Private Shared ReadOnly SyncSchemas As String() = {"srv_local_tables", "srv_remote_tables", "srv_lsync_tables", "srv_rsync_tables", "srv_lsyncdel_tables", "srv_rsyncdel_tables"}
 
-    ' A shipped synced table (clc_38_patient, whose key column the shipped settings list) in the
-    ' local set srv_01_clc and the remote set web_01_clc, with the client's working copies, listed
-    ' in both sync_tables; one row changed on each side.
-    Private Shared Sub PrepareSyncTable()
-        Dim script As New Text.StringBuilder("DELETE FROM srv_01_def.def_0001_sync_tables WHERE mautono = 901; DELETE FROM web_01_def.def_0001_sync_tables WHERE mautono = 901;")
+    Private Shared ReadOnly SyncTables As String() = {"clc_38_patient", "mst_01_customer"}
+
+    ' The test's tables taken off both sync lists (their rows there, numbered by the shipped autono trigger).
+    Private Shared ReadOnly Unlisted As String = "DELETE FROM srv_01_def.def_0001_sync_tables WHERE fldtblname IN ('clc_38_patient', 'mst_01_customer');" &
+                                                 "DELETE FROM web_01_def.def_0001_sync_tables WHERE fldtblname IN ('clc_38_patient', 'mst_01_customer');"
+
+    ' A shipped table of a module (its key column in the shipped settings) with the client's
+    ' working copies, listed in both sync_tables (local set srv_01_<module>, remote web_01_<module>).
+    ' The copies as Create Sync Databases makes them from a Create Single Database schema: without
+    ' the unique key on mautono.
+    Private Shared Sub ListSyncTable(moduleName As String, table As String)
+        Dim script As New Text.StringBuilder(Unlisted)
         For Each db In SyncSchemas
-            script.Append("DROP TABLE IF EXISTS `" & db & "`.`clc_38_patient`; CREATE TABLE `" & db & "`.`clc_38_patient` LIKE srv_01_clc.clc_38_patient;")
+            script.Append("DROP TABLE IF EXISTS `" & db & "`.`" & table & "`; CREATE TABLE `" & db & "`.`" & table & "` LIKE srv_01_" & moduleName & "." & table & ";" &
+                          "ALTER TABLE `" & db & "`.`" & table & "` DROP INDEX IF EXISTS `mautono_UNIQUE`;")
         Next
         For Each db In {"srv_lsync_tables", "srv_rsync_tables"}
-            script.Append("ALTER TABLE `" & db & "`.`clc_38_patient` ADD COLUMN `cud_status` varchar(10) NOT NULL DEFAULT 'NIL';")
+            script.Append("ALTER TABLE `" & db & "`.`" & table & "` ADD COLUMN `cud_status` varchar(10) NOT NULL DEFAULT 'NIL';")
         Next
-        script.Append("INSERT INTO srv_01_def.def_0001_sync_tables (mautono, flddbname, fldtblname) VALUES (901, 'srv_01_clc', 'clc_38_patient');" &
-                      "INSERT INTO web_01_def.def_0001_sync_tables (mautono, flddbname, fldtblname) VALUES (901, 'web_01_clc', 'clc_38_patient');" &
-                      "INSERT INTO srv_01_clc.clc_38_patient (fldpatientid, fldpatientregno, fldpatientname, updated_at) VALUES ('S901L', 'S901L', 'made here', '2025-01-01 10:00:00'), ('S901O', 'S901O', 'old', '2023-01-01 00:00:00');" &
-                      "INSERT INTO web_01_clc.clc_38_patient (fldpatientid, fldpatientregno, fldpatientname, updated_at) VALUES ('S901R', 'S901R', 'made there', '2025-01-02 10:00:00'), ('S901O', 'S901O', 'old', '2023-01-01 00:00:00');")
+        For Each prefix In {"srv", "web"}
+            script.Append("INSERT INTO " & prefix & "_01_def.def_0001_sync_tables (flddbname, fldtblname) VALUES ('" & prefix & "_01_" & moduleName & "', '" & table & "');")
+        Next
         Sql(script.ToString)
     End Sub
 
-    ' After each test: the sync defaults as they were, and the rows and working tables that PrepareSyncTable adds.
+    ' clc_38_patient listed, one row changed on each side.
+    Private Shared Sub PrepareSyncTable()
+        ListSyncTable("clc", "clc_38_patient")
+        Sql("INSERT INTO srv_01_clc.clc_38_patient (fldpatientid, fldpatientregno, fldpatientname, updated_at) VALUES ('S901L', 'S901L', 'made here', '2025-01-01 10:00:00'), ('S901O', 'S901O', 'old', '2023-01-01 00:00:00');" &
+            "INSERT INTO web_01_clc.clc_38_patient (fldpatientid, fldpatientregno, fldpatientname, updated_at) VALUES ('S901R', 'S901R', 'made there', '2025-01-02 10:00:00'), ('S901O', 'S901O', 'old', '2023-01-01 00:00:00');")
+    End Sub
+
+    ' After each test: the sync defaults as they were, and the rows and working tables that the test adds.
     Public Sub Dispose() Implements IDisposable.Dispose
         Dim script As New Text.StringBuilder("DELETE FROM web_01_def.def_0002_sync_defaults; INSERT INTO web_01_def.def_0002_sync_defaults SELECT * FROM srv_tmp.sync_defaults_kept; DROP TABLE srv_tmp.sync_defaults_kept;" &
-                                             "DELETE FROM srv_01_def.def_0001_sync_tables WHERE mautono = 901; DELETE FROM web_01_def.def_0001_sync_tables WHERE mautono = 901;" &
-                                             "DELETE FROM srv_01_clc.clc_38_patient WHERE fldpatientid LIKE 'S901%'; DELETE FROM web_01_clc.clc_38_patient WHERE fldpatientid LIKE 'S901%';")
+                                             Unlisted &
+                                             "DELETE FROM srv_01_clc.clc_38_patient WHERE fldpatientid LIKE 'S901%'; DELETE FROM web_01_clc.clc_38_patient WHERE fldpatientid LIKE 'S901%';" &
+                                             "DELETE FROM srv_01_mst.mst_01_customer WHERE flddebtorid LIKE 'VTC-%'; DELETE FROM web_01_mst.mst_01_customer WHERE flddebtorid LIKE 'VTC-%';")
         For Each db In SyncSchemas
-            script.Append("DROP TABLE IF EXISTS `" & db & "`.`clc_38_patient`;")
+            For Each table In SyncTables
+                script.Append("DROP TABLE IF EXISTS `" & db & "`.`" & table & "`;")
+            Next
         Next
         Sql(script.ToString)
     End Sub
@@ -178,11 +195,16 @@ Public Class SyncToolTests
         Assert.Equal("OPEN", Scalar("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear"))
     End Sub
 
+    ' Two customers made here go up, then two made there come down: the sync's inserts leave
+    ' mautono out and the shipped autono triggers give each new row a number of its own.
     <Fact>
     Public Sub UploadThenDownloadMoveTheChangedRows()
         PrepareDefaults("Upload")
-        PrepareSyncTable()
-        Dim uploaded As String = Nothing, downloaded As String = Nothing, log As String = Nothing
+        ListSyncTable("mst", "mst_01_customer")
+        Sql("INSERT INTO srv_01_mst.mst_01_customer (flddebtorid, flddebtorname) VALUES ('VTC-1', 'first here'), ('VTC-2', 'second here');" &
+            "INSERT INTO web_01_mst.mst_01_customer (flddebtorid, flddebtorname) VALUES ('VTC-3', 'first there'), ('VTC-4', 'second there');")
+        Dim names = Function(prefix As String) Scalar("SELECT GROUP_CONCAT(CONCAT(flddebtorid, ':', flddebtorname) ORDER BY flddebtorid) FROM " & prefix & "_01_mst.mst_01_customer WHERE flddebtorid LIKE 'VTC-%'")
+        Dim uploaded As String = Nothing, log As String = Nothing
         Dim backups As String = Nothing, before As String() = Nothing, serverYear As String = Nothing
         Dim messages = WithToolAs("User", Sub(tool)
                                     ' A user's sync is backed up first (mysqldump into openssl) under the server folder.
@@ -191,22 +213,21 @@ Public Class SyncToolTests
                                     before = Directory.GetDirectories(backups)
                                     Find(Of TextBox)(tool, "txtConfirm").Text = "PROCEED"
                                     ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
-                                    uploaded = NameIn("web", "S901L")
+                                    uploaded = names("web") & "|" & names("srv")
                                     serverYear = Scalar("SELECT flddescription FROM web_talderex_6500.talderex_0011_financialyear")
-                                    Assert.Equal("", NameIn("srv", "S901R"))
                                     PrepareDefaults("Download")
                                     ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
-                                    downloaded = NameIn("srv", "S901R")
                                     log = LogOf(tool)
                                 End Sub)
         Assert.Empty(messages)
-        Assert.Equal("made here", uploaded)
-        Assert.Equal("made there", downloaded)
+        Dim all As String = "VTC-1:first here,VTC-2:second here,VTC-3:first there,VTC-4:second there"
+        Assert.Equal(all & "|VTC-1:first here,VTC-2:second here", uploaded)
+        Assert.Equal(all, names("srv"))
         Dim made = Directory.GetDirectories(backups).Except(before).Select(Function(d) Path.GetFileName(d)).ToList
         Assert.Equal(2, made.Count)
-        Dim upload = Path.Combine(backups, made.Single(Function(d) d.StartsWith("standinU")), "srv_local_tables.clc_38_patient.@#$")
+        Dim upload = Path.Combine(backups, made.Single(Function(d) d.StartsWith("standinU")), "srv_local_tables.mst_01_customer.@#$")
         Assert.True(New FileInfo(upload).Length > 0)
-        Assert.DoesNotContain("made here", File.ReadAllText(upload))
+        Assert.DoesNotContain("first here", File.ReadAllText(upload))
         Assert.Contains("Sync Completed", log)
         Assert.Equal("OPEN", Scalar("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear"))
         ' The server's year, set to SYNC by both runs, is open again after each.

@@ -172,6 +172,22 @@ Public Class UserSetupTests
         End Try
     End Sub
 
+    ' The users of the shipped user list log in at the main window's Login (0036).
+    <Fact>
+    Public Sub ShippedUsersLogInAtTheMainWindow()
+        Dim results As New List(Of String)
+        Dim messages = RunUi(Sub()
+                                 For Each u In {"Administrator", "Supervisor"}
+                                     Dim window As talderexMdiParent = MainWindow.Open()
+                                     MenuItem(window, "0036").PerformClick()
+                                     results.Add(renriZaVariables.galreniaDictionary("userCode") & "," & window.Text.Contains(u))
+                                     window.Dispose()
+                                 Next
+                             End Sub, "Administrator|admin", "Supervisor|support")
+        Assert.Empty(messages)
+        Assert.Equal({"ADMIN,True", "SUPPORT,True"}, results)
+    End Sub
+
     ' Two categories made in 61 are offered in the category box of a user (60).
     <Fact>
     Public Sub CategoriesMadeHereAreOfferedForAUser()

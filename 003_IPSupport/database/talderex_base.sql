@@ -1405,9 +1405,15 @@ CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_05_product_partno` (
   `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP,
   UNIQUE KEY `mautono_UNIQUE` (`mautono`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_01_debtoraging` (`acode` VARCHAR(12) DEFAULT NULL, `atno` VARCHAR(15) DEFAULT NULL, `aino` VARCHAR(15) DEFAULT NULL, `adate` DATE DEFAULT NULL, `atsno` SMALLINT(6) DEFAULT NULL, `ajno` VARCHAR(15) DEFAULT NULL, `ajino` VARCHAR(15) DEFAULT NULL, `ajdate` DATE DEFAULT NULL, `ajsno` SMALLINT(6) DEFAULT NULL, `asno` SMALLINT(6) DEFAULT NULL, `aexpl` VARCHAR(150) DEFAULT NULL, `adeb` DECIMAL(13,2) DEFAULT NULL, `acrd` DECIMAL(13,2) DEFAULT NULL, `adisc` DECIMAL(13,2) DEFAULT NULL, `adorc` VARCHAR(4) DEFAULT NULL, `apost` VARCHAR(6) DEFAULT NULL, KEY `ind_code` (`acode`) USING BTREE, KEY `ind_date` (`adate`) USING BTREE, KEY `ind_tno` (`atno`) USING BTREE, KEY `ind_jno` (`ajno`) USING BTREE, KEY `ind_jdate` (`ajdate`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_02_creditoraging` (`acode` VARCHAR(12) DEFAULT NULL, `atno` VARCHAR(15) DEFAULT NULL, `aino` VARCHAR(15) DEFAULT NULL, `adate` DATE DEFAULT NULL, `atsno` SMALLINT(6) DEFAULT NULL, `ajno` VARCHAR(15) DEFAULT NULL, `ajino` VARCHAR(15) DEFAULT NULL, `ajdate` DATE DEFAULT NULL, `ajsno` SMALLINT(6) DEFAULT NULL, `asno` SMALLINT(6) DEFAULT NULL, `aexpl` VARCHAR(150) DEFAULT NULL, `adeb` DECIMAL(13,2) DEFAULT NULL, `acrd` DECIMAL(13,2) DEFAULT NULL, `adisc` DECIMAL(13,2) DEFAULT NULL, `adorc` VARCHAR(4) DEFAULT NULL, `apost` VARCHAR(6) DEFAULT NULL, KEY `ind_code` (`acode`) USING BTREE, KEY `ind_date` (`adate`) USING BTREE, KEY `ind_tno` (`atno`) USING BTREE, KEY `ind_jno` (`ajno`) USING BTREE, KEY `ind_jdate` (`ajdate`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_03_employeeaging` (`acode` VARCHAR(12) DEFAULT NULL, `atno` VARCHAR(15) DEFAULT NULL, `aino` VARCHAR(15) DEFAULT NULL, `adate` DATE DEFAULT NULL, `atsno` SMALLINT(6) DEFAULT NULL, `ajno` VARCHAR(15) DEFAULT NULL, `ajino` VARCHAR(15) DEFAULT NULL, `ajdate` DATE DEFAULT NULL, `ajsno` SMALLINT(6) DEFAULT NULL, `asno` SMALLINT(6) DEFAULT NULL, `aexpl` VARCHAR(150) DEFAULT NULL, `adeb` DECIMAL(13,2) DEFAULT NULL, `acrd` DECIMAL(13,2) DEFAULT NULL, `adisc` DECIMAL(13,2) DEFAULT NULL, `adorc` VARCHAR(4) DEFAULT NULL, `apost` VARCHAR(6) DEFAULT NULL, KEY `ind_code` (`acode`) USING BTREE, KEY `ind_date` (`adate`) USING BTREE, KEY `ind_tno` (`atno`) USING BTREE, KEY `ind_jno` (`ajno`) USING BTREE, KEY `ind_jdate` (`ajdate`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+-- The aging tables carry the tracking columns that Update Database I adds to the journal
+-- (update_flag, updated_at), and so do their discount copies, which it fills from them by
+-- position (INSERT ... SELECT *).
+CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_01_debtoraging` (`acode` VARCHAR(12) DEFAULT NULL, `atno` VARCHAR(15) DEFAULT NULL, `aino` VARCHAR(15) DEFAULT NULL, `adate` DATE DEFAULT NULL, `atsno` SMALLINT(6) DEFAULT NULL, `ajno` VARCHAR(15) DEFAULT NULL, `ajino` VARCHAR(15) DEFAULT NULL, `ajdate` DATE DEFAULT NULL, `ajsno` SMALLINT(6) DEFAULT NULL, `asno` SMALLINT(6) DEFAULT NULL, `aexpl` VARCHAR(150) DEFAULT NULL, `adeb` DECIMAL(13,2) DEFAULT NULL, `acrd` DECIMAL(13,2) DEFAULT NULL, `adisc` DECIMAL(13,2) DEFAULT NULL, `adorc` VARCHAR(4) DEFAULT NULL, `apost` VARCHAR(6) DEFAULT NULL, `update_flag` TIMESTAMP NULL DEFAULT CURRENT_TIMESTAMP, `updated_at` TIMESTAMP NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, KEY `ind_code` (`acode`) USING BTREE, KEY `ind_date` (`adate`) USING BTREE, KEY `ind_tno` (`atno`) USING BTREE, KEY `ind_jno` (`ajno`) USING BTREE, KEY `ind_jdate` (`ajdate`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_02_creditoraging` (`acode` VARCHAR(12) DEFAULT NULL, `atno` VARCHAR(15) DEFAULT NULL, `aino` VARCHAR(15) DEFAULT NULL, `adate` DATE DEFAULT NULL, `atsno` SMALLINT(6) DEFAULT NULL, `ajno` VARCHAR(15) DEFAULT NULL, `ajino` VARCHAR(15) DEFAULT NULL, `ajdate` DATE DEFAULT NULL, `ajsno` SMALLINT(6) DEFAULT NULL, `asno` SMALLINT(6) DEFAULT NULL, `aexpl` VARCHAR(150) DEFAULT NULL, `adeb` DECIMAL(13,2) DEFAULT NULL, `acrd` DECIMAL(13,2) DEFAULT NULL, `adisc` DECIMAL(13,2) DEFAULT NULL, `adorc` VARCHAR(4) DEFAULT NULL, `apost` VARCHAR(6) DEFAULT NULL, `update_flag` TIMESTAMP NULL DEFAULT CURRENT_TIMESTAMP, `updated_at` TIMESTAMP NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, KEY `ind_code` (`acode`) USING BTREE, KEY `ind_date` (`adate`) USING BTREE, KEY `ind_tno` (`atno`) USING BTREE, KEY `ind_jno` (`ajno`) USING BTREE, KEY `ind_jdate` (`ajdate`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_03_employeeaging` (`acode` VARCHAR(12) DEFAULT NULL, `atno` VARCHAR(15) DEFAULT NULL, `aino` VARCHAR(15) DEFAULT NULL, `adate` DATE DEFAULT NULL, `atsno` SMALLINT(6) DEFAULT NULL, `ajno` VARCHAR(15) DEFAULT NULL, `ajino` VARCHAR(15) DEFAULT NULL, `ajdate` DATE DEFAULT NULL, `ajsno` SMALLINT(6) DEFAULT NULL, `asno` SMALLINT(6) DEFAULT NULL, `aexpl` VARCHAR(150) DEFAULT NULL, `adeb` DECIMAL(13,2) DEFAULT NULL, `acrd` DECIMAL(13,2) DEFAULT NULL, `adisc` DECIMAL(13,2) DEFAULT NULL, `adorc` VARCHAR(4) DEFAULT NULL, `apost` VARCHAR(6) DEFAULT NULL, `update_flag` TIMESTAMP NULL DEFAULT CURRENT_TIMESTAMP, `updated_at` TIMESTAMP NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, KEY `ind_code` (`acode`) USING BTREE, KEY `ind_date` (`adate`) USING BTREE, KEY `ind_tno` (`atno`) USING BTREE, KEY `ind_jno` (`ajno`) USING BTREE, KEY `ind_jdate` (`ajdate`) USING BTREE) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_01_debtoragingdiscount` LIKE `srv_01_mjl`.`mjl_01_debtoraging`;
+CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_02_creditoragingdiscount` LIKE `srv_01_mjl`.`mjl_02_creditoraging`;
+CREATE TABLE IF NOT EXISTS `srv_01_mjl`.`mjl_03_employeeagingdiscount` LIKE `srv_01_mjl`.`mjl_03_employeeaging`;
 
 -- ---------------------------------------------------------------- tables the steps create and then upgrade
 -- Update Database I creates these (CREATE TABLE IF NOT EXISTS) in their newer form and then runs
@@ -1447,7 +1453,7 @@ CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_03_employees_feature` ( `dautono` i
 
 -- ---------------------------------------------------------------- tables the workbench and Client Status read
 -- The branches (TableMaster 19) that the workbench's branch control accounts read, as Update
--- Database II makes the table, with its main branch: the branch of terminal 50 (talderex.sql).
+-- Database II makes the table, with its main branch (0101: company 01's branch 01).
 CREATE TABLE IF NOT EXISTS `srv_01_mst`.`mst_19_branch` ( `mautono` int(11) unsigned NOT NULL DEFAULT '0', `fldbranchid` varchar(12) NOT NULL, `fldbranchname` varchar(100) DEFAULT NULL, `fldbranchvalue` varchar(100) DEFAULT NULL, `mcounter` varchar(2) DEFAULT NULL, `muser` varchar(12) DEFAULT NULL, `msdate` date DEFAULT NULL, `mstime` time DEFAULT NULL, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, UNIQUE KEY `fldbranchid_UNIQUE` (`fldbranchid`) USING BTREE, UNIQUE KEY `fldbranchvalue_UNIQUE` (`fldbranchvalue`) USING BTREE, UNIQUE KEY `mautono_UNIQUE` (`mautono`) ) ENGINE=InnoDB DEFAULT CHARSET=utf8;
 INSERT INTO `srv_01_mst`.`mst_19_branch` (`mautono`, `fldbranchid`, `fldbranchname`, `fldbranchvalue`, `mcounter`, `muser`, `msdate`, `mstime`) VALUES (1, '1950-000001', 'MAIN BRANCH', '0101', '50', '0350-000001', '2023-09-01', '10:10:10') ON DUPLICATE KEY UPDATE mautono = mautono;
 -- The store balances (TableBalance 08) that the workbench's masters scripts empty, as Update
@@ -1476,6 +1482,14 @@ CREATE TABLE IF NOT EXISTS `srv_01_acc`.`acc_95_quotation_mst` LIKE `srv_01_svc`
 CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_t1_salesinvoice_mst` LIKE `srv_01_svc`.`svc_97_jobcard_mst`;
 CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_t4_salesreturn_mst` LIKE `srv_01_svc`.`svc_97_jobcard_mst`;
 
+-- ---------------------------------------------------------------- tables Refresh reads
+-- The work units (TableMaster 00) whose links (ftno, ttno, dtno, jtno, ctno: another unit's mtno,
+-- NULL for none) Refresh checks, in the product database that the table's name gives and in the
+-- main database of the editions without products; dated as the transaction masters are (Update
+-- Database II numbers every table with an mtno by branch and date).
+CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_00_workunit` (`mtno` varchar(15) NOT NULL, `mdate` date NOT NULL DEFAULT '2000-01-01', `ftno` varchar(15) DEFAULT NULL, `ttno` varchar(15) DEFAULT NULL, `dtno` varchar(15) DEFAULT NULL, `jtno` varchar(15) DEFAULT NULL, `ctno` varchar(15) DEFAULT NULL, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, PRIMARY KEY (`mtno`)) ENGINE=InnoDB DEFAULT CHARSET=utf8;
+CREATE TABLE IF NOT EXISTS `srv_01_mst`.`prd_00_workunit` LIKE `srv_01_prd`.`prd_00_workunit`;
+
 -- ---------------------------------------------------------------- web set
 -- The remote set (prefix web, databaseHost) is kept on this server in the form of the srv set:
 -- each srv table that has no web copy yet is made LIKE it, with its rows (the settings seeds of
@@ -1499,3 +1513,27 @@ END$$
 DELIMITER ;
 CALL `srv_tmp`.`web_set`();
 DROP PROCEDURE `srv_tmp`.`web_set`;
+
+-- ---------------------------------------------------------------- autono triggers
+-- The program inserts rows without mautono (or dautono) and leaves the number to a trigger: the
+-- one that the database update tool's Trigger Autono script writes (the next number, 1 in an
+-- empty table), here on every table of the company's schemas in both sets that has such a column
+-- (the first of the two in a table that has both), as that script gives it.
+DELIMITER $$
+CREATE OR REPLACE PROCEDURE `srv_tmp`.`autono_triggers`()
+BEGIN
+  CREATE OR REPLACE TEMPORARY TABLE autono_tables AS SELECT c.table_schema AS db, c.table_name AS tbl,
+      SUBSTRING_INDEX(GROUP_CONCAT(c.column_name ORDER BY c.ordinal_position), ',', 1) AS col
+    FROM information_schema.columns c JOIN information_schema.tables t USING (table_schema, table_name)
+    WHERE (c.table_schema LIKE 'srv\_01\_%' OR c.table_schema LIKE 'web\_01\_%') AND t.table_type = 'BASE TABLE'
+      AND c.column_name IN ('mautono', 'dautono')
+    GROUP BY c.table_schema, c.table_name;
+  FOR m IN (SELECT db, tbl, col FROM autono_tables) DO
+    EXECUTE IMMEDIATE CONCAT('CREATE OR REPLACE DEFINER = CURRENT_USER TRIGGER `', m.db, '`.`', m.tbl, '_bi_autono` BEFORE INSERT ON `', m.db, '`.`', m.tbl, '` FOR EACH ROW ',
+      'BEGIN DECLARE newautono INT; SELECT COALESCE(MAX(', m.col, '), 0) + 1 INTO newautono FROM `', m.tbl, '`; SET NEW.', m.col, ' = newautono; END');
+  END FOR;
+  DROP TEMPORARY TABLE autono_tables;
+END$$
+DELIMITER ;
+CALL `srv_tmp`.`autono_triggers`();
+DROP PROCEDURE `srv_tmp`.`autono_triggers`;
