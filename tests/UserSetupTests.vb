@@ -118,7 +118,7 @@ Public Class UserSetupTests
                              End Sub)
         Assert.Empty(messages)
         Assert.Equal("Tess Tester", shown)
-        Assert.Equal("Support,Sync Database,Connect to Host,Reset User Password,Login,Exit,Activate,Financial Year", menus)
+        Assert.Equal("Sync Database,Connect to Host,Reset User Password,Login,Exit,Activate,Financial Year", menus)
         Assert.Equal("9621,0023,62,0036,0037,9625,0011", rights)
         Assert.Contains("tstuser1", listed)
         Assert.Equal({" New User Created!", "pw1,User,E9141", "User Details Updated!", "UserId and Password do not match",
@@ -126,25 +126,48 @@ Public Class UserSetupTests
         Assert.Empty(Directory.GetFiles(folder, code & "*"))
     End Sub
 
-    ' Two users made here (the second given a new password in 62) log in at the main window's
-    ' Login (0036), the first after a wrong password.
+    ' The main window's menus: each top menu with its headings and their items.
+    Private Shared Function MenusOf(window As talderexMdiParent) As String
+        Dim texts = Function(items As ToolStripItemCollection) items.OfType(Of ToolStripMenuItem)
+        Return String.Join(" ", texts(Find(Of MenuStrip)(window, "MenuStrip1").Items).Select(
+            Function(bar) bar.Text & "[" & String.Join(";", texts(bar.DropDownItems).Select(Function(h) h.Text & ":" & String.Join(",", texts(h.DropDownItems).Select(Function(i) i.Text)))) & "]"))
+    End Function
+
+    ' Two users made here log in at the main window's Login (0036), the first after a wrong
+    ' password, the second with the new password given in 62. The first is in a category made in
+    ' 61 from the user's rights with Connect to Host unticked, the second in the shipped User
+    ' category: each gets one Support menu with its ticked items under their headings, and an
+    ' item there opens its form.
     <Fact>
     Public Sub UsersMadeHereLogInAtTheMainWindow()
         MakeEmployees()
+        Dim listFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "categorylistT1.xml")
+        Dim original As Byte() = File.ReadAllBytes(listFile)
+        Dim category As String = "tstcat" & Guid.NewGuid.ToString("N").Substring(0, 6)
         Dim users = {"tstlogin1", "tstlogin2"}
-        Dim results As New List(Of String), codes As New List(Of String), folder As String = Nothing
+        Dim results As New List(Of String), codes As New List(Of String), folder As String = Nothing, categoryCode As String = Nothing
         Try
             Dim messages = RunUi(Sub()
                                      Dim window As talderexMdiParent = MainWindow.Open()
-                                     folder = Path.Combine(ClientFolder(), "01660")
-                                     Dim setup As Form = ClickMenu(window, "60")
-                                     For Each u In {({users(0), "E9141"}), ({users(1), "E9143"})}
+                                     folder = ClientFolder()
+                                     Dim setup As Form = ClickMenu(window, "61")
+                                     StartWith(setup, "linklblCreate", category)
+                                     Find(Of RadioButton)(setup, "rbUser").Checked = True
+                                     ClickLink(Find(Of LinkLabel)(setup, "linklblAdvanced"))
+                                     ClickCheck(Find(Of TreeView)(setup, "menuTree").Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Connect to Host"), False)
+                                     Submit(setup)
+                                     categoryCode = talderexRAFiles.talderexStreamRead(listFile).Single(Function(r) r.fldGroup = category).fldValue
+                                     setup.Close()
+                                     setup = ClickMenu(window, "60")
+                                     For Each u In {({users(0), "E9141", category}), ({users(1), "E9143", "User"})}
                                          StartWith(setup, "linklblCreate", u(0))
-                                         Find(Of ComboBox)(setup, "cmbCategory").SelectedIndex = 2
+                                         Find(Of ComboBox)(setup, "cmbCategory").SelectedItem = u(2)
                                          Fill(setup, "userPW", "old", "userRPW", "old", "employeeID", u(1))
                                          PressKey(Find(Of TextBox)(setup, "employeeID"), Keys.Enter)
                                          Submit(setup)
                                          codes.Add(UserRow(u(0), "fldvalue"))
+                                         ' A user's menu file is named by the second it was made in.
+                                         Threading.Thread.Sleep(1100)
                                      Next
                                      setup.Close()
                                      Dim reset As Form = ClickMenu(window, "62")
@@ -155,19 +178,25 @@ Public Class UserSetupTests
                                      For Each u In users
                                          MenuItem(window, "0036").PerformClick()
                                          results.Add(renriZaVariables.galreniaDictionary("userCode") & "," & window.Text.Contains(u))
+                                         results.Add(MenusOf(window))
+                                         results.Add(ClickMenu(window, "9621").GetType.Name)
                                          window.Dispose()
                                          window = MainWindow.Open()
                                      Next
                                      window.Dispose()
                                  End Sub, "tstlogin1|wrong", "tstlogin1|old", "tstlogin2|new2")
             Assert.Empty(messages)
-            Assert.Equal({"E9141,True", "E9143,True"}, results)
+            Assert.Equal({"E9141,True", "Support[Database:Sync Database;Users:Reset User Password,Login,Exit;Control Panel:Activate;Settings:Financial Year]", "dbSyncTool",
+                          "E9143,True", "Support[Database:Sync Database,Connect to Host;Users:Reset User Password,Login,Exit;Control Panel:Activate;Settings:Financial Year]", "dbSyncTool"}, results)
         Finally
+            File.WriteAllBytes(listFile, original)
             For Each u In users
                 Scalar("DELETE FROM " & UserTable & " WHERE fldgroup = '" & crypt.EncryptData(u) & "'")
             Next
-            For Each code In codes.Where(Function(c) c IsNot Nothing)
-                For Each f In Directory.GetFiles(folder, code & "*") : File.Delete(f) : Next
+            For Each code In codes.Concat({categoryCode}).Where(Function(c) c IsNot Nothing)
+                For Each sub_ In {"01660", "02660"}
+                    For Each f In Directory.GetFiles(Path.Combine(folder, sub_), code & "*") : File.Delete(f) : Next
+                Next
             Next
         End Try
     End Sub
@@ -247,7 +276,7 @@ Public Class UserSetupTests
                                      ClickLink(Find(Of LinkLabel)(setup, "linklblAdvanced"))
                                      Dim tree = Find(Of TreeView)(setup, "menuTree")
                                      Dim leaves = Function() tree.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).Where(Function(n) n.Nodes.Count = 0).ToList
-                                     Dim leaf As TreeNode = leaves().First(Function(n) n.Checked AndAlso n.Text <> n.Parent.Text)
+                                     Dim leaf As TreeNode = leaves().First(Function(n) n.Checked)
                                      Dim key As String = leaf.Tag.ToString.Split(";"c)(2)
                                      results.Add(leaves().Where(Function(n) n.Checked).Count.ToString)
                                      ClickCheck(leaf, False)

@@ -141,6 +141,12 @@ Partial Public Class talderexSetup
                         SaveMenuRecursive(node)
                     Next
                 End If
+                ' The main window hangs a menu's items under their headings (the menu list's rows
+                ' whose group is their description, read as ExpandMenuOptions reads the list): the
+                ' user's file carries those of its ticked items.
+                Dim menuFile As String = If(clientPath.Length > 0, talderexGV.talderexFileName("menulisttml", 1, 2, "XML", clientPath), talderexGV.talderexFileName("menulist", 1, 2, "", ""))
+                masterList.AddRange(renriZa.talderexRAFiles.talderexStreamRead(menuFile).Where(Function(h) h.fldGroup = h.fldDescription AndAlso
+                    masterList.Any(Function(m) m.fldGroup = h.fldGroup AndAlso m.fldType = h.fldId AndAlso m.fldValue.Split(","c)(1) = "Enable")))
                 Dim folderPath As String
                 Dim filePath As String
                 Dim fileName As String

@@ -79,7 +79,7 @@ Partial Public Class talderexSetup
                             Next
                         End If
                         If pBoolean = True Then
-                            Dim otemp = talderexGV.talderexListObject(masterList, "-", "List", m.fldGroup, "", "", "", "")
+                            Dim otemp = talderexGV.talderexListObject(masterList, "-", "List", m.fldGroup, m.fldId, m.fldDescription, m.fldValue, m.fldType)
                         End If
                     Next
 
@@ -126,11 +126,11 @@ Partial Public Class talderexSetup
 
     Private Sub ExpandSub(ByVal n As TreeNode)
         Try
-            ' Submenus are the rows whose List field equals the parent's text; the header row is
-            ' skipped.
+            ' Submenus are the rows whose List field equals the parent's text; the header row and
+            ' the menu bar rows (the parents themselves) are skipped.
             Dim qsubList As List(Of talderexRAFiles) = talderexGV.talderexListObject(masterList, "=", "List", n.Text, "", "", "", "")
             Dim qSub = From m As talderexRAFiles In qsubList _
-                             Where m.fldId <> "talderexObjectName"
+                             Where m.fldId <> "talderexObjectName" And m.fldType <> "D"
 
 
             For Each q As talderexRAFiles In qSub
