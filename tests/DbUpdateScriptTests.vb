@@ -294,8 +294,8 @@ Public Class DbUpdateScriptTests
 
     ' The data operations on the shipped company 01, on a server of its own (the scripts empty
     ' and refill the masters, whose rows the shipped autono triggers number): default masters,
-    ' then the barcodes of the default product's two units, the masters' balances zeroed, and
-    ' the control accounts moved to the shipped branch.
+    ' then the barcodes of the default product's two units, the masters' balances (two stores'
+    ' among them) zeroed with their rows kept, and the control accounts moved to the shipped branch.
     <Fact>
     Public Sub WorkbenchDataOperationsWriteScriptsThatRun()
         Dim folder As String = NewFolder()
@@ -313,13 +313,16 @@ Public Class DbUpdateScriptTests
                         DbUpdateSchemaTests.Query("INSERT INTO srv_01_prd.prd_05_product_unit (fldunitproductid, fldunitdsno, fldunitproductunit, fldunitrelation) VALUES ('0550-000001', 2, 'BOX', 12)")
                         Generate(console, "GENERATEBARCODE") : Go(console)
                         results.Add(DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(CONCAT(mautono, ':', fldbarcode) ORDER BY mautono) FROM srv_01_prd.prd_05_product_barcode"))
+                        ' Two stores' balances of the product, as postings leave them.
+                        DbUpdateSchemaTests.Query("INSERT INTO srv_01_prd.prd_08_stores_balance (fldstorid, fldprodid, pcurrent, fldclbal) VALUES ('0850-000001', '0550-000001', 5, 5), ('0850-000002', '0550-000001', 7, 7)")
                         results.Add(Generate(console, "INITIALIZEMASTERS").Contains("UPDATE prd_08_stores_balance SET").ToString & Go(console))
+                        results.Add(DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(CONCAT(fldstorid, ':', fldprodid, ':', pcurrent + fldclbal) ORDER BY fldstorid) FROM srv_01_prd.prd_08_stores_balance"))
                         Generate(console, "BRANCHCONTROLACCOUNTS") : Go(console)
                         results.Add(DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(DISTINCT fldid ORDER BY fldid) FROM srv_01_def.def_0000_defaults WHERE fldgroup = '0014'"))
                     End Sub)
             End Sub, "SC", folder, folder)
         Assert.Empty(messages)
-        Assert.Equal({"Executed!", "1:General Customer/24", "1:1550000000016,2:2550000000015", "TrueExecuted!", ",0101"}, results.ToArray)
+        Assert.Equal({"Executed!", "1:General Customer/24", "1:1550000000016,2:2550000000015", "TrueExecuted!", "0850-000001:0550-000001:0.00,0850-000002:0550-000001:0.00", ",0101"}, results.ToArray)
     End Sub
 
     ' Sync Tracking (SC: def and the journal) on the shipped company 01, on a server of its own:

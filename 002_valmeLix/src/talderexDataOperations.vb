@@ -511,8 +511,9 @@ Public Class talderexDataOperations
                 If dtList IsNot Nothing AndAlso dtList.Rows.Count > 0 Then
                     str32 = "UPDATE prd_08_stores_balance SET "
                     For Each ro1 As DataRow In dtList.Rows
+                        ' The store and the product are the table's key (Update Database I makes it so).
                         Select Case ro1("COLUMN_NAME")
-                            Case "mautono", "fldid", "update_flag", "updated_at"
+                            Case "mautono", "fldid", "update_flag", "updated_at", "fldstorid", "fldprodid"
                             Case Else
                                 str32 = str32 & "`" & ro1("COLUMN_NAME") & "` = 0, "
                         End Select
