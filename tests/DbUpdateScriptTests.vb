@@ -202,38 +202,51 @@ Public Class DbUpdateScriptTests
         ClickCell(row.Cells("chkBoxS"))
     End Sub
 
+    ' Backup and Restore against the server that the settings name, here one on another port
+    ' (a server of its own on 3410): two tables of a schema ticked, dumped into encrypted files
+    ' with the year marked SYNC meanwhile, then dropped and restored from those files.
     <Fact>
     Public Sub BackUpWritesEncryptedFilesAndRestoreBringsTheRowsBack()
         Dim folder As String = NewFolder()
-        Dim backup As String = Nothing, rows As Object = Nothing, lines As String = Nothing
-        Dim messages = WithCompany("CREATE TABLE t3_bk (fldid VARCHAR(10) PRIMARY KEY, fldvalue VARCHAR(40)); INSERT INTO t3_bk VALUES ('a', 'first row'), ('b', 'second row')",
-            Sub(console, schema)
-                ' The company's year, marked SYNC during the run and OPEN after it.
-                OpenYear(schema)
-                Sql("UPDATE srv_talderex_6500.talderex_0011_financialyear SET flddescription = 'CLOSED' WHERE fldtype = '" & schema.Split("_"c)(1) & "'")
-                Click(console, "lnklblDump_Font_7")
-                ' The schema ticked in the schema grid marks all its tables for the backup.
-                TickSchema(console, schema)
-                Find(Of Button)(console, "btnSelectTo_Highlight").PerformClick()
-                Find(Of Button)(console, "btnBackUp_Highlight").PerformClick()
-                lines = Find(Of Label)(console, "lblMessage_SubHead").Text & CStr(Sql("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear WHERE fldtype = '" & schema.Split("_"c)(1) & "'"))
-                backup = Directory.GetFiles(folder, "*.@#$", SearchOption.AllDirectories).Single(Function(f) f.EndsWith(schema & ".t3_bk.@#$"))
-                Sql("DROP TABLE `" & schema & "`.t3_bk")
-                ' The backup's files where the restore picks them up (the chosen folder).
-                File.Move(backup, Path.Combine(folder, Path.GetFileName(backup)))
-                Click(console, "lnklblRestore_Font_7")
-                Find(Of Button)(console, "btnSelectTo_Highlight").PerformClick()
-                For Each file As DataGridViewRow In Find(Of DataGridView)(console, "dgvTable").Rows
-                    file.Cells("chkBoxT").Value = True
-                Next
-                Find(Of Button)(console, "btnBackUp_Highlight").PerformClick()
-                rows = Sql("SELECT GROUP_CONCAT(fldvalue ORDER BY fldid) FROM `" & schema & "`.t3_bk")
-                backup = File.ReadAllText(Path.Combine(folder, Path.GetFileName(backup)))
-            End Sub, Nothing, folder, folder)
+        Dim backups As String() = Nothing, rows As String = Nothing, lines As String = Nothing
+        Dim messages = DbUpdateSchemaTests.WithConsole(
+            Sub(console)
+                DbUpdateSchemaTests.OnScratchServer(
+                    Sub()
+                        ' The year that choosing company 01 leaves, closed before the run.
+                        renriZaVariables.galreniaDictionary("databaseYear") = "talderex_curr"
+                        DbUpdateSchemaTests.Query("CREATE SCHEMA srv_01_tbk; CREATE TABLE srv_01_tbk.t3_bk1 (fldid VARCHAR(10) PRIMARY KEY, fldvalue VARCHAR(40)); CREATE TABLE srv_01_tbk.t3_bk2 LIKE srv_01_tbk.t3_bk1; " &
+                                                  "INSERT INTO srv_01_tbk.t3_bk1 VALUES ('a', 'first row'); INSERT INTO srv_01_tbk.t3_bk2 VALUES ('b', 'second row'); " &
+                                                  "UPDATE srv_talderex_6500.talderex_0011_financialyear SET flddescription = 'CLOSED'")
+                        Click(console, "lnklblDump_Font_7")
+                        ' The schema ticked in the schema grid marks all its tables for the backup.
+                        TickSchema(console, "srv_01_tbk")
+                        Find(Of Button)(console, "btnSelectTo_Highlight").PerformClick()
+                        Find(Of Button)(console, "btnBackUp_Highlight").PerformClick()
+                        lines = Find(Of Label)(console, "lblMessage_SubHead").Text & DbUpdateSchemaTests.Query("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear")
+                        DbUpdateSchemaTests.Query("DROP TABLE srv_01_tbk.t3_bk1, srv_01_tbk.t3_bk2")
+                        ' The backup's files of the two tables where the restore picks them up (the chosen folder).
+                        backups = Directory.GetFiles(folder, "*.@#$", SearchOption.AllDirectories).Where(Function(f) f.Contains("srv_01_tbk.")).Select(
+                            Function(f)
+                                File.Move(f, Path.Combine(folder, Path.GetFileName(f)))
+                                Return File.ReadAllText(Path.Combine(folder, Path.GetFileName(f)))
+                            End Function).ToArray
+                        Click(console, "lnklblRestore_Font_7")
+                        Find(Of Button)(console, "btnSelectTo_Highlight").PerformClick()
+                        For Each file As DataGridViewRow In Find(Of DataGridView)(console, "dgvTable").Rows
+                            file.Cells("chkBoxT").Value = True
+                        Next
+                        Find(Of Button)(console, "btnBackUp_Highlight").PerformClick()
+                        rows = DbUpdateSchemaTests.Query("SELECT CONCAT((SELECT fldvalue FROM srv_01_tbk.t3_bk1), ',', (SELECT fldvalue FROM srv_01_tbk.t3_bk2))")
+                    End Sub)
+            End Sub, "SC", folder, folder)
         Assert.Empty(messages)
         Assert.Equal("Completed!OPEN", lines)
-        Assert.DoesNotContain("first row", backup)
-        Assert.DoesNotContain("CREATE TABLE", backup)
+        Assert.Equal(2, backups.Length)
+        Assert.All(backups, Sub(backup)
+                                Assert.DoesNotContain(" row", backup)
+                                Assert.DoesNotContain("CREATE TABLE", backup)
+                            End Sub)
         Assert.Equal("first row,second row", rows)
     End Sub
 

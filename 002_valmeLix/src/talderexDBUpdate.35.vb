@@ -28,7 +28,7 @@ Partial Public Class talderexDBUpdate
             Dim talderexDbsPw As String = talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexDbsCredential", talderexDbsActive & "Pw", "", "", "").Trim
 
             Dim mysqldump As String = IO.Path.Combine(CStr(talderexGV.talderexListObject(renriZa.renriZaVariables.mlistInitialize, "=", "Value", "ipnpath", "ServerPathDBS", "", "", "")), "bin", "mysqldump.exe")
-            Dim mysqlConnect As String = QuoteArgument("-h" & talderexDbsHost) & " " & QuoteArgument("-u" & talderexDbsId) & " " & QuoteArgument("-p" & talderexDbsPw)
+            Dim mysqlConnect As String = QuoteArgument("-h" & talderexDbsHost) & " " & QuoteArgument("-P" & talderexDbsPort) & " " & QuoteArgument("-u" & talderexDbsId) & " " & QuoteArgument("-p" & talderexDbsPw)
 
 
             Dim arguments As String = ""
