@@ -120,7 +120,8 @@ Public Class DbUpdateClientTests
     End Sub
 
     ' Two tables ticked in the table grid by mouse clicks on their boxes (the grid's own mouse
-    ' handling), Refresh Link Fields then logs those two and lists their schema in its own mode.
+    ' handling), the second unticked again: Refresh Link Fields then logs the first only and
+    ' lists it in its own mode.
     <Fact>
     Public Sub TablesTickedByTheUserAreTheLoggedOnes()
         Dim tbl As String = "tsttick_" & Guid.NewGuid.ToString("N").Substring(0, 8)
@@ -132,7 +133,7 @@ Public Class DbUpdateClientTests
                                            ClickLink(Link(console, "lnklblLogResetFields_Font_7"))
                                            ListTables(console, "srv_01_def")
                                            Dim grid = Member(Of DataGridView)(console, "dgvTable")
-                                           For Each name In tables
+                                           For Each name In tables.Append(tables(1))
                                                ClickCell(grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("tblname").Value.ToString = name).Cells("chkBoxT"))
                                            Next
                                            ClickLink(Link(console, "lnklblLogRefreshFields_Font_7"))
@@ -140,8 +141,8 @@ Public Class DbUpdateClientTests
                                            listed = String.Join(",", grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("tblname").Value.ToString).Where(Function(n) n.StartsWith(tbl)).OrderBy(Function(n) n))
                                        End Sub)
             Assert.Empty(messages)
-            Assert.Equal(String.Join(",", tables), Sql("SELECT GROUP_CONCAT(fldtblname ORDER BY fldtblname) FROM srv_01_def.def_0044_log_tables WHERE fldtblname LIKE '" & tbl & "%'"))
-            Assert.Equal(String.Join(",", tables), listed)
+            Assert.Equal(tables(0), Sql("SELECT GROUP_CONCAT(fldtblname ORDER BY fldtblname) FROM srv_01_def.def_0044_log_tables WHERE fldtblname LIKE '" & tbl & "%'"))
+            Assert.Equal(tables(0), listed)
         Finally
             Sql("DROP TABLE srv_01_def." & tables(0) & ", srv_01_def." & tables(1) & ", srv_01_def." & tbl & "c; DELETE FROM srv_01_def.def_0044_log_tables WHERE fldtblname LIKE '" & tbl & "%'; DELETE FROM srv_tmp.schemaTables WHERE tblname LIKE '" & tbl & "%'")
         End Try

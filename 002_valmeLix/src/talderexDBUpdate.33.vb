@@ -154,8 +154,10 @@ Partial Public Class talderexDBUpdate
             If Not talderexCn.State = ConnectionState.Open Then lblMessage_SubHead.Text = "Verify Settings" : Exit Sub
 
             ra = talderexDbsTool.talderexExecuteSQL("CREATE SCHEMA IF NOT EXISTS " & talderexDBName, 0, False)
+            ' Mono: a check-box cell reads only Boolean values (a number is drawn empty and every
+            ' click ticks it), and a signed tinyint(1) reaches the grids' tables as Boolean.
             ra = talderexDbsTool.talderexExecuteSQL("CREATE TABLE IF NOT EXISTS " & fldSchemaTables2 & " " & _
-                "(`tblyn` tinyint(1) unsigned NOT NULL DEFAULT '0', `tblschema` varchar(100) NOT NULL DEFAULT '', `tblname` varchar(100) NOT NULL DEFAULT '' )", 0, False)
+                "(`tblyn` tinyint(1) NOT NULL DEFAULT '0', `tblschema` varchar(100) NOT NULL DEFAULT '', `tblname` varchar(100) NOT NULL DEFAULT '' )", 0, False)
 
             ' The list is rebuilt on every dump click, so rows from earlier runs never pile up.
             ra = talderexDbsTool.talderexExecuteSQL("TRUNCATE " & fldSchemaTables2 & "", 0, False)

@@ -124,7 +124,7 @@ Partial Public Class talderexDBUpdate
                             .EndEdit()
                             ' This persists only for dump-style jobs. For other jobs, the checkbox
                             ' change stays in the grid.
-                            If Val(.CurrentCell.Value.ToString) <> 0 Then
+                            If CBool(.CurrentCell.Value) Then
                                 ra = talderexDbsTool.talderexExecuteSQL(String.Concat("UPDATE ", talderexGV.talderexDatabaseName("tmp", False, ""), ".schemaTables ",
                                                                             "SET `tblyn` = 1 WHERE `tblname` = '", sqlEsc(.CurrentRow.Cells.Item("tblname").Value), "' AND",
                                                                             "`tblschema` = '", sqlEsc(.CurrentRow.Cells.Item("tblschema").Value), "'"), 0, False)
