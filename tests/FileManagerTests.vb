@@ -314,6 +314,43 @@ Public Class FileManagerTests
                             "UNION ALL SELECT AUserName FROM users WHERE AUserName = @p1", prodNo, user).Rows.Count)
     End Sub
 
+    ' A text typed into a cell of the grid, as the keyboard edits it.
+    Private Shared Sub TypeInto(cell As DataGridViewCell, text As String)
+        Dim grid As DataGridView = cell.DataGridView
+        grid.CurrentCell = cell
+        grid.BeginEdit(False)
+        grid.EditingControl.Text = text
+        grid.EndEdit()
+    End Sub
+
+    ' Two users typed into the new row of the empty user list, each saved with Update; the list
+    ' shown again holds them.
+    <Fact>
+    Public Sub UsersAreAddedToTheEmptyListAndSaved()
+        Dim users As String() = {Id(), Id()}
+        Dim listed As String = Nothing
+        Dim messages = WithManager(Sub(m)
+                                       ShowTab(m, "TabPClient")
+                                       Click(m, "btnUserList")
+                                       Dim grid = Find(Of DataGridView)(m, "dgvDetail")
+                                       For Each user In users
+                                           TypeInto(grid.Rows(grid.NewRowIndex).Cells(0), user)
+                                           Dim row = grid.CurrentRow
+                                           TypeInto(row.Cells(1), "pw")
+                                           TypeInto(row.Cells(2), "USER")
+                                           TypeInto(row.Cells(3), "note of " & user)
+                                           Find(Of TextBox)(m, "txtUserConfirm").Text = "UPDATE"
+                                           Click(m, "btnUserUpdate")
+                                       Next
+                                       Click(m, "btnUserList")
+                                       listed = String.Join(",", grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells(0).Value & ""))
+                                   End Sub)
+        Assert.Equal(String.Join(",", users), listed)
+        Assert.Equal(2, messages.Count)
+        Assert.All(messages, Sub(message) Assert.Contains("User Updated", message))
+        Assert.Equal(users.Select(Function(u) u & ",note of " & u), Sql("SELECT CONCAT(AUserName, ',', AUserNote) FROM users WHERE AUserName IN (@p0, @p1) ORDER BY AUserName", users).Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString).OrderBy(Function(u) u))
+    End Sub
+
     <Fact>
     Public Sub GenerateFillsANewClientSheetThatActivateUpdateStores()
         Dim name As String = Id()

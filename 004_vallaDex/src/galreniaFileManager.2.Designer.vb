@@ -19,7 +19,7 @@ Partial Class galreniaFileManager
     Friend WithEvents btnUserUpdate As System.Windows.Forms.Button
     Friend WithEvents btnUserList As System.Windows.Forms.Button
     Friend WithEvents pnlDetailGrid As System.Windows.Forms.Panel
-    Friend WithEvents dgvDetail As System.Windows.Forms.DataGridView
+    Friend WithEvents dgvDetail As DetailGrid
     Friend WithEvents btnDeleteActivate As System.Windows.Forms.Button
     Friend WithEvents btnUserDelete As System.Windows.Forms.Button
     Friend WithEvents tabPActivateCount As System.Windows.Forms.TabPage

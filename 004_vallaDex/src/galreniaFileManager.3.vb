@@ -27,6 +27,7 @@ Partial Public Class galreniaFileManager
             dtab.Columns.Add("AUserPassword", GetType(String))
             dtab.Columns.Add("AUserPermission", GetType(String))
             dtab.Columns.Add("AUserNote", GetType(String))
+            dgvDetail.AllowUserToAddRows = False
             dgvDetail.DataSource = dtab
             With dgvDetail
                 .RowsDefaultCellStyle.BackColor = Color.GhostWhite
@@ -53,6 +54,9 @@ Partial Public Class galreniaFileManager
                 End If
 
             Next
+            ' New users are typed into the list's new row, given once the list is filled (see
+            ' TabCPFile_Selected).
+            dgvDetail.AllowUserToAddRows = True
 
         Catch eex As Exception
             Call renriZa.renriZaVariables.talderexErrorHandler(eex)
@@ -63,6 +67,9 @@ Partial Public Class galreniaFileManager
     Private Sub TabCPFile_Selected(sender As Object, e As TabControlEventArgs) Handles TabCPFile.Selected
         Try
             dgvDetail.DataSource = Nothing
+            ' Only the user list has a new row (Mono's bound grid enters a new row while a sheet is
+            ' filled after binding, and loses a row of it).
+            dgvDetail.AllowUserToAddRows = False
             dgvDetail.Refresh()
         Catch eex As Exception
             Call renriZa.renriZaVariables.talderexErrorHandler(eex)
@@ -310,4 +317,27 @@ Partial Public Class galreniaFileManager
     End Sub
 
 
+    ''' <summary>
+    ''' The detail grid. Mono: entering the new row of a bound grid runs OnUserAddedRow, which
+    ''' adds two items and keeps its new-row state, so a second record typed there is lost; here
+    ''' the record before is committed and one item added, as .NET does on the first keystroke.
+    ''' </summary>
+    Friend Class DetailGrid
+        Inherits DataGridView
+        Private adding As Boolean
+
+        Protected Overrides Sub OnUserAddedRow(e As DataGridViewRowEventArgs)
+            Dim items As CurrencyManager = If(DataSource Is Nothing, Nothing, TryCast(BindingContext(DataSource, DataMember), CurrencyManager))
+            If items Is Nothing OrElse Type.GetType("Mono.Runtime") Is Nothing Then
+                MyBase.OnUserAddedRow(e)
+            ElseIf Not adding Then
+                ' AddNew moves the position to the new item, which comes back here.
+                adding = True
+                items.EndCurrentEdit()
+                items.Refresh()
+                items.AddNew()
+                adding = False
+            End If
+        End Sub
+    End Class
 End Class

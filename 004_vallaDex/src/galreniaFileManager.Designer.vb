@@ -8,7 +8,7 @@ Partial Class galreniaFileManager
     Private Sub InitializeComponent()
         Me.TLPanel1 = New System.Windows.Forms.TableLayoutPanel()
         Me.pnlDetailGrid = New System.Windows.Forms.Panel()
-        Me.dgvDetail = New System.Windows.Forms.DataGridView()
+        Me.dgvDetail = New DetailGrid()
         Me.pnlCPFile = New System.Windows.Forms.Panel()
         Me.TabCPFile = New System.Windows.Forms.TabControl()
         Me.tabPActivate = New System.Windows.Forms.TabPage()
