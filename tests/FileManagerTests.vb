@@ -327,7 +327,7 @@ Public Class FileManagerTests
     ' shown again holds them.
     <Fact>
     Public Sub UsersAreAddedToTheEmptyListAndSaved()
-        Dim users As String() = {Id(), Id()}
+        Dim users As String() = {Id(), Id()}.OrderBy(Function(u) u).ToArray
         Dim listed As String = Nothing
         Dim messages = WithManager(Sub(m)
                                        ShowTab(m, "TabPClient")
@@ -343,12 +343,12 @@ Public Class FileManagerTests
                                            Click(m, "btnUserUpdate")
                                        Next
                                        Click(m, "btnUserList")
-                                       listed = String.Join(",", grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells(0).Value & ""))
+                                       listed = String.Join(",", grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells(0).Value & "").OrderBy(Function(u) u))
                                    End Sub)
         Assert.Equal(String.Join(",", users), listed)
         Assert.Equal(2, messages.Count)
         Assert.All(messages, Sub(message) Assert.Contains("User Updated", message))
-        Assert.Equal(users.Select(Function(u) u & ",note of " & u), Sql("SELECT CONCAT(AUserName, ',', AUserNote) FROM users WHERE AUserName IN (@p0, @p1) ORDER BY AUserName", users).Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString).OrderBy(Function(u) u))
+        Assert.Equal(users.Select(Function(u) u & ",note of " & u), Sql("SELECT CONCAT(AUserName, ',', AUserNote) FROM users WHERE AUserName IN (@p0, @p1) ORDER BY AUserName", users).Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString))
     End Sub
 
     <Fact>
