@@ -129,8 +129,7 @@ Public Class SyncToolTests
     Private Shared ReadOnly SyncTables As String() = {"clc_38_patient", "mst_01_customer"}
 
     ' The test's tables taken off both sync lists (their rows there, numbered by the shipped autono trigger).
-    Private Shared ReadOnly Unlisted As String = "DELETE FROM srv_01_def.def_0001_sync_tables WHERE fldtblname IN ('clc_38_patient', 'mst_01_customer');" &
-                                                 "DELETE FROM web_01_def.def_0001_sync_tables WHERE fldtblname IN ('clc_38_patient', 'mst_01_customer');"
+    Private Shared ReadOnly Unlisted As String = String.Concat({"srv", "web"}.Select(Function(prefix) "DELETE FROM " & prefix & "_01_def.def_0001_sync_tables WHERE fldtblname IN ('" & String.Join("', '", SyncTables) & "');"))
 
     ' A shipped table of a module (its key column in the shipped settings) with the client's
     ' working copies, listed in both sync_tables (local set srv_01_<module>, remote web_01_<module>).
