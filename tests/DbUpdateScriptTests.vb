@@ -393,6 +393,43 @@ Public Class DbUpdateScriptTests
         Assert.Equal("mjl_01_debtoraging:T1:atno= T1, atsno= 1, ajno= J1, ajsno= 2", deleted)
     End Sub
 
+    ' The builders for an edition whose list holds both mst and prd (XX), on the shipped tables on a
+    ' server of its own after the console's Remove AI scripts: Create Sync Default Tables and
+    ' Create Single Database, each run twice, take every table of the edition's databases once.
+    <Fact>
+    Public Sub BuildersTakeEveryTableOfTheEditionOnce()
+        Dim folder As String = NewFolder()
+        Dim results As New List(Of String)
+        Dim messages = DbUpdateSchemaTests.WithConsole(
+            Sub(console)
+                DbUpdateSchemaTests.OnScratchServer(
+                    Sub()
+                        ' The Remove AI scripts of the main window's edition, then Refresh, which
+                        ' resolves the edition from the activation as each job that checks it does.
+                        Click(console, "lnklblAIRemove_Font_7")
+                        RunScripts(console, "")
+                        Click(console, "lnklblRefresh_Font_7")
+                        ' Create Single Database asks for the name first.
+                        Click(console, "lnklblCreateSingleDb_Font_7")
+                        Find(Of TextBox)(console, "tbSingleDBName").Text = "t3_single"
+                        For run As Integer = 1 To 2
+                            Click(console, "lnklblSyncDefTbl_Font_7")
+                            Click(console, "lnklblCreateSingleDb_Font_7")
+                            ' The edition's tables that each builder left out.
+                            results.Add(DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(TABLE_NAME ORDER BY TABLE_NAME) FROM information_schema.TABLES WHERE TABLE_SCHEMA LIKE 'srv\_01\_%' AND " &
+                                                                  "TABLE_NAME NOT IN (SELECT fldtblname FROM srv_01_def.def_0001_sync_tables)") & "|" &
+                                        DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(TABLE_NAME ORDER BY TABLE_NAME) FROM information_schema.TABLES WHERE TABLE_SCHEMA LIKE 'srv\_01\_%' AND " &
+                                                                  "TABLE_NAME NOT IN (SELECT TABLE_NAME FROM information_schema.TABLES WHERE TABLE_SCHEMA = 't3_single')"))
+                        Next
+                    End Sub)
+            End Sub, "XX", folder, folder)
+        Assert.Empty(messages)
+        ' The sync list leaves out its own two tables, the balances and the held POS lines; the single database the held POS lines.
+        Dim leftOut As String = "def_0001_sync_tables,def_0002_sync_defaults,mst_01_customer_balance,mst_02_supplier_balance,mst_03_employees_balance," &
+                                "mst_04_accounts_balance,prd_05_product_balance,prd_08_stores_balance,trd_24h_posinvoicehold_det|trd_24h_posinvoicehold_det"
+        Assert.Equal({leftOut, leftOut}, results.ToArray)
+    End Sub
+
     ' New Company asks the control panel (stand-in) for the product's activation record; a product
     ' with none gets no script. (The script it writes otherwise empties the shared talderex
     ' tables, so no test runs it.)

@@ -1484,11 +1484,10 @@ CREATE TABLE IF NOT EXISTS `srv_01_trd`.`trd_t4_salesreturn_mst` LIKE `srv_01_sv
 
 -- ---------------------------------------------------------------- tables Refresh reads
 -- The work units (TableMaster 00) whose links (ftno, ttno, dtno, jtno, ctno: another unit's mtno,
--- NULL for none) Refresh checks, in the product database that the table's name gives and in the
--- main database of the editions without products; dated as the transaction masters are (Update
--- Database II numbers every table with an mtno by branch and date).
+-- NULL for none) Refresh checks, once, in the product database that the table's name gives (the
+-- builders take each table of an edition's databases by its name alone); dated as the transaction
+-- masters are (Update Database II numbers every table with an mtno by branch and date).
 CREATE TABLE IF NOT EXISTS `srv_01_prd`.`prd_00_workunit` (`mtno` varchar(15) NOT NULL, `mdate` date NOT NULL DEFAULT '2000-01-01', `ftno` varchar(15) DEFAULT NULL, `ttno` varchar(15) DEFAULT NULL, `dtno` varchar(15) DEFAULT NULL, `jtno` varchar(15) DEFAULT NULL, `ctno` varchar(15) DEFAULT NULL, `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, PRIMARY KEY (`mtno`)) ENGINE=InnoDB DEFAULT CHARSET=utf8;
-CREATE TABLE IF NOT EXISTS `srv_01_mst`.`prd_00_workunit` LIKE `srv_01_prd`.`prd_00_workunit`;
 
 -- ---------------------------------------------------------------- web set
 -- The remote set (prefix web, databaseHost) is kept on this server in the form of the srv set:
