@@ -430,6 +430,49 @@ Public Class DbUpdateScriptTests
         Assert.Equal({leftOut, leftOut}, results.ToArray)
     End Sub
 
+    ' The sync prepared through the console on the shipped tables, on a server of its own (SC: the
+    ' def tables): Remove AI and its scripts, Create Single Database, Create Sync Databases, Create
+    ' Sync Default Tables and the Sync Tracking scripts. Of three partition rows that both sides
+    ' hold, two are deleted on the client; Synchronise deletes them on the server and keeps the third.
+    <Fact>
+    Public Sub SynchroniseDeletesOnTheServerTheRowsDeletedOnTheClient()
+        Dim folder As String = NewFolder()
+        Dim left As String = Nothing, log As String = Nothing
+        Dim messages = DbUpdateSchemaTests.WithConsole(
+            Sub(console)
+                DbUpdateSchemaTests.OnScratchServer(
+                    Sub()
+                        DbUpdateSchemaTests.Query("INSERT INTO srv_01_def.def_0018_partition (fldgroup, fldtype, fldid, fldvalue, updated_at) VALUES ('0018', 't3', 'p1', 'P1', '2023-06-01'), ('0018', 't3', 'p2', 'P2', '2023-06-01'), ('0018', 't3', 'p3', 'P3', '2023-06-01');" &
+                                                  "INSERT INTO web_01_def.def_0018_partition (fldgroup, fldtype, fldid, fldvalue, updated_at) SELECT fldgroup, fldtype, fldid, fldvalue, updated_at FROM srv_01_def.def_0018_partition WHERE fldtype = 't3'")
+                        ' The year that choosing company 01 (menu 0010, Current Year) leaves, which the delete triggers read.
+                        renriZaVariables.galreniaDictionary("financialYear") = "Current Year"
+                        renriZaVariables.galreniaDictionary("databaseYear") = "talderex_curr"
+                        Click(console, "lnklblAIRemove_Font_7")
+                        RunScripts(console, "")
+                        Click(console, "lnklblCreateSingleDb_Font_7")
+                        Find(Of TextBox)(console, "tbSingleDBName").Text = "t3_single"
+                        Click(console, "lnklblCreateSingleDb_Font_7")
+                        Click(console, "lnkLblCreateSyncDbs_Font_7")
+                        Click(console, "lnklblSyncDefTbl_Font_7")
+                        Click(console, "lnklblSynckTracking_Font_7")
+                        RunScripts(console, "srv_01_")
+                        ' Both sides in step up to now, as a sync leaves them (the shipped rows were stamped at the install).
+                        DbUpdateSchemaTests.Query("UPDATE web_01_def.def_0002_sync_defaults SET fldvalue = NOW() WHERE fldgroup = 'syncdate' AND fldid = 'startdate'")
+                        Threading.Thread.Sleep(1100)
+                        DbUpdateSchemaTests.Query("DELETE FROM srv_01_def.def_0018_partition WHERE fldid IN ('p1', 'p2')")
+                        Dim tool As Form = ClickMenu(renriZaVariables.mdiParentForm, "9621")
+                        Find(Of TextBox)(tool, "txtConfirm").Text = "FORCESYNC"
+                        ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
+                        log = Find(Of RichTextBox)(tool, "rtbLog").Text
+                        tool.Close()
+                        left = DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(fldid ORDER BY fldid) FROM web_01_def.def_0018_partition WHERE fldtype = 't3'")
+                    End Sub)
+            End Sub, "SC", folder, folder, folder, folder)
+        Assert.Empty(messages)
+        Assert.Contains("Sync Completed", log)
+        Assert.Equal("p3", left)
+    End Sub
+
     ' New Company asks the control panel (stand-in) for the product's activation record; a product
     ' with none gets no script. (The script it writes otherwise empties the shared talderex
     ' tables, so no test runs it.)

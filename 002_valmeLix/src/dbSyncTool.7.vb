@@ -242,7 +242,9 @@ Partial Public Class dbSyncTool
                     mywhere = mywhere.Remove(mywhere.Length - 5, 5) 'remove last " AND "
                 End If
 
-                Dim delupdatedt As String = talderexDbsTool.talderexScalarDataValue("updated_at", drow("fldtblname"), mywhere, remoteServerOf)
+                ' The target database comes from the table prefix, on the server that the log was read from.
+                l_dbs = talderexGV.talderexDatabaseName(drow("fldtblname").ToString().Split("_")(0), remoteServerOf, "")
+                Dim delupdatedt As String = talderexDbsTool.talderexScalarDataValue("updated_at", l_dbs & "." & drow("fldtblname"), mywhere, remoteServerOf)
                 ' Nothing means the lookup gave no value, so there is nothing to compare or
                 ' delete.
                 If delupdatedt Is Nothing Then
@@ -253,9 +255,6 @@ Partial Public Class dbSyncTool
                 ' Deletes only when the record's updated_at is earlier than the logged deletion's,
                 ' so a record changed at or after the deletion time is kept.
                 If delupdatedt < drow("updated_at") Then
-                    ' The target database comes from the table prefix. Reusing l_dbs here is fine
-                    ' because the log query has already run.
-                    l_dbs = talderexGV.talderexDatabaseName(drow("fldtblname").ToString().Split("_")(0), remoteServerOf, "")
                     strsqlcmd = "delete from " & quoteIdentifier(l_dbs) & "." & quoteIdentifier(drow("fldtblname").ToString()) & " where " & mywhere
                     cmd.CommandText = strsqlcmd
                     ra = cmd.ExecuteNonQuery()
