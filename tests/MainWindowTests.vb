@@ -21,9 +21,11 @@ Public Class MainWindowTests
                       "vallaDex.settingsPanel", "vallaDex.galreniaActivate", "vallaDex.galreniaServiceCentre", "valmeLix.talderexSetup"}, opened)
     End Sub
 
-    ' A key pressed on a control, as the keyboard raises KeyDown.
+    ' A key pressed on a control, as the keyboard raises KeyDown (Mono's grid takes Return there too).
     Private Sub PressKey(target As Control, key As Keys)
         GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, {New KeyEventArgs(key)})
+        ' What the key posted runs, as the message loop runs it after each key.
+        Application.DoEvents()
     End Sub
 
     Private Function Scalar(sql As String, ParamArray values() As String) As String
@@ -83,8 +85,7 @@ Public Class MainWindowTests
                                  MenuItem(window, "9604").PerformClick()
                                  Dim grid = Find(Of DataGridView)(window.optionlist1, "dgvCurrent")
                                  Dim row = grid.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells("fldid").Value = "ServerPort")
-                                 grid.ClearSelection()
-                                 row.Selected = True
+                                 ClickCell(row.Cells("fldDescription"))
                                  ' Enter on a text setting opens its text box; Enter there stores the typed text
                                  PressKey(grid, Keys.Enter)
                                  Dim typed = Find(Of TextBox)(window.optionlist1, "mText")
@@ -171,6 +172,58 @@ Public Class MainWindowTests
                              End Sub)
         Assert.Empty(messages)
         Assert.StartsWith("06:Cutting Master,06:Tailor,", shown)
+    End Sub
+
+    ' 6800 by mouse and keyboard, for two groups of the test's own: Cutting Master clicked, Return,
+    ' a part of the first group's name typed, Return, the group chosen in the code list and Return;
+    ' Tailor clicked, Return, the second group's code typed and Return. Saved on Exit, each value
+    ' is in the row it was entered on, and so the editor shows them when opened again.
+    <Fact>
+    Public Sub SettingsEditorKeepsReturnEditsInTheirRows()
+        Dim codes As String() = {"0650-T" & Guid.NewGuid.ToString("N").Substring(0, 6).ToUpper, "0650-T" & Guid.NewGuid.ToString("N").Substring(0, 6).ToUpper}
+        Dim values = Function() Scalar("SELECT GROUP_CONCAT(fldvalue ORDER BY flddescription) FROM srv_01_def.def_0000_defaults WHERE fldgroup = '6800' AND fldtype = '06'")
+        Dim before As String = values()
+        Dim reopened As String = Nothing
+        Scalar("INSERT INTO srv_01_mst.mst_06_group (fldaccgroupid, fldaccgroupname) VALUES (@p0, CONCAT('Cutting ', SUBSTRING(@p0, 7))), (@p1, 'Tailoring')", codes)
+        Try
+            Dim messages = RunUi(Sub()
+                                     Dim window As talderexMdiParent = MainWindow.Open()
+                                     MenuItem(window, "6800").PerformClick()
+                                     Dim grid = Find(Of DataGridView)(window.optionlist1, "dgvCurrent")
+                                     Dim mcode = Find(Of TextBox)(window.optionlist1, "mcode")
+                                     Dim lookup As lstMasterCodeList = window.lstMasterCodeList1
+                                     Dim worker = CType(GetType(lstMasterCodeList).GetField("_bw", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(lookup), ComponentModel.BackgroundWorker)
+                                     Dim row = Function(name As String) grid.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells("fldDescription").Value = name)
+                                     ClickCell(row("Cutting Master").Cells("fldDescription"))
+                                     PressKey(grid, Keys.Enter)
+                                     mcode.Text = "Cutting " & codes(0).Substring(6)
+                                     PressKey(mcode, Keys.Enter)
+                                     Dim list = Find(Of DataGridView)(lookup, "codeListGrid")
+                                     Dim deadline As Date = Now.AddSeconds(10)
+                                     Do While (worker.IsBusy OrElse list.Rows.Count = 0) AndAlso Now < deadline
+                                         Application.DoEvents()
+                                         Threading.Thread.Sleep(20)
+                                     Loop
+                                     list.CurrentCell = list.Rows(0).Cells(2)
+                                     PressKey(list, Keys.Enter)
+                                     PressKey(mcode, Keys.Enter)
+                                     ClickCell(row("Tailor").Cells("fldDescription"))
+                                     PressKey(grid, Keys.Enter)
+                                     mcode.Text = codes(1)
+                                     PressKey(mcode, Keys.Enter)
+                                     ExitEditor(window)
+                                     MenuItem(window, "6800").PerformClick()
+                                     reopened = row("Cutting Master").Cells("fldValue").Value & "," & row("Tailor").Cells("fldValue").Value
+                                     ExitEditor(window)
+                                     window.Dispose()
+                                 End Sub)
+            Assert.Empty(messages)
+            Assert.Equal(String.Join(",", codes), values())
+            Assert.Equal(String.Join(",", codes), reopened)
+        Finally
+            Scalar("UPDATE srv_01_def.def_0000_defaults SET fldvalue = SUBSTRING_INDEX(@p0, ',', IF(flddescription = 'Tailor', -1, 1)) WHERE fldgroup = '6800' AND fldtype = '06'; " &
+                   "DELETE FROM srv_01_mst.mst_06_group WHERE fldaccgroupid IN (@p1, @p2)", before, codes(0), codes(1))
+        End Try
     End Sub
 
     ' Four module forms open in tabs; the tab menu's Close All leaves only Home.

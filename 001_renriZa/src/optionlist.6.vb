@@ -11,6 +11,9 @@ Partial Public Class optionlist
                     ' Remembered so the SelectionChanged handler can put the selection back on
                     ' this cell after Enter moves it.
                     CurrentcelWasEndEdit = dgvCurrent.CurrentCell
+                    ' Mono: Return moves the selection down after the SelectionChanged handler has put
+                    ' the cell back, so the cell is kept until the key has been handled.
+                    If Not Type.GetType("Mono.Runtime") Is Nothing Then BeginInvoke(Sub() CurrentcelWasEndEdit = Nothing)
                     Dim gType As String
                     ' Reads SelectedRows(0); with no selected row this throws and goes to the
                     ' error handler.
@@ -89,13 +92,15 @@ Partial Public Class optionlist
     Private Sub dgvCurrent_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvCurrent.SelectionChanged
         Try
             'the following is a workaround to stop the datagridview staying on a value under EDIT after the    END    key has been pressed
-            ' Cleared after one use so later selection changes are not pulled back to the old
-            ' cell, and before the cell is set again: Mono raises SelectionChanged for it once more.
+            ' Cleared after one use (under Mono once Return has been handled) so later selection
+            ' changes are not pulled back to the old cell; setting the cell raises SelectionChanged again.
             Dim wasEndEdit As DataGridViewCell = CurrentcelWasEndEdit
-            CurrentcelWasEndEdit = Nothing
+            If Type.GetType("Mono.Runtime") Is Nothing Then CurrentcelWasEndEdit = Nothing
             ' Mono: a new DataSource first clears the current cell and raises SelectionChanged while
             ' the old rows are still there; a cell kept from an Enter on the last row is not put back then.
-            If Not wasEndEdit Is Nothing AndAlso Not dgvCurrent.CurrentCell Is Nothing Then Me.dgvCurrent.CurrentCell = wasEndEdit
+            ' Putting the cell back selects its row, which Mono's Return leaves selected only last.
+            If Not wasEndEdit Is Nothing AndAlso Not dgvCurrent.CurrentCell Is Nothing AndAlso
+               (dgvCurrent.SelectedRows.Count = 0 OrElse Not dgvCurrent.SelectedRows(0) Is wasEndEdit.OwningRow) Then Me.dgvCurrent.CurrentCell = wasEndEdit
             If dgvCurrent.SelectedRows.Count > 0 Then
                 Dim varFound As Boolean = True
 
