@@ -119,32 +119,29 @@ Public Class DbUpdateClientTests
         ClickCell(Member(Of DataGridView)(console, "dgvSchema").Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("tblschema").Value.ToString = schema).Cells("tblschema"))
     End Sub
 
-    ' Two tables ticked in the table grid by mouse clicks on their boxes (the grid's own mouse
-    ' handling), the second unticked again: Refresh Link Fields then logs the first only and
-    ' lists it in its own mode.
+    ' A schema of the test's own ticked by a mouse click on its box (its three tables listed
+    ' ticked), one table unticked at once by a click on its box: Refresh Link Fields then logs
+    ' the two left ticked and lists them in its own mode.
     <Fact>
-    Public Sub TablesTickedByTheUserAreTheLoggedOnes()
-        Dim tbl As String = "tsttick_" & Guid.NewGuid.ToString("N").Substring(0, 8)
-        Dim tables As String() = {tbl & "a", tbl & "b"}
-        Sql("CREATE TABLE srv_01_def." & tables(0) & " (id INT); CREATE TABLE srv_01_def." & tables(1) & " (id INT); CREATE TABLE srv_01_def." & tbl & "c (id INT)")
+    Public Sub TablesLeftTickedAreTheLoggedOnes()
+        Dim schema As String = "srv_01_tst" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Sql("CREATE SCHEMA " & schema & "; CREATE TABLE " & schema & ".t_a (id INT); CREATE TABLE " & schema & ".t_b (id INT); CREATE TABLE " & schema & ".t_c (id INT)")
         Dim listed As String = Nothing
         Try
             Dim messages = WithConsole(Sub(console)
                                            ClickLink(Link(console, "lnklblLogResetFields_Font_7"))
-                                           ListTables(console, "srv_01_def")
+                                           ClickCell(Member(Of DataGridView)(console, "dgvSchema").Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("tblschema").Value.ToString = schema).Cells("chkBoxS"))
                                            Dim grid = Member(Of DataGridView)(console, "dgvTable")
-                                           For Each name In tables.Append(tables(1))
-                                               ClickCell(grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("tblname").Value.ToString = name).Cells("chkBoxT"))
-                                           Next
+                                           ClickCell(grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("tblname").Value.ToString = "t_b").Cells("chkBoxT"))
                                            ClickLink(Link(console, "lnklblLogRefreshFields_Font_7"))
-                                           ListTables(console, "srv_01_def")
-                                           listed = String.Join(",", grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("tblname").Value.ToString).Where(Function(n) n.StartsWith(tbl)).OrderBy(Function(n) n))
+                                           ListTables(console, schema)
+                                           listed = String.Join(",", grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("tblname").Value.ToString).OrderBy(Function(n) n))
                                        End Sub)
             Assert.Empty(messages)
-            Assert.Equal(tables(0), Sql("SELECT GROUP_CONCAT(fldtblname ORDER BY fldtblname) FROM srv_01_def.def_0044_log_tables WHERE fldtblname LIKE '" & tbl & "%'"))
-            Assert.Equal(tables(0), listed)
+            Assert.Equal("t_a,t_c", Sql("SELECT GROUP_CONCAT(fldtblname ORDER BY fldtblname) FROM srv_01_def.def_0044_log_tables WHERE flddbname = '" & schema & "'"))
+            Assert.Equal("t_a,t_c", listed)
         Finally
-            Sql("DROP TABLE srv_01_def." & tables(0) & ", srv_01_def." & tables(1) & ", srv_01_def." & tbl & "c; DELETE FROM srv_01_def.def_0044_log_tables WHERE fldtblname LIKE '" & tbl & "%'; DELETE FROM srv_tmp.schemaTables WHERE tblname LIKE '" & tbl & "%'")
+            Sql("DROP SCHEMA " & schema & "; DELETE FROM srv_01_def.def_0044_log_tables WHERE flddbname = '" & schema & "'; DELETE FROM srv_tmp.schemaTables WHERE tblschema = '" & schema & "'")
         End Try
     End Sub
 

@@ -250,30 +250,28 @@ Public Class DbUpdateScriptTests
         Assert.Equal("first row,second row", rows)
     End Sub
 
-    ' Client DB Files: two tables of a schema ticked by mouse in the table grid, one unticked
-    ' again: the boxes show so, and only the table left ticked is backed up.
+    ' Client DB Files: a schema's box ticked by mouse (its three tables listed ticked), then one
+    ' table unticked at once: the boxes show so, and only the tables left ticked are backed up.
     <Fact>
-    Public Sub OnlyTheTableLeftTickedIsBackedUp()
+    Public Sub OnlyTheTablesLeftTickedAreBackedUp()
         Dim folder As String = NewFolder()
         Dim shown As String = Nothing, dumped As String = Nothing
         Dim messages = WithCompany("CREATE TABLE t3_u1 (id INT); CREATE TABLE t3_u2 (id INT); CREATE TABLE t3_u3 (id INT)",
             Sub(console, schema)
                 OpenYear(schema)
                 Click(console, "lnklblDump_Font_7")
-                ClickCell(Find(Of DataGridView)(console, "dgvSchema").Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("tblschema").Value) = schema).Cells("tblschema"))
+                TickSchema(console, schema)
                 Dim grid = Find(Of DataGridView)(console, "dgvTable")
                 Dim box = Function(name As String) grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("tblname").Value) = name).Cells("chkBoxT")
-                ClickCell(box("t3_u1"))
-                ClickCell(box("t3_u2"))
                 ClickCell(box("t3_u1"))
                 shown = String.Join(",", {"t3_u1", "t3_u2", "t3_u3"}.Select(Function(name) name & ":" & box(name).FormattedValue.ToString))
                 Find(Of Button)(console, "btnSelectTo_Highlight").PerformClick()
                 Find(Of Button)(console, "btnBackUp_Highlight").PerformClick()
-                dumped = String.Join(",", Directory.GetFiles(folder, "*.@#$", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)).Where(Function(f) f.StartsWith(schema)).Select(Function(f) f.Replace(schema, "{s}")))
+                dumped = String.Join(",", Directory.GetFiles(folder, "*.@#$", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)).Where(Function(f) f.StartsWith(schema)).Select(Function(f) f.Replace(schema, "{s}")).OrderBy(Function(f) f))
             End Sub, Nothing, folder)
         Assert.Empty(messages)
-        Assert.Equal("t3_u1:False,t3_u2:True,t3_u3:False", shown)
-        Assert.Equal("{s}.t3_u2.@#$", dumped)
+        Assert.Equal("t3_u1:False,t3_u2:True,t3_u3:True", shown)
+        Assert.Equal("{s}.t3_u2.@#$,{s}.t3_u3.@#$", dumped)
     End Sub
 
     ' The workbench: a lookup type or action chosen, then Go or Generate.

@@ -89,14 +89,14 @@ Partial Public Class talderexDBUpdate
                     .EndEdit()
                     If CBool(.CurrentCell.Value) = True Then
                         ' Ticking a schema sets tblyn for every table of that schema in the
-                        ' working table. The checkboxes already shown in dgvTable are not updated
-                        ' here.
+                        ' working table; the schema's tables are listed again after.
                         ra = talderexDbsTool.talderexExecuteSQL(String.Concat("UPDATE ", talderexGV.talderexDatabaseName("tmp", False, ""), ".schemaTables ",
                                                                     "SET `tblyn` = 1 WHERE `tblschema` = '", sqlEsc(.CurrentRow.Cells.Item("tblschema").Value), "'"), 0, False)
                     Else
                         ra = talderexDbsTool.talderexExecuteSQL(String.Concat("UPDATE ", talderexGV.talderexDatabaseName("tmp", False, ""), ".schemaTables ",
                                                                     "SET `tblyn` = 0 WHERE `tblschema` = '", sqlEsc(.CurrentRow.Cells.Item("tblschema").Value), "'"), 0, False)
                     End If
+                    dgvSchema_CellContentClick(sender, New DataGridViewCellEventArgs(0, 0))
                 End If
             End With
         Catch ex As Exception
