@@ -182,7 +182,8 @@ Public Class MainWindowTests
     Public Sub SettingsEditorKeepsReturnEditsInTheirRows()
         Dim codes As String() = {"0650-T" & Guid.NewGuid.ToString("N").Substring(0, 6).ToUpper, "0650-T" & Guid.NewGuid.ToString("N").Substring(0, 6).ToUpper}
         Dim values = Function() Scalar("SELECT GROUP_CONCAT(fldvalue ORDER BY flddescription) FROM srv_01_def.def_0000_defaults WHERE fldgroup = '6800' AND fldtype = '06'")
-        Dim before As String = values()
+        ' The group's rows as shipped, put back after (a Return edit may have landed in any of them).
+        Dim before As String = Scalar("SELECT GROUP_CONCAT(CONCAT(mautono, '=', fldvalue) SEPARATOR ';') FROM srv_01_def.def_0000_defaults WHERE fldgroup = '6800'")
         Dim reopened As String = Nothing
         Scalar("INSERT INTO srv_01_mst.mst_06_group (fldaccgroupid, fldaccgroupname) VALUES (@p0, CONCAT('Cutting ', SUBSTRING(@p0, 7))), (@p1, 'Tailoring')", codes)
         Try
@@ -221,8 +222,10 @@ Public Class MainWindowTests
             Assert.Equal(String.Join(",", codes), values())
             Assert.Equal(String.Join(",", codes), reopened)
         Finally
-            Scalar("UPDATE srv_01_def.def_0000_defaults SET fldvalue = SUBSTRING_INDEX(@p0, ',', IF(flddescription = 'Tailor', -1, 1)) WHERE fldgroup = '6800' AND fldtype = '06'; " &
-                   "DELETE FROM srv_01_mst.mst_06_group WHERE fldaccgroupid IN (@p1, @p2)", before, codes(0), codes(1))
+            For Each kept As String In before.Split(";"c)
+                Scalar("UPDATE srv_01_def.def_0000_defaults SET fldvalue = @p1 WHERE mautono = @p0", kept.Split("="c)(0), kept.Substring(kept.IndexOf("=") + 1))
+            Next
+            Scalar("DELETE FROM srv_01_mst.mst_06_group WHERE fldaccgroupid IN (@p0, @p1)", codes)
         End Try
     End Sub
 
