@@ -21,15 +21,6 @@ Public Class DbUpdateClientTests
         End Using
     End Sub
 
-    ' The form's worker reports back through the UI thread's message loop.
-    Private Shared Sub WaitFor(done As Func(Of Boolean))
-        Dim until As Date = Now.AddSeconds(30)
-        Do Until done() OrElse Now > until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-    End Sub
-
     Private Shared Function WithConsole(action As Action(Of Form), ParamArray answers() As String) As List(Of String)
         Return RunUi(Sub()
                          Dim window As talderexMdiParent = MainWindow.Open()

@@ -58,6 +58,16 @@ Public Module MainWindow
         raise("OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
     End Sub
 
+    ' Waits (up to 30 seconds) while the message loop runs, through which a form's background
+    ' worker reports back.
+    Public Sub WaitFor(done As Func(Of Boolean))
+        Dim until As Date = Now.AddSeconds(30)
+        Do Until done() OrElse Now > until
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
     ' A left click on a grid cell's content as Mono's grid takes it: the press picks the cell and
     ' raises CellClick, the click raises CellContentClick (the cell's own part: a check box
     ' toggles), then the release.

@@ -200,11 +200,7 @@ Public Class MainWindowTests
                                      mcode.Text = "Cutting " & codes(0).Substring(6)
                                      PressKey(mcode, Keys.Enter)
                                      Dim list = Find(Of DataGridView)(lookup, "codeListGrid")
-                                     Dim deadline As Date = Now.AddSeconds(10)
-                                     Do While (worker.IsBusy OrElse list.Rows.Count = 0) AndAlso Now < deadline
-                                         Application.DoEvents()
-                                         Threading.Thread.Sleep(20)
-                                     Loop
+                                     WaitFor(Function() Not worker.IsBusy AndAlso list.Rows.Count > 0)
                                      list.CurrentCell = list.Rows(0).Cells(2)
                                      PressKey(list, Keys.Enter)
                                      PressKey(mcode, Keys.Enter)
@@ -346,11 +342,7 @@ Public Class MainWindowTests
                              Dim openList = Sub()
                                                 employeeID.Text = id.Substring(2)
                                                 PressKey(employeeID, Keys.Enter)
-                                                Dim deadline As Date = Now.AddSeconds(30)
-                                                Do While worker.IsBusy AndAlso Now < deadline
-                                                    Application.DoEvents()
-                                                    Threading.Thread.Sleep(20)
-                                                Loop
+                                                WaitFor(Function() Not worker.IsBusy)
                                                 Application.DoEvents()
                                             End Sub
                              work(setup, employeeID, lookup, Find(Of DataGridView)(lookup, "codeListGrid"), openList)
