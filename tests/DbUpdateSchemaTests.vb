@@ -149,8 +149,11 @@ Public Class DbUpdateSchemaTests
         Assert.EndsWith("Completed!", log.Trim)
     End Sub
 
-    <Fact>
-    Public Sub RefreshDeletesOrphanRows()
+    ' MC has no product cleanup, so the orphan product feature stays; its work units are read in prd as XX's are.
+    <Theory>
+    <InlineData("XX", "C1|0|U1,U2")>
+    <InlineData("MC", "C1|1|U1,U2")>
+    Public Sub RefreshDeletesOrphanRows(edition As String, expected As String)
         Dim left As String = Nothing
         Dim messages = WithConsole(Sub(console)
                                        OnScratchServer(Sub()
@@ -163,9 +166,9 @@ Public Class DbUpdateSchemaTests
                                                            left = Query("SELECT GROUP_CONCAT(fldftrdebtorid) FROM srv_01_mst.mst_01_customer_feature") & "|" & Query("SELECT COUNT(*) FROM srv_01_prd.prd_05_product_feature") &
                                                                   "|" & Query("SELECT GROUP_CONCAT(mtno ORDER BY mtno) FROM srv_01_prd.prd_00_workunit")
                                                        End Sub)
-                                   End Sub, "XX")
+                                   End Sub, edition)
         Assert.Empty(messages)
-        Assert.Equal("C1|0|U1,U2", left)
+        Assert.Equal(expected, left)
     End Sub
 
     ' In a service edition (AM) after Update Database I, which makes the service tables

@@ -46,9 +46,8 @@ Partial Public Class talderexDBUpdate
                 ' This edition list is the first list without MC, ST, TL and TS, so those editions
                 ' get no product cleanup.
                 Case "AM", "MF", "OP", "PT", "RT", "SR", "SV", "TR", "TT", "TX", "ZB", "XX"
-                    ' From here on pdbMainName names the product database, and every later
-                    ' statement in this method uses it. For MC, ST, TL and TS it keeps the main
-                    ' database from the block above.
+                    ' From here on pdbMainName names the product database. For MC, ST, TL and
+                    ' TS it keeps the main database from the block above until the work units.
                     pdbMainName = talderexGV.talderexDatabaseName("prd")
                     ra = talderexDbsTool.talderexExecuteSQL("delete from " & pdbMainName & "." & talderexGV.talderexListObject(dlistInfoplus, "=", "Value", "05", "", "TableDetail") & " " & _
                                                   "where fldunitproductid not in " & _
@@ -91,6 +90,8 @@ Partial Public Class talderexDBUpdate
                                                   "(select fldemployeeid from " & pdbMainName & "." & talderexGV.talderexListObject(dlistInfoplus, "=", "Value", "00", "", "TableMaster") & ")")
             End Select
 
+            ' The work units are read in the database of their table name's prefix (prd).
+            pdbMainName = talderexGV.talderexDatabaseName(talderexGV.talderexListObject(dlistInfoplus, "=", "Value", "00", "", "TableMaster").Split("_")(0))
             'Work Unit
             ra = talderexDbsTool.talderexExecuteSQL("delete from " & pdbMainName & "." & talderexGV.talderexListObject(dlistInfoplus, "=", "Value", "00", "", "TableMaster") & " where ftno not in " & _
                                           "(select mtno from " & pdbMainName & "." & talderexGV.talderexListObject(dlistInfoplus, "=", "Value", "00", "", "TableMaster") & ")")
