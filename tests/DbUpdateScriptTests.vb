@@ -471,6 +471,43 @@ Public Class DbUpdateScriptTests
         Assert.Equal("p3", left)
     End Sub
 
+    ' Every edition's tables (XX) on the shipped company 01, on a server of its own, the edition
+    ' resolved by Refresh: Remove AI's scripts, then the Sync Tracking scripts, run from the folder.
+    ' The masters get their name's full-text index, every table its tracking triggers, and a
+    ' customer's and a sales invoice's deletes are recorded by their keys.
+    <Fact>
+    Public Sub SyncTrackingAndRemoveAIScriptsLoadForEveryTableOfTheEdition()
+        Dim folder As String = NewFolder()
+        Dim results As New List(Of String)
+        Dim messages = DbUpdateSchemaTests.WithConsole(
+            Sub(console)
+                DbUpdateSchemaTests.OnScratchServer(
+                    Sub()
+                        renriZaVariables.galreniaDictionary("databaseYear") = "talderex_curr"
+                        Click(console, "lnklblRefresh_Font_7")
+                        Click(console, "lnklblAIRemove_Font_7")
+                        RunScripts(console, "")
+                        Click(console, "lnklblSynckTracking_Font_7")
+                        RunScripts(console, "srv_01_")
+                        DbUpdateSchemaTests.Query("INSERT INTO srv_01_mst.mst_01_customer (flddebtorid) VALUES ('C9'); DELETE FROM srv_01_mst.mst_01_customer WHERE flddebtorid = 'C9'; " &
+                                                  "INSERT INTO srv_01_trd.trd_20_salesinvoice_mst (mtno, mdate) VALUES ('T9', '2024-01-01'); DELETE FROM srv_01_trd.trd_20_salesinvoice_mst WHERE mtno = 'T9'")
+                        results.Add(DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(TABLE_NAME ORDER BY TABLE_NAME) FROM information_schema.STATISTICS WHERE TABLE_SCHEMA LIKE 'srv\_01\_%' AND INDEX_NAME = 'ind_name' AND INDEX_TYPE = 'FULLTEXT'"))
+                        results.Add(DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(TABLE_NAME ORDER BY TABLE_NAME) FROM information_schema.TABLES t WHERE TABLE_SCHEMA LIKE 'srv\_01\_%' AND TABLE_SCHEMA <> 'srv_01_mjl' AND " &
+                                                              "(SELECT COUNT(*) FROM information_schema.TRIGGERS WHERE EVENT_OBJECT_SCHEMA = t.TABLE_SCHEMA AND EVENT_OBJECT_TABLE = t.TABLE_NAME AND TRIGGER_NAME LIKE '%SYNC_TRACKING%') < 3"))
+                        results.Add(DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(CONCAT(fldtblname, ':', fldid, ':', fldwhere) ORDER BY fldtblname SEPARATOR '|') FROM srv_01_def.def_0003_sync_delete"))
+                    End Sub)
+            End Sub, "XX", folder, folder, folder, folder)
+        ' The one box: cnt_36_ticket_mst's mautono_UNIQUE, which Update I already names on (mino, mdate).
+        Assert.Equal({"InfoPlus: Duplicate key name 'mautono_UNIQUE'"}, messages.Select(Function(m) m.Trim).ToArray)
+        ' The ten masters (and the airways, shipped so) have the full-text name index.
+        Assert.Equal("cnt_a9_airways,mst_01_customer,mst_02_supplier,mst_03_employees,mst_04_accounts,mst_06_group,mst_10_location," &
+                     "prd_05_product,prd_07_productgroup,prd_08_stores,prd_09_productbrand", results(0))
+        ' Only the tables that the script leaves out lack a trigger (the delete list has no delete trigger).
+        Assert.Equal("def_0001_sync_tables,def_0002_sync_defaults,def_0003_sync_delete,mst_01_customer_balance,mst_02_supplier_balance,mst_03_employees_balance," &
+                     "mst_04_accounts_balance,prd_05_product_balance,prd_08_stores_balance,trd_24h_posinvoicehold_det", results(1))
+        Assert.Equal("mst_01_customer:C9:flddebtorid= C9|trd_20_salesinvoice_mst:T9:mtno= T9, mdate= 2024-01-01", results(2))
+    End Sub
+
     ' New Company asks the control panel (stand-in) for the product's activation record; a product
     ' with none gets no script. (The script it writes otherwise empties the shared talderex
     ' tables, so no test runs it.)
