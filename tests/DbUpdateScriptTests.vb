@@ -430,8 +430,10 @@ Public Class DbUpdateScriptTests
 
     ' The sync prepared through the console on the shipped tables, on a server of its own (SC: the
     ' def tables): Remove AI and its scripts, Create Single Database, Create Sync Databases, Create
-    ' Sync Default Tables and the Sync Tracking scripts. Of three partition rows that both sides
-    ' hold, two are deleted on the client; Synchronise deletes them on the server and keeps the third.
+    ' Sync Default Tables and the Sync Tracking scripts. The first Synchronise, with the shipped
+    ' sync dates: of three partition rows that both sides hold, two are deleted on the client and
+    ' are deleted on the server; two partition rows made and two shipped defaults edited on the
+    ' client reach the server, and no row is written twice on either side.
     <Fact>
     Public Sub SynchroniseDeletesOnTheServerTheRowsDeletedOnTheClient()
         Dim folder As String = NewFolder()
@@ -454,21 +456,23 @@ Public Class DbUpdateScriptTests
                         Click(console, "lnklblSyncDefTbl_Font_7")
                         Click(console, "lnklblSynckTracking_Font_7")
                         RunScripts(console, "srv_01_")
-                        ' Both sides in step up to now, as a sync leaves them (the shipped rows were stamped at the install).
-                        DbUpdateSchemaTests.Query("UPDATE web_01_def.def_0002_sync_defaults SET fldvalue = NOW() WHERE fldgroup = 'syncdate' AND fldid = 'startdate'")
-                        Threading.Thread.Sleep(1100)
-                        DbUpdateSchemaTests.Query("DELETE FROM srv_01_def.def_0018_partition WHERE fldid IN ('p1', 'p2')")
+                        DbUpdateSchemaTests.Query("DELETE FROM srv_01_def.def_0018_partition WHERE fldid IN ('p1', 'p2'); " &
+                                                  "INSERT INTO srv_01_def.def_0018_partition (fldgroup, fldtype, fldid, fldvalue) VALUES ('0018', 't3', 'n1', 'N1'), ('0018', 't3', 'n2', 'N2'); " &
+                                                  "UPDATE srv_01_def.def_0000_defaults SET fldvalue = 'Edited' WHERE fldgroup = '0012' AND flddescription IN ('Address 1', 'Address 2')")
                         Dim tool As Form = ClickMenu(renriZaVariables.mdiParentForm, "9621")
                         Find(Of TextBox)(tool, "txtConfirm").Text = "FORCESYNC"
                         ClickLink(Find(Of LinkLabel)(tool, "linklblSyncData"))
                         log = Find(Of RichTextBox)(tool, "rtbLog").Text
                         tool.Close()
-                        left = DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(fldid ORDER BY fldid) FROM web_01_def.def_0018_partition WHERE fldtype = 't3'")
+                        left = DbUpdateSchemaTests.Query("SELECT CONCAT_WS('|', (SELECT GROUP_CONCAT(fldid ORDER BY fldid) FROM web_01_def.def_0018_partition WHERE fldtype = 't3'), " &
+                                                         "(SELECT GROUP_CONCAT(flddescription ORDER BY flddescription) FROM web_01_def.def_0000_defaults WHERE fldvalue = 'Edited'), " &
+                                                         "(SELECT COUNT(*) FROM srv_01_def.def_0000_defaults), (SELECT COUNT(*) FROM web_01_def.def_0000_defaults), " &
+                                                         "(SELECT COUNT(*) FROM srv_01_def.def_0018_partition), (SELECT COUNT(*) FROM web_01_def.def_0018_partition))")
                     End Sub)
             End Sub, "SC", folder, folder, folder, folder)
         Assert.Empty(messages)
         Assert.Contains("Sync Completed", log)
-        Assert.Equal("p3", left)
+        Assert.Equal("n1,n2,p3|Address 1,Address 2|130|130|4|4", left)
     End Sub
 
     ' Every edition's tables (XX) on the shipped company 01, on a server of its own, the edition

@@ -170,6 +170,8 @@ Partial Public Class dbSyncTool
                 End If
                 Dim exeScript As DataTable = Nothing
                 Using insstemReader As New StreamReader(File.Open(executeScripts, FileMode.Open))
+                    ' Each line selects one missing row of the table.
+                    Do Until insstemReader.EndOfStream
                     Dim scriptLine As String = insstemReader.ReadLine
                     ' LastIndexOf is used so that a '#' inside a quoted key value is not taken as
                     ' the separator, since the table name after it holds no '#'.
@@ -270,6 +272,7 @@ Partial Public Class dbSyncTool
                             insstemWriter.WriteLine(insTblString)
                         End Using
                     Next
+                    Loop
 
                 End Using
             Next
