@@ -109,7 +109,7 @@ Partial Public Class talderexDBUpdate
             If isSRMod = "SR".ToLower Then
                 ' The database is picked from the table name's text before its first "_". For
                 ' example, "abc_def" gives talderexDatabaseName("abc"). Rows there are checked against
-                ' mtno in pdbMainName, which may be another database.
+                ' mtno in pdbMainName, set from the same prefix before the work units.
                 Dim pdbPrdtName_SRMod As String = talderexGV.talderexDatabaseName(talderexGV.talderexListObject(dlistInfoplus, "=", "Value", "00", "", "TableMaster").Split("_")(0))
                 ra = talderexDbsTool.talderexExecuteSQL("delete from " & pdbPrdtName_SRMod & "." & talderexGV.talderexListObject(dlistInfoplus, "=", "Value", "00", "", "TableMaster") & " where dtno not in " & _
                                         "(select mtno from " & pdbMainName & "." & talderexGV.talderexListObject(dlistInfoplus, "=", "Value", "00", "", "TableMaster") & ")")
