@@ -58,6 +58,17 @@ Public Module MainWindow
         raise("OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
     End Sub
 
+    ' A left click by the mouse on a control's middle: Mono's XplatUI posts the press and the release
+    ' to the control's window, and the message loop handles them as the X server's.
+    Public Sub MouseClick(target As Control)
+        Dim xplat As Type = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI")
+        Dim msg As Type = GetType(Control).Assembly.GetType("System.Windows.Forms.Msg")
+        Dim post = xplat.GetMethod("PostMessage", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static, Nothing, {GetType(IntPtr), msg, GetType(IntPtr), GetType(IntPtr)}, Nothing)
+        Dim point As New IntPtr((target.Height \ 2) << 16 Or (target.Width \ 2))
+        post.Invoke(Nothing, {target.Handle, [Enum].ToObject(msg, &H201), New IntPtr(1), point})
+        post.Invoke(Nothing, {target.Handle, [Enum].ToObject(msg, &H202), IntPtr.Zero, point})
+    End Sub
+
     ' Waits (up to 30 seconds) while the message loop runs, through which a form's background
     ' worker reports back.
     Public Sub WaitFor(done As Func(Of Boolean))

@@ -21,6 +21,36 @@ Public Class MainWindowTests
                       "vallaDex.settingsPanel", "vallaDex.galreniaActivate", "vallaDex.galreniaServiceCentre", "valmeLix.talderexSetup"}, opened)
     End Sub
 
+    ' Activation's Close link and the sync tool's Exit link, clicked by the mouse, close their form
+    ' (twice, opened again between) and leave the main window open: another menu item opens, and no
+    ' exception reaches the message loop (in the program, the application framework ends it then).
+    <Theory>
+    <InlineData("9625", "lnklblClose")>
+    <InlineData("9621", "linklblExit")>
+    Public Sub ExitLinkClosesItsFormAndTheMainWindowStays(key As String, link As String)
+        Dim failures As New List(Of String), closed As New List(Of Boolean), other As Form = Nothing
+        Dim record As Threading.ThreadExceptionEventHandler = Sub(sender, e) failures.Add(e.Exception.Message)
+        Dim messages = RunUi(Sub()
+                                 AddHandler Application.ThreadException, record
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 PassedActivation()
+                                 For i As Integer = 1 To 2
+                                     Dim moduleForm As Form = ClickMenu(window, key)
+                                     MouseClick(Find(Of LinkLabel)(moduleForm, link))
+                                     WaitFor(Function() moduleForm.IsDisposed)
+                                     closed.Add(moduleForm.IsDisposed)
+                                 Next
+                                 other = ClickMenu(window, "9622")
+                                 closed.Add(window.IsDisposed)
+                                 window.Dispose()
+                                 RemoveHandler Application.ThreadException, record
+                             End Sub)
+        Assert.Empty(failures)
+        Assert.Empty(messages)
+        Assert.Equal({True, True, False}, closed)
+        Assert.IsType(Of valmeLix.talderexDBCompare)(other)
+    End Sub
+
     ' A key pressed on a control, as the keyboard raises KeyDown (Mono's grid takes Return there too).
     Private Sub PressKey(target As Control, key As Keys)
         GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, {New KeyEventArgs(key)})

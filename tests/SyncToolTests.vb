@@ -266,7 +266,8 @@ Public Class SyncToolTests
                                     ClickLink(Find(Of LinkLabel)(tool, "lnklblResetStatus"))
                                     Press(Find(Of Button)(tool, "Button1"))
                                     ClickLink(Find(Of LinkLabel)(tool, "linklblExit"))
-                                    closed = tool.IsDisposed OrElse Not tool.Visible
+                                    WaitFor(Function() tool.IsDisposed)
+                                    closed = tool.IsDisposed
                                 End Sub, "Yes")
         Assert.Contains("Sync Terminated by User", cancelled)
         Assert.DoesNotContain("Sync Completed", cancelled)

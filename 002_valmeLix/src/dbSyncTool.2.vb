@@ -47,7 +47,9 @@ Partial Public Class dbSyncTool
 
     Private Sub linklblExit_Click(sender As Object, e As EventArgs) Handles linklblExit.Click
         Try
-            Me.Close()
+            ' Mono: the label still handles this mouse-up after Click returns, and a label disposed
+            ' by the close then ends the program; the form closes once the click is handled.
+            BeginInvoke(Sub() Me.Close())
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)
         Finally

@@ -649,7 +649,9 @@ Public Class galreniaActivate
     End Sub
     Private Sub lnklblClose_Click(sender As System.Object, e As System.EventArgs) Handles lnklblClose.Click
         Try
-            Me.Close()
+            ' Mono: the label still handles this mouse-up after Click returns, and a label disposed
+            ' by the close then ends the program; the form closes once the click is handled.
+            BeginInvoke(Sub() Me.Close())
         Catch ex As Exception
             talderexErrorHandler(ex)
         Finally
