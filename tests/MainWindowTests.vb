@@ -273,6 +273,44 @@ Public Class MainWindowTests
         Assert.Equal({"tabHome"}, left)
     End Sub
 
+    ' The last module form closed by each of the window's ways: its Exit link, the tab's close
+    ' button, Close All and Close This. The home panel then shows with no further click (Mono raises
+    ' no MdiChildActivate for it) and its link opens a form; while another form stays open, that
+    ' form's tab is shown and the home panel stays hidden.
+    <Fact>
+    Public Sub HomePanelShowsOnceTheLastModuleFormCloses()
+        Dim shown As New List(Of String), opened As Form = Nothing
+        Dim messages = RunUi(Sub()
+                                 Dim window As talderexMdiParent = MainWindow.Open()
+                                 PassedActivation()
+                                 Dim home = Find(Of Panel)(window, "pnlHome")
+                                 Dim tabs = Find(Of TabControl)(window, "TabForms")
+                                 Dim closeBy = Sub(moduleForm As Form, close As Action)
+                                                   close()
+                                                   WaitFor(Function() moduleForm.IsDisposed)
+                                                   shown.Add(home.Visible & "," & TypeName(tabs.SelectedTab.Tag))
+                                               End Sub
+                                 Dim exitLink = Sub(moduleForm As Form) closeBy(moduleForm, Sub() MouseClick(Find(Of LinkLabel)(moduleForm, "lnklblExit_Font_7")))
+                                 Dim update As Form = ClickMenu(window, "9620")
+                                 exitLink(ClickMenu(window, "9622"))
+                                 closeBy(update, Sub() MouseClick(Find(Of Button)(window, "btnClose")))
+                                 exitLink(ClickMenu(window, "9622"))
+                                 closeBy(ClickMenu(window, "9622"), Sub() tabs.ContextMenuStrip.Items("CloseAllToolStripMenuItem").PerformClick())
+                                 closeBy(ClickMenu(window, "9622"), Sub()
+                                                                        Dim tab As Rectangle = tabs.GetTabRect(1)
+                                                                        Raise(tabs, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, tab.X + tab.Width \ 2, tab.Y + tab.Height \ 2, 0))
+                                                                        tabs.ContextMenuStrip.Items("CloseThisToolStripMenuItem").PerformClick()
+                                                                    End Sub)
+                                 MouseClick(AllLinks(home).First(Function(l) l.Visible AndAlso TypeOf l.Tag Is talderexRAFiles AndAlso CType(l.Tag, talderexRAFiles).fldValue.Contains(",9622,")))
+                                 WaitFor(Function() tabs.SelectedTab.Tag IsNot Nothing)
+                                 opened = CType(tabs.SelectedTab.Tag, Form)
+                                 window.Dispose()
+                             End Sub)
+        Assert.Empty(messages)
+        Assert.Equal({"False,talderexDBUpdate", "True,Nothing", "True,Nothing", "True,Nothing", "True,Nothing"}, shown)
+        Assert.IsType(Of valmeLix.talderexDBCompare)(opened)
+    End Sub
+
     ' The user's menu file with a group for the client (shown in every edition) and a group for
     ' another edition (left out under SC): the menus, the menu search and the side panel's slide.
     <Fact>

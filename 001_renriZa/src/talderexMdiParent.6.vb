@@ -73,6 +73,9 @@ Partial Public Class talderexMdiParent
             Dim ov_frmOwner As Form = sender
             Dim ov_tb_OWNER As TabPage = ov_frmOwner.Tag
             ov_tb_OWNER.Dispose()
+            ' Mono raises no MdiChildActivate when the last MDI child closes or is disposed (Windows
+            ' does), so it is raised here and the home panel shows.
+            If MdiChildren.Length = 0 Then ActivateMdiChild(Nothing)
 
             If TabForms.HasChildren = False Then
                 Exit Sub

@@ -276,6 +276,8 @@ Partial Public Class talderexMdiParent
                     tabPageToClose.Dispose()
                 End If
             Next
+            ' Mono: MdiChildActivate, as in ActiveMdiChild_FormClosed.
+            If MdiChildren.Length = 0 Then ActivateMdiChild(Nothing)
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)
         Finally
@@ -297,6 +299,8 @@ Partial Public Class talderexMdiParent
                     tabPageToClose.Dispose()
                 End If
             Next
+            ' Mono: MdiChildActivate, as in ActiveMdiChild_FormClosed.
+            If MdiChildren.Length = 0 Then ActivateMdiChild(Nothing)
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)
         Finally
