@@ -33,7 +33,7 @@ Partial Public Class optionlist
             ' An empty filter matches nothing.
             If argument(0).Length = 0 Then
                 Return False
-            ElseIf (item.fldGroup = argument(0).Substring(0, 4) Or item.fldGroup = argument(0)) Then
+            ElseIf (item.fldGroup = argument(0) OrElse (argument(0).Length >= 4 AndAlso item.fldGroup = argument(0).Substring(0, 4))) Then
                 Return True
             Else
                 Return False
