@@ -92,7 +92,7 @@ Partial Public Class optionlist
                 Me.dgvCurrent.Focus()
                 Dim success As Boolean = Me.setDataSource
                 ' This runs only with more than one row and passes the selected row's fldType.
-                If dgvCurrent.Rows.Count > 1 AndAlso dgvCurrent.SelectedRows(0).Visible Then populateListd(dgvCurrent(dgvCurrent.Columns("fldType").Index, dgvCurrent.SelectedRows(0).Index).Value)
+                If dgvCurrent.Rows.Count > 1 AndAlso dgvCurrent.SelectedRows.Count > 0 AndAlso dgvCurrent.SelectedRows(0).Visible Then populateListd(dgvCurrent(dgvCurrent.Columns("fldType").Index, dgvCurrent.SelectedRows(0).Index).Value)
                 Return True
 
             Catch ex As Exception
