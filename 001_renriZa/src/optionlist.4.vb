@@ -149,7 +149,7 @@ Partial Class optionlist
                 ' name looked up for it.
                 Case "00", "01", "02", "03", "04", "05", "06", "07", "08", "09", "10", "11", "12", "13", "14", "15", "16", "19", "37", "38", "65", _
                      "a1", "a2", "a3", "a4", "a5", "a6", "a7", "a8", "a9", "b1", "b2", "b3", "b4", "b5", "b6", "b7", "c1", "c2", "j3", "j5", "j7", "w1", _
-                     "Bank".ToLower, "Cash".ToLower, "Ledger01".ToLower, "Ledger02".ToLower, "Ledger03".ToLower, "Ledger04".ToLower, "MasterType".ToLower
+                     "Bank".ToLower, "Cash".ToLower, "VAT".ToLower, "Ledger01".ToLower, "Ledger02".ToLower, "Ledger03".ToLower, "Ledger04".ToLower, "MasterType".ToLower
                     dgvCurrent.Location = New Point(0, 26)
                     dgvCurrent.Size = New Point(Me.Width, Me.Height - 100)
                     dgvOptions.Visible = False
