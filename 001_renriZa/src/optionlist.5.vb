@@ -126,14 +126,15 @@ Partial Public Class optionlist
                     Case Else
                         tableName = talderexGV.talderexListObject(dlistInfoplus, "=", "Value", groupString.Split("-")(0), "", "TableDefaults", "", "")
                         tableName = talderexGV.talderexDatabaseName(tableName.Split("_")(0), False, "") & "." & tableName
-                        For Each dRow As DataRow In CType(Me.dgvCurrent.DataSource, DataTable).Rows
+                        For Each dRow As DataGridViewRow In Me.dgvCurrent.Rows
+                            If dRow.IsNewRow Then Continue For
                             ' Only fldvalue changes; a row is matched on group, description and id
                             ' together, and a row with no match changes nothing.
                             affectedRow = talderexDbsTool.talderexExecuteSQL("UPDATE " & tableName & " " _
-                                                                    & "SET fldvalue = '" & sqlText(dRow("fldvalue")) & "' " _
-                                                                    & "WHERE fldgroup = '" & sqlText(dRow("fldgroup")) & "' AND " _
-                                                                    & "flddescription = '" & sqlText(dRow("flddescription")) & "'  " _
-                                                                    & "AND fldid = '" & sqlText(dRow("fldid")) & "'", 0, False)
+                                                                    & "SET fldvalue = '" & sqlText(dRow.Cells("fldvalue").Value) & "' " _
+                                                                    & "WHERE fldgroup = '" & sqlText(dRow.Cells("fldgroup").Value) & "' AND " _
+                                                                    & "flddescription = '" & sqlText(dRow.Cells("flddescription").Value) & "'  " _
+                                                                    & "AND fldid = '" & sqlText(dRow.Cells("fldid").Value) & "'", 0, False)
                         Next
 
                         'refresh global table afterwards for master setup
