@@ -36,7 +36,7 @@ Partial Public Class optionlist
                                 dgvCurrent(dgvCurrent.Columns("fldValue").Index, dgvCurrent.SelectedRows(0).Index).Value = "ENABLE"
                             End If
                         Case "00", "01", "02", "03", "04", "06", "07", "08", "09", "10", "11", "12", "13", "14", "15", "16", "19", "37", "38", "65", "a1", "a2", "a3", "a4", "a5", "a6", "a7", "a8",
-                              "a9", "b1", "b2", "b3", "b4", "b5", "b6", "b7", "c1", "c2", "j3", "j5", "j7", "w1", "0106", "Bank".ToLower, "Cash".ToLower, "Ledger01".ToLower, "Ledger02".ToLower, "Ledger03".ToLower, "Ledger04".ToLower, "MasterType".ToLower
+                              "a9", "b1", "b2", "b3", "b4", "b5", "b6", "b7", "c1", "c2", "j3", "j5", "j7", "w1", "0106", "Bank".ToLower, "Cash".ToLower, "VAT".ToLower, "Ledger01".ToLower, "Ledger02".ToLower, "Ledger03".ToLower, "Ledger04".ToLower, "MasterType".ToLower
                             mcode.Focus()
                         ' Type "05" goes to bCode, all other code types to mcode.
                         Case "05"
@@ -66,6 +66,18 @@ Partial Public Class optionlist
                                     saveData()
                                 Case Else
                                     saveCurrent()
+                            End Select
+
+                            ' Same working-year update as the exit button; keep the two in step.
+                            Select Case groupString.Split("-")(0)
+                                Case "0011"
+                                    galreniaDictionary("financialYear") = dgvCurrent.Rows(0).Cells("fldvalue").Value
+                                    Select Case galreniaDictionary("financialYear").ToLower
+                                        Case "Current Year".ToLower
+                                            galreniaDictionary("databaseYear") = "talderex_curr"
+                                        Case Else
+                                            galreniaDictionary("databaseYear") = galreniaDictionary("financialYear").Substring(0, 3).ToLower & "_" & galreniaDictionary("financialYear").Split(" ")(1).Trim
+                                    End Select
                             End Select
                         End If
 
