@@ -164,7 +164,7 @@ Partial Public Class optionlist
         Try
 
             ' Same pattern as bCode: Escape disables validation before moving focus, so the
-            ' cleared code is not looked up.
+            ' restored code is not looked up.
             mcode.CausesValidation = True
             Select Case e.KeyCode
                 Case Keys.Enter
@@ -174,7 +174,7 @@ Partial Public Class optionlist
                 Case Keys.Right And e.Alt
                     dgvCurrent.Focus()
                 Case Keys.Escape
-                    mcode.Text = String.Empty
+                    mcode.Text = Convert.ToString(dgvCurrent(dgvCurrent.Columns.Item("fldValue").Index, dgvCurrent.SelectedRows.Item(0).Index).Value)
                     mcode.CausesValidation = False
                     dgvCurrent.Focus()
                     pnlMasterCode.Visible = False
