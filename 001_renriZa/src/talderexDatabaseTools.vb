@@ -388,6 +388,15 @@ Public Class talderexDatabaseTools
                     If idType.ToLower = "03".ToLower Or idType.ToLower = "MID".ToLower Then
                         whereFeatureStr = "mTbl." & talderexGV.talderexListObject(tblObjList, "=", "Value", masterModuleTblType, "", "", "", "fldid").ToString.Split(",")(0) & " = '" & masterCaptionTxt & "'"
                     End If
+                    If returnRecord AndAlso showList Then
+                        If statusStr.ToLower = "Active".ToLower Then
+                            If whereFeatureStr.Length > 0 Then
+                                whereFeatureStr = whereFeatureStr & " AND " & "mstatus = 'Active'"
+                            Else
+                                whereFeatureStr = "mstatus = 'Active'"
+                            End If
+                        End If
+                    End If
                     sqlStr = "SELECT "
                     sqlStr = sqlStr & detailsList
                     sqlStr = sqlStr & " FROM " & databaseStr & "." & masterObject & " mTbl "
@@ -399,16 +408,6 @@ Public Class talderexDatabaseTools
                         validId = validId & " AND " & strBranch
                     End If
                     If returnRecord Then
-                        If showList Then
-                            If statusStr.ToLower = "Active".ToLower Then
-                                If whereFeatureStr.Length > 0 Then
-                                    whereFeatureStr = whereFeatureStr & " AND " & "mstatus = 'Active'"
-                                Else
-                                    whereFeatureStr = "mstatus = 'Active'"
-                                End If
-                            End If
-
-                        End If
                         If whereStr.Length > 0 Then sqlStr = sqlStr & " AND " & whereStr
 
                         dtable = GetListTableJoin(sqlStr, 1)
@@ -583,13 +582,14 @@ Public Class talderexDatabaseTools
             Dim databaseStr As String = talderexGV.talderexDatabaseName(mtype.Split("_")(0), False, "")
 
             talderexAutoNumber = String.Empty
+            Dim cSQL As MySqlConnection = Nothing
             Try
                 Dim sqlstr As String = String.Empty
                 sqlstr = "SELECT MAX(SUBSTRING(" & fldName & ",'" & formatLen & "')) FROM "
                 sqlstr = sqlstr & databaseStr & "." & mtype
                 sqlstr = sqlstr & " WHERE SUBSTRING(" & fldName & ", 3, 2) = '" & galreniaDictionary.Item("counterNo") & "'"
                 If fldName = "mtno" Then sqlstr = sqlstr & " AND mpost <> 'Closed'"
-                Dim cSQL As MySqlConnection = talderexGV.talderexDbsConnection(False)
+                cSQL = talderexGV.talderexDbsConnection(False)
                 cSQL.Open()
                 Dim sqlCmd As New MySqlCommand(sqlstr, cSQL)
                 Dim mValue As Object = sqlCmd.ExecuteScalar()
@@ -614,6 +614,8 @@ Public Class talderexDatabaseTools
             Catch ex As Exception
                 Call talderexErrorHandler(ex)
                 Return talderexAutoNumber
+            Finally
+                If Not cSQL Is Nothing Then cSQL.Dispose()
             End Try
         End Get
     End Property
@@ -733,6 +735,7 @@ Public Class talderexDatabaseTools
         Get
             Dim sqlstr As String = String.Empty
             talderexScalarDataValue = Nothing
+            Dim mconnection As MySql.Data.MySqlClient.MySqlConnection = Nothing
             Try
 
                 Dim strArr() As String = tableStr.Split(",")
@@ -758,7 +761,7 @@ Public Class talderexDatabaseTools
                         If whereStr.Length > 0 Then sqlstr = sqlstr & " WHERE " & whereStr
                 End Select
 
-                Dim mconnection As MySql.Data.MySqlClient.MySqlConnection = talderexGV.talderexDbsConnection(RemoteCnn)
+                mconnection = talderexGV.talderexDbsConnection(RemoteCnn)
                 mconnection.Open()
                 Dim cmd As New MySqlCommand(sqlstr, mconnection)
                 talderexScalarDataValue = cmd.ExecuteScalar()
@@ -766,6 +769,8 @@ Public Class talderexDatabaseTools
                 mconnection.Close()
             Catch ex As Exception
                 Call talderexErrorHandler(ex)
+            Finally
+                If Not mconnection Is Nothing Then mconnection.Dispose()
             End Try
             Return talderexScalarDataValue
         End Get
@@ -775,9 +780,10 @@ Public Class talderexDatabaseTools
         Get
             Dim sqlstr As String = String.Empty
             talderexScalarQueryValue = Nothing
+            Dim mconnection As MySql.Data.MySqlClient.MySqlConnection = Nothing
             Try
 
-                Dim mconnection As MySql.Data.MySqlClient.MySqlConnection = talderexGV.talderexDbsConnection(RemoteCnn)
+                mconnection = talderexGV.talderexDbsConnection(RemoteCnn)
                 mconnection.Open()
                 Dim cmd As New MySqlCommand(queryStr, mconnection)
                 talderexScalarQueryValue = cmd.ExecuteScalar()
@@ -785,6 +791,8 @@ Public Class talderexDatabaseTools
                 mconnection.Close()
             Catch ex As Exception
                 Call talderexErrorHandler(ex)
+            Finally
+                If Not mconnection Is Nothing Then mconnection.Dispose()
             End Try
             Return talderexScalarQueryValue
         End Get
@@ -880,14 +888,16 @@ Public Class talderexDatabaseTools
     Public ReadOnly Property GetListTableJoin(ByVal queryStr As String, Optional ByVal incrSeed As Integer = 1) As DataTable
         Get
             Dim dtable As DataTable = New DataTable
+            Dim cSQL As MySqlConnection = Nothing
+            Dim dr As MySqlDataReader = Nothing
             Try
                 Dim sqlCmd As New MySqlCommand()
-                Dim cSQL As MySqlConnection = talderexGV.talderexDbsConnection(False)
+                cSQL = talderexGV.talderexDbsConnection(False)
                 cSQL.Open()
                 sqlCmd.CommandText = queryStr
                 sqlCmd.Connection = cSQL
                 sqlCmd.CommandType = CommandType.Text
-                Dim dr As MySqlDataReader = sqlCmd.ExecuteReader(CommandBehavior.CloseConnection)
+                dr = sqlCmd.ExecuteReader(CommandBehavior.CloseConnection)
                 Dim st As DataTable = dr.GetSchemaTable()
                 If Not st Is Nothing Then
                     For Each row As DataRow In st.Rows
@@ -918,6 +928,9 @@ Public Class talderexDatabaseTools
             Catch ex As Exception
                 Call talderexErrorHandler(ex)
                 Return dtable
+            Finally
+                If Not dr Is Nothing Then dr.Close()
+                If Not cSQL Is Nothing Then cSQL.Dispose()
             End Try
         End Get
 
@@ -938,14 +951,16 @@ Public Class talderexDatabaseTools
             dtable.Columns.Add(column)
 
 
+            Dim cSQL As MySqlConnection = Nothing
+            Dim dr As MySqlDataReader = Nothing
             Try
                 Dim sqlCmd As New MySqlCommand()
-                Dim cSQL As MySqlConnection = talderexGV.talderexDbsConnection(RemoteCnn)
+                cSQL = talderexGV.talderexDbsConnection(RemoteCnn)
                 cSQL.Open()
                 sqlCmd.CommandText = queryStr
                 sqlCmd.Connection = cSQL
                 sqlCmd.CommandType = CommandType.Text
-                Dim dr As MySqlDataReader = sqlCmd.ExecuteReader(CommandBehavior.CloseConnection)
+                dr = sqlCmd.ExecuteReader(CommandBehavior.CloseConnection)
                 dtable.Load(dr)
                 sqlCmd = Nothing
                 dr.Close()
@@ -955,6 +970,9 @@ Public Class talderexDatabaseTools
             Catch ex As Exception
                 Call talderexErrorHandler(ex)
                 Return dtable
+            Finally
+                If Not dr Is Nothing Then dr.Close()
+                If Not cSQL Is Nothing Then cSQL.Dispose()
             End Try
         End Get
 
@@ -963,10 +981,11 @@ Public Class talderexDatabaseTools
     Public ReadOnly Property GetListTableAutono(ByVal queryStr As String, Optional ByVal incrSeed As Integer = 1) As DataTable
         Get
             Dim dtable As DataTable = New DataTable
+            Dim cSQL As MySqlConnection = Nothing
 
             Try
                 Dim sqlCmd As New MySqlCommand()
-                Dim cSQL As MySqlConnection = talderexGV.talderexDbsConnection(False)
+                cSQL = talderexGV.talderexDbsConnection(False)
                 cSQL.Open()
                 sqlCmd.CommandText = queryStr
                 sqlCmd.Connection = cSQL
@@ -981,6 +1000,8 @@ Public Class talderexDatabaseTools
             Catch ex As Exception
                 Call talderexErrorHandler(ex)
                 Return dtable
+            Finally
+                If Not cSQL Is Nothing Then cSQL.Dispose()
             End Try
         End Get
 
