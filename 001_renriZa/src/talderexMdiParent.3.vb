@@ -51,9 +51,10 @@ Partial Public Class talderexMdiParent
                     MenuStrip1.ForeColor = Color.White
                     setMenuList(userSpec.fldValue)
                 Case Else
-                    ' If the logo file is missing, Image.FromFile throws. The client details and
-                    ' menus below are then skipped for this start.
-                    pnlClientLogo.BackgroundImage = Image.FromFile(talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "clientTerminal", "", "", "") & "\03660\cntLogo.PNG")
+                    ' If the logo file is missing, no logo is shown. The client details and
+                    ' menus below are still set up.
+                    Dim logoPath As String = talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "clientTerminal", "", "", "") & "\03660\cntLogo.PNG"
+                    If System.IO.File.Exists(logoPath) Then pnlClientLogo.BackgroundImage = Image.FromFile(logoPath)
                     setClientDtails()
                     MenuStrip1.ForeColor = Color.White
                     setMenuList(userSpec.fldValue)
