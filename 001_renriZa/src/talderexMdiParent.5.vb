@@ -197,6 +197,8 @@ Partial Public Class talderexMdiParent
                             generalStringVar += dataString & ","
                         Next
                         generalStringVar = generalStringVar.TrimEnd(",")
+                    Else
+                        GoTo parentExit
                     End If
                     bw.WorkerReportsProgress = True
                     If Not bw.IsBusy Then
@@ -313,6 +315,7 @@ Partial Public Class talderexMdiParent
                     Else
                         ' A cancelled login leaves the current user and menus in place and skips
                         ' parentExit.
+                        talderexMessage.Dispose()
                         Exit Sub
                     End If
                     If completeLogin Then
