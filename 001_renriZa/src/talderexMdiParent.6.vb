@@ -355,6 +355,9 @@ Partial Public Class talderexMdiParent
             setMainMenuPnl()
             setFavouriteMenuPnl("")
 
+        Catch ex As Exception
+            talderexErrorHandler(ex)
+        Finally
             ' Every panel is made visible again, including the loading panel, which is then sent
             ' back and hidden.
             For Each UserControl As Control In Me.Controls
@@ -364,10 +367,6 @@ Partial Public Class talderexMdiParent
             Next
             pnlLoading.SendToBack()
             pnlLoading.Visible = False
-
-        Catch ex As Exception
-            talderexErrorHandler(ex)
-        Finally
         End Try
     End Sub
 
