@@ -199,7 +199,7 @@ Partial Public Class talderexMdiParent
                         tabLoop = tabsSplit(i)
                         Select Case tabLoop.Trim.ToLower
                             Case exVersionName.ToLower, exClientName.ToLower
-                                If tabObj.fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
+                                If tabObj.fldValue.Split(",").Length > 1 AndAlso tabObj.fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
                                     tabsFound = False
                                     Exit For
                                 End If
@@ -243,7 +243,7 @@ Partial Public Class talderexMdiParent
                             ' fldValue is comma separated, with field 0 a code and field 1 the
                             ' Enable flag. Records with fewer than two fields raise an exception
                             ' here, which ends the rebuild.
-                            If subObj.fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
+                            If subObj.fldValue.Split(",").Length > 1 AndAlso subObj.fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
                                 itemShow = True
 
                                 ' The edition is compared here with case-sensitive literals, while
@@ -306,7 +306,7 @@ Partial Public Class talderexMdiParent
                                 Case "Support".ToLower, "Develop".ToLower
                                     cmenuShow = True
                                 Case Else
-                                    If cmenuObj.fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
+                                    If cmenuObj.fldValue.Split(",").Length > 1 AndAlso cmenuObj.fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
                                         cmenuShow = True
 
                                         Select Case galreniaDictionary("versionName")

@@ -14,6 +14,7 @@ Partial Public Class talderexMdiParent
             Select Case listName
                 Case "Recent"
                 Case Else
+                    disposeChildControls(pnlFavourite)
                     pnlFavourite.Controls.Clear()
                     Dim favButton As New Button
                     With favButton
@@ -32,6 +33,7 @@ Partial Public Class talderexMdiParent
             Select Case listName
                 Case "Favourite"
                 Case Else
+                    disposeChildControls(pnlRecent)
                     pnlRecent.Controls.Clear()
                     Dim recentButton As New Button
                     With recentButton
@@ -196,7 +198,7 @@ Partial Public Class talderexMdiParent
                 Case "Support".ToLower, "Develop".ToLower
                     isAddMenuLink = True
                 Case Else
-                    If CType(menuItem, talderexRAFiles).fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
+                    If CType(menuItem, talderexRAFiles).fldValue.Split(",").Length > 1 AndAlso CType(menuItem, talderexRAFiles).fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
                         isAddMenuLink = True
                     End If
             End Select
@@ -284,6 +286,12 @@ Partial Public Class talderexMdiParent
 
         End Try
     End Sub
+    Private expandImage As Image
+    Private Sub disposeChildControls(ByVal parentCtl As Control)
+        For i As Integer = parentCtl.Controls.Count - 1 To 0 Step -1
+            parentCtl.Controls(i).Dispose()
+        Next
+    End Sub
     Private Sub setButtonStyle(ByRef curButton As Button, ByVal btnExpand As Boolean)
         Try
             With curButton
@@ -302,7 +310,14 @@ Partial Public Class talderexMdiParent
                             Case "pnlFavourite".ToLower, "pnlRecent".ToLower
 
                             Case Else
-                                .Image = Image.FromFile(talderexGV.talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "ToolsPath") & "\expand.gif")
+                                If expandImage Is Nothing Then
+                                    Using fs As New System.IO.FileStream(talderexGV.talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "ToolsPath") & "\expand.gif", System.IO.FileMode.Open, System.IO.FileAccess.Read)
+                                        Using loadedImage As Image = Image.FromStream(fs)
+                                            expandImage = New Bitmap(loadedImage)
+                                        End Using
+                                    End Using
+                                End If
+                                .Image = expandImage
                                 .ImageAlign = ContentAlignment.MiddleLeft
                         End Select
 
@@ -369,6 +384,7 @@ Partial Public Class talderexMdiParent
             setButtonStyle(curButton:=btnExpandMainMenu, btnExpand:=True)
             setButtonStyle(curButton:=btnExpandMenuSide, btnExpand:=True)
             ' Clearing first stops repeated calls from stacking duplicate panels.
+            disposeChildControls(pnlExpandMainMenu)
             pnlExpandMainMenu.Controls.Clear()
             ' This is a plain string sort of fldValue, descending. Dock=Top puts each later-added
             ' panel above the earlier ones, so on screen the panels run in ascending fldValue
@@ -387,7 +403,7 @@ Partial Public Class talderexMdiParent
                     Case "Support".ToLower, "Develop".ToLower
                         isAddMenuLink = True
                     Case Else
-                        If CType(menuItem, talderexRAFiles).fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
+                        If CType(menuItem, talderexRAFiles).fldValue.Split(",").Length > 1 AndAlso CType(menuItem, talderexRAFiles).fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
                             isAddMenuLink = True
                         End If
                 End Select
@@ -423,7 +439,7 @@ Partial Public Class talderexMdiParent
                             Case "Support".ToLower, "Develop".ToLower
                                 isAddSubLink = True
                             Case Else
-                                If CType(menulink, talderexRAFiles).fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
+                                If CType(menulink, talderexRAFiles).fldValue.Split(",").Length > 1 AndAlso CType(menulink, talderexRAFiles).fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
                                     isAddSubLink = True
                                 End If
 
