@@ -346,6 +346,9 @@ Partial Public Class talderexMdiParent
             Select Case e.KeyCode
                 Case Keys.Enter
                     'Search Keyword for Menu by TextBox
+                    Do While pnlSearch.Controls.Count > 0
+                        pnlSearch.Controls(0).Dispose()
+                    Loop
                     pnlSearch.Controls.Clear()
                     For Each menu As talderexRAFiles In menulist
                         ' Entries whose id equals their type or group are headings and are left
@@ -474,6 +477,7 @@ Partial Public Class talderexMdiParent
             acTitleId = acDesc(0).Split(":")
             ' Everything from the first ":" of the first part is dropped and the "#" parts are
             ' kept, so "Sales:FAV#Monthly" becomes "Sales#Monthly".
+            accessDesc = acDesc(0)
             If acTitleId.Length > 1 Then
                 'Process the ':' logic
                 accessDesc = acTitleId(0)
