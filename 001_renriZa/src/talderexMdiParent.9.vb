@@ -13,6 +13,7 @@ Partial Public Class talderexMdiParent
     ''' by reflection, so method names and argument counts must match those classes.
     ''' </summary>
     Private Sub bw_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bw.DoWork
+        Dim yearSynced As Boolean = False
         Try
             'Variable
             Dim cipnClass As Type
@@ -34,6 +35,7 @@ Partial Public Class talderexMdiParent
                                                            "SET `flddescription`= 'SYNC," & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("counterNo") & "") & "' WHERE " & _
                                                            "fldtype = '" & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("companyId") & "") & "' AND " & _
                                                            "fldid = '" & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("databaseYear") & "") & "'", 0, False)
+                    yearSynced = True
             End Select
 
             'Check form
@@ -163,6 +165,19 @@ Partial Public Class talderexMdiParent
             End Select
 
         Catch ex As Exception
+            'Return yearend to open when the job stopped after setting it
+            If yearSynced Then
+                Try
+                    Dim resetClass As New talderexDatabaseTools
+                    Dim resetPost As Integer = resetClass.talderexExecuteSQL("UPDATE " & talderexGV.talderexDatabaseName("talderex", False, "") & "." & _
+                                                                 talderexGV.talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", "0011", "", "TableFinancialYear", "", "") & " " & _
+                                                                 "SET `flddescription`= 'OPEN' WHERE " & _
+                                                                 "fldtype = '" & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("companyId") & "") & "' AND " & _
+                                                                 "fldid = '" & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("databaseYear") & "") & "'", 0, False)
+                Catch resetEx As Exception
+                    renriZaVariables.talderexErrorHandler(resetEx)
+                End Try
+            End If
             renriZaVariables.talderexErrorHandler(ex)
         Finally
         End Try
@@ -248,10 +263,14 @@ Partial Public Class talderexMdiParent
                 End If
             Next
             ' After the loop, index 1 is the tab that was kept, as long as the hovered tab was not
-            ' the home tab.
-            TabForms.SelectedTab = TabForms.TabPages(1)
-            objectToClose = TabForms.SelectedTab.Tag
-            objectToClose.Select()
+            ' the home tab; when it was, no tab is left but the home tab.
+            If TabForms.TabPages.Count > 1 Then
+                TabForms.SelectedTab = TabForms.TabPages(1)
+                objectToClose = TabForms.SelectedTab.Tag
+                objectToClose.Select()
+            End If
+            ' Mono: MdiChildActivate, as in ActiveMdiChild_FormClosed.
+            If MdiChildren.Length = 0 Then ActivateMdiChild(Nothing)
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)
         Finally
