@@ -54,6 +54,7 @@ Public Class talderexPosting
             mySDA.Update(trnGroupTable)
         Catch ex As MySqlException
             MsgBox(ex.Message)
+            Throw
         End Try
 
     End Sub
