@@ -72,7 +72,7 @@ Public Class talderexRAFiles
             If filePathAndName Is Nothing Then
                 Exit Sub
             End If
-            If My.Computer.FileSystem.DirectoryExists(Path.GetDirectoryName(filePathAndName)) = False Then
+            If Path.GetDirectoryName(filePathAndName) <> "" AndAlso My.Computer.FileSystem.DirectoryExists(Path.GetDirectoryName(filePathAndName)) = False Then
                 My.Computer.FileSystem.CreateDirectory(Path.GetDirectoryName(filePathAndName))
             End If
 
