@@ -50,7 +50,7 @@ Partial Public Class dbSyncTool
 
                 Dim strpath As String = ""
                 strpath = My.Computer.FileSystem.CombinePath(sqlText, dRow("fldtblname") & ".sql")
-                Dim writer As New StreamWriter(File.Open(strpath, FileMode.OpenOrCreate))
+                Dim writer As New StreamWriter(File.Open(strpath, FileMode.Create))
                 Using (writer)
                     For Each dtRow As DataRow In dtTable.Rows
                         extraNQuery = String.Empty
@@ -108,14 +108,22 @@ continueFor2:
                             End Select
                             Select Case dtCol.DataType.Name.ToLower
                                 Case "datetime".ToLower
-                                    Dim ct As Date = dtRow(dtCol.ColumnName)
-                                    wString = "'" & ct.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                    If dtRow(dtCol.ColumnName) Is DBNull.Value Then
+                                        wString = "NULL"
+                                    Else
+                                        Dim ct As Date = dtRow(dtCol.ColumnName)
+                                        wString = "'" & ct.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                    End If
                                 Case "timespan".ToLower
-                                    Dim timeS As TimeSpan = dtRow(dtCol.ColumnName)
-                                    wString = "'" & timeS.ToString & "'"
+                                    If dtRow(dtCol.ColumnName) Is DBNull.Value Then
+                                        wString = "NULL"
+                                    Else
+                                        Dim timeS As TimeSpan = dtRow(dtCol.ColumnName)
+                                        wString = "'" & timeS.ToString & "'"
+                                    End If
                                 Case "String".ToLower
                                     If dtRow(dtCol.ColumnName) Is DBNull.Value Then dtRow(dtCol.ColumnName) = ""
-                                    Dim te As String = dtRow(dtCol.ColumnName).Replace("\", "\\").Replace(",", "\,").Replace("'", "\'").Replace("""", "\""").Replace("'", "\:")
+                                    Dim te As String = dtRow(dtCol.ColumnName).Replace("\", "\\").Replace(",", "\,").Replace("'", "\'").Replace("""", "\""").Replace(":", "\:")
                                     wString = "'" & te & "'"
                                 Case Else
                                     If dtRow(dtCol.ColumnName) Is DBNull.Value Then dtRow(dtCol.ColumnName) = 0
