@@ -12,9 +12,9 @@ Partial Public Class dbSyncTool
     Public Function local_exportRecords(ByVal update_flagOf As String,
                                         ByVal trackTblOf As DataTable) As Boolean
         Dim dtList_of As New DataTable
+        Dim livecnn As MySql.Data.MySqlClient.MySqlConnection = Nothing
 
         Try
-            Dim livecnn As MySql.Data.MySqlClient.MySqlConnection
             livecnn = talderexGV.talderexDbsConnection(False)
             livecnn.Open()
 
@@ -140,12 +140,20 @@ Partial Public Class dbSyncTool
                             End Select
                             Select Case col.DataType.Name.ToLower
                                 Case "datetime".ToLower
-                                    Dim dateval As DateTime = (dr_of(col.ColumnName))
-                                    ' Written in MySQL's literal form, yyyy-MM-dd HH:mm:ss.
-                                    colval = "'" & dateval.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                    If dr_of(col.ColumnName) Is DBNull.Value Then
+                                        colval = "NULL"
+                                    Else
+                                        Dim dateval As DateTime = (dr_of(col.ColumnName))
+                                        ' Written in MySQL's literal form, yyyy-MM-dd HH:mm:ss.
+                                        colval = "'" & dateval.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                    End If
                                 Case "timespan".ToLower
-                                    Dim timeval As TimeSpan = dr_of.Item(col.ColumnName)
-                                    colval = "'" & timeval.ToString & "'"
+                                    If dr_of(col.ColumnName) Is DBNull.Value Then
+                                        colval = "NULL"
+                                    Else
+                                        Dim timeval As TimeSpan = dr_of.Item(col.ColumnName)
+                                        colval = "'" & timeval.ToString & "'"
+                                    End If
                                 Case "String".ToLower
                                     ' A null string column is written back into the row as "", so
                                     ' it is inserted as '' rather than NULL.
@@ -236,6 +244,7 @@ Partial Public Class dbSyncTool
             renriZa.renriZaVariables.talderexErrorHandler(ex)
             Return False
         Finally
+            If livecnn IsNot Nothing Then livecnn.Dispose()
         End Try
 
     End Function
