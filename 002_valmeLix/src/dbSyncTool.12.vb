@@ -13,9 +13,9 @@ Partial Public Class dbSyncTool
 
         Dim exportTable As New DataTable
         Dim tempPath As String
+        Dim talderexConn As MySqlConnection = Nothing
 
         Try
-            Dim talderexConn As MySqlConnection
             Dim talderexCmd As MySqlCommand
             Dim sqlString As String, sqlWhereCondition As String, mstString As String, detString As String
             Dim rsyncDbName As String, targetDbName As String
@@ -149,20 +149,28 @@ Partial Public Class dbSyncTool
                                         Case "datetime".ToLower
                                             Dim dateValue As DateTime
 
-                                            dateValue = dr1(dc1.ColumnName)
-                                            cValue = "'" & dateValue.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                            If dr1(dc1.ColumnName) Is DBNull.Value Then
+                                                cValue = "NULL"
+                                            Else
+                                                dateValue = dr1(dc1.ColumnName)
+                                                cValue = "'" & dateValue.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                            End If
 
                                         Case "timespan".ToLower
                                             Dim timeValue As TimeSpan
-                                            timeValue = dr1(dc1.ColumnName)
-                                            cValue = "'" & timeValue.ToString & "'"
+                                            If dr1(dc1.ColumnName) Is DBNull.Value Then
+                                                cValue = "NULL"
+                                            Else
+                                                timeValue = dr1(dc1.ColumnName)
+                                                cValue = "'" & timeValue.ToString & "'"
+                                            End If
 
                                         Case "String".ToLower
                                             If dr1(dc1.ColumnName) Is DBNull.Value Then
                                                 dr1(dc1.ColumnName) = ""
                                             End If
                                             Dim valueString As String
-                                            valueString = dr1(dc1.ColumnName).Replace("\", "\\").Replace(",", "\,").Replace("'", "\'").Replace("""", "\""").Replace("'", "\:")
+                                            valueString = dr1(dc1.ColumnName).Replace("\", "\\").Replace(",", "\,").Replace("'", "\'").Replace("""", "\""").Replace(":", "\:")
                                             cValue = "'" & valueString & "'"
                                         Case Else
                                             If dr1(dc1.ColumnName) Is DBNull.Value Then
@@ -265,6 +273,10 @@ Partial Public Class dbSyncTool
             rtbWrite(ex.Message, True, True, "actlog")
             talderexGV.talderexErrorHandler(ex)
             Return False
+        Finally
+            If talderexConn IsNot Nothing Then
+                talderexConn.Dispose()
+            End If
         End Try
 
     End Function
