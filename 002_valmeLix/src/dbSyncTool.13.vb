@@ -128,7 +128,7 @@ Partial Public Class dbSyncTool
                 getFiles = talderexGV.talderexDatabaseName(row_Item.Item("fldtblname").Split("_")(0), True, "")
                 dynSql = "select * from " & firstFile & "." & row_Item.Item("fldtblname") & ""
                 dt_source_local = talderexDbsTool.GetListTable(dynSql, 1, False)
-                If dt_source_local Is Nothing Or dt_source_local.Rows.Count = 0 Then
+                If dt_source_local Is Nothing OrElse dt_source_local.Rows.Count = 0 Then
                     Continue For
                 End If
                 datafields = String.Empty
@@ -201,19 +201,27 @@ Partial Public Class dbSyncTool
                             End Select
                             Select Case col.DataType.Name.ToLower
                                 Case "datetime".ToLower
-                                    Dim dtm As DateTime = CDate(row.Item(col.ColumnName))
-                                    datafields = "'" & dtm.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                    If row.Item(col.ColumnName) Is DBNull.Value Then
+                                        datafields = "NULL"
+                                    Else
+                                        Dim dtm As DateTime = CDate(row.Item(col.ColumnName))
+                                        datafields = "'" & dtm.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                    End If
 
                                 Case "timespan".ToLower
-                                    Dim mtsp As TimeSpan = row.Item(col.ColumnName)
-                                    datafields = "'" & mtsp.ToString & "'"
+                                    If row.Item(col.ColumnName) Is DBNull.Value Then
+                                        datafields = "NULL"
+                                    Else
+                                        Dim mtsp As TimeSpan = row.Item(col.ColumnName)
+                                        datafields = "'" & mtsp.ToString & "'"
+                                    End If
 
                                 Case "String".ToLower
                                     'data cleaning
                                     If row.Item(col.ColumnName) Is DBNull.Value Then
                                         row.Item(col.ColumnName) = ""
                                     End If
-                                    Dim dataStr As String = row.Item(col.ColumnName).Replace("\", "\\").Replace(",", "\,").Replace("'", "\'").Replace(Chr(34), "\" & Chr(34)).Replace("'", "\:")
+                                    Dim dataStr As String = row.Item(col.ColumnName).Replace("\", "\\").Replace(",", "\,").Replace("'", "\'").Replace(Chr(34), "\" & Chr(34)).Replace(":", "\:")
                                     datafields = "'" & dataStr & "'"
                                 Case Else
                                     If row.Item(col.ColumnName) Is DBNull.Value Then
