@@ -7,8 +7,9 @@ Partial Public Class dbSyncTool
 
     Public Function syncPreviousData(trackTblOf As DataTable, Optional notinLocal As Boolean = False) As Boolean
 
+        Dim _conn As MySqlConnection = Nothing
         Try
-            Dim _conn = talderexGV.talderexDbsConnection(False)
+            _conn = talderexGV.talderexDbsConnection(False)
             _conn.Open()
             Dim _cmd = New MySqlCommand
             _cmd.Connection = _conn
@@ -147,13 +148,21 @@ Partial Public Class dbSyncTool
 
                                 Select Case col.DataType.Name.ToLower
                                     Case "datetime".ToLower
-                                        Dim _d_date As DateTime = tlb2.Rows(0)(col.ColumnName)
-                                        colrow = "'" & _d_date.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                        If tlb2.Rows(0)(col.ColumnName) Is DBNull.Value Then
+                                            colrow = "NULL"
+                                        Else
+                                            Dim _d_date As DateTime = tlb2.Rows(0)(col.ColumnName)
+                                            colrow = "'" & _d_date.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                        End If
 
                                     Case "timespan".ToLower
 
-                                        Dim _d_time As TimeSpan = tlb2.Rows(0)(col.ColumnName)
-                                        colrow = "'" & _d_time.ToString & "'"
+                                        If tlb2.Rows(0)(col.ColumnName) Is DBNull.Value Then
+                                            colrow = "NULL"
+                                        Else
+                                            Dim _d_time As TimeSpan = tlb2.Rows(0)(col.ColumnName)
+                                            colrow = "'" & _d_time.ToString & "'"
+                                        End If
 
                                     Case "String".ToLower
                                         If tlb2.Rows(0)(col.ColumnName) Is DBNull.Value Then
@@ -167,7 +176,11 @@ Partial Public Class dbSyncTool
                                         If tlb2.Rows(0)(col.ColumnName) Is DBNull.Value Then
                                             tlb2.Rows(0)(col.ColumnName) = 0
                                         End If
-                                        colrow = "'" & tlb2.Rows(0)(col.ColumnName) & "'"
+                                        Dim _v As Object = tlb2.Rows(0)(col.ColumnName)
+                                        If TypeOf _v Is Boolean Then
+                                            _v = If(CBool(_v), 1, 0)
+                                        End If
+                                        colrow = "'" & Convert.ToString(_v, Globalization.CultureInfo.InvariantCulture) & "'"
                                 End Select
 
                                 _sqlIR &= colrow & ","
@@ -195,6 +208,10 @@ Partial Public Class dbSyncTool
             renriZaVariables.talderexErrorHandler(ex)
             Return False
         Finally
+            If _conn IsNot Nothing Then
+                _conn.Close()
+                _conn.Dispose()
+            End If
         End Try
     End Function
 
