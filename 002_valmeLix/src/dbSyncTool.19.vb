@@ -192,7 +192,7 @@ Partial Public Class dbSyncTool
             Dim muOfServerUser As String = talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexDbsCredential", backupType & "Id", "", "", "").Trim
             Dim muOfServerPswd As String = talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexDbsCredential", backupType & "Pw", "", "", "").Trim
             Dim muOfServerApp As String = Path.Combine(talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "ipnpath", "ServerPathDBS", "", "", ""), "bin", "mysqldump.exe")
-            Dim connArgs As String = String.Format("{0} {1} {2}", quoteArgument("-h" & muOfServerHost), quoteArgument("-u" & muOfServerUser), quoteArgument("-p" & muOfServerPswd))
+            Dim connArgs As String = String.Format("{0} {1} {2} {3}", quoteArgument("-h" & muOfServerHost), quoteArgument("-P" & muOfServerPort), quoteArgument("-u" & muOfServerUser), quoteArgument("-p" & muOfServerPswd))
             Dim dbsCommand As String = ""
             Dim strDirectory As String = Path.Combine(talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "ipnpath", "ServerPathDBS", "", "", ""), "bin")
 
@@ -218,7 +218,7 @@ Partial Public Class dbSyncTool
             End If
             muOfBackupSyncFile = ""
             muOfBackupSyncFile = My.Computer.FileSystem.CombinePath(muOfBackupDirectory, talderexGV.talderexDatabaseName("talderex", False, "") & "." & muOfSSLLocation.Split(".")(0) & ".@#$")
-            System.IO.File.Create(muOfBackupSyncFile)
+            System.IO.File.Create(muOfBackupSyncFile).Close()
 
             Dim psi As New System.Diagnostics.ProcessStartInfo()
             psi.FileName = muOfServerApp
@@ -283,12 +283,21 @@ Partial Public Class dbSyncTool
                 ' openssl is started before the dump so its stdin is ready to receive the piped
                 ' output.
                 p.Start()
-                Using dump As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
-                    ' The whole dump is copied before WaitForExit. Waiting first could deadlock
-                    ' once the stdout pipe buffer fills.
-                    dump.StandardOutput.BaseStream.CopyTo(p.StandardInput.BaseStream)
-                    dump.WaitForExit()
-                End Using
+                Try
+                    Using dump As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
+                        ' The whole dump is copied before WaitForExit. Waiting first could deadlock
+                        ' once the stdout pipe buffer fills.
+                        dump.StandardOutput.BaseStream.CopyTo(p.StandardInput.BaseStream)
+                        dump.WaitForExit()
+                        If dump.ExitCode <> 0 Then
+                            Throw New Exception("mysqldump exited with code " & dump.ExitCode & " for " & row("flddbname").ToString & "." & row("fldtblname").ToString)
+                        End If
+                    End Using
+                Catch
+                    If Not p.HasExited Then p.Kill()
+                    p.Close()
+                    Throw
+                End Try
                 ' Closing stdin is the end-of-input signal openssl needs to finish the file.
                 ' Without it, WaitForExit below would not return.
                 p.StandardInput.Close()
