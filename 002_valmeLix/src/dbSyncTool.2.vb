@@ -98,7 +98,7 @@ Partial Public Class dbSyncTool
 
             pb1.Value = pb1.Value + 1
             ' If no row matches, FirstOrDefault returns Nothing and the indexer throws. The Catch
-            ' reports it, but pnlMenu stays disabled because it is only re-enabled inside the Try.
+            ' reports it, and the Finally re-enables pnlMenu.
             viewedDate = dtSyncdefaults.Select("fldid = '" & renriZa.renriZaVariables.galreniaDictionary("counterNo") &
                                                "' AND fldgroup = 'lastCounterPush' AND fldtype = 'Date'").FirstOrDefault()("fldvalue").ToString.ToLower
 
@@ -178,7 +178,7 @@ Partial Public Class dbSyncTool
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)
         Finally
-
+            pnlMenu.Enabled = True
         End Try
 
     End Sub
@@ -312,10 +312,9 @@ Partial Public Class dbSyncTool
 
             Select Case syncType.ToLower
                 Case "Synchronise".ToLower
-                    ' This match is exact and case-sensitive, unlike the gate above. FORCESYNC,
-                    ' and also "proceed" in lower case, skips the up-to-date check and goes
-                    ' straight to syncData.
-                    If txtConfirm.Text = "PROCEED" Then
+                    ' This match ignores case, like the gate above. FORCESYNC skips the
+                    ' up-to-date check and goes straight to syncData.
+                    If txtConfirm.Text.ToUpper = "PROCEED" Then
                         pushDate = CType(dtSyncdefaults.Compute("MAX(fldvalue)", "fldgroup = 'lastCounterPush' AND fldtype = 'Date'"), String)
 
                         viewedDate = dtSyncdefaults.Select("fldid = '" & renriZa.renriZaVariables.galreniaDictionary("counterNo") &
