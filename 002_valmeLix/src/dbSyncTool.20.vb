@@ -64,6 +64,7 @@ Partial Public Class dbSyncTool
             start.RedirectStandardError = True
             start.RedirectStandardInput = False
             start.RedirectStandardOutput = True
+            start.StandardOutputEncoding = System.Text.Encoding.Default
             start.UseShellExecute = False
             start.CreateNoWindow = True
             start.ErrorDialog = False
@@ -113,7 +114,13 @@ Partial Public Class dbSyncTool
                             proc.StartInfo = start
                             AddHandler proc.OutputDataReceived, AddressOf OnDataReceived1
 
-                            proc.Start()
+                            Try
+                                proc.Start()
+                            Catch
+                                OutputStream.Close()
+                                proc.Close()
+                                Throw
+                            End Try
                             proc.BeginOutputReadLine()
                             ' WaitForExit without a timeout also waits for the asynchronous output
                             ' to reach its end, so every line is written before the stream is
