@@ -9,6 +9,8 @@ Partial Public Class dbSyncTool
 
     Function syncData(ByVal dTableDefaultsOf As DataTable)
 
+        Dim mySqlConn As MySqlConnection = Nothing
+
         Try
             syncCancelFlag = False
 
@@ -30,7 +32,6 @@ Partial Public Class dbSyncTool
 
             Dim syncAction As String
 
-            Dim mySqlConn As MySqlConnection
             Dim mySqlCmd As MySqlCommand
 
 
@@ -809,11 +810,14 @@ Partial Public Class dbSyncTool
                 logString = " --> Failed"
                 rtbWrite(logString, True, False, "actlog")
 
+            Else
+                logString = " --> Done"
+                rtbWrite(logString, True, False, "actlog")
             End If
-            logString = " --> Done"
-            rtbWrite(logString, True, False, "actlog")
 
         Finally
+
+            If mySqlConn IsNot Nothing Then mySqlConn.Dispose()
 
             ' The activity log is saved on every exit, including after an exception.
             logWrite(Me.actlog, "rtbName")
