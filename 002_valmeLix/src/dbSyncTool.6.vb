@@ -75,9 +75,10 @@ Partial Public Class dbSyncTool
 
     Public Function schema_table(ByVal dbsName As String, Optional sqlstrof As String = "tables", Optional tableof As String = "") As DataTable
         Dim dt As New DataTable
+        Dim dbc As MySqlConnection = Nothing
         Try
             Dim cmd As MySqlCommand = New MySqlCommand
-            Dim dbc As MySqlConnection = talderexGV.talderexDbsConnection(False)
+            dbc = talderexGV.talderexDbsConnection(False)
             dbc.Open()
             dbc.ChangeDatabase(dbsName)
             cmd.CommandText = ""
@@ -113,11 +114,13 @@ Partial Public Class dbSyncTool
             renriZaVariables.talderexErrorHandler(ex)
             Return dt
         Finally
+            If dbc IsNot Nothing Then dbc.Dispose()
         End Try
     End Function
 
     Public Function CreateLocalTables(ByVal dbsArray As String(), ByVal update_flagOf As Date, ByVal tracktblLocalOf As DataTable) As Boolean
         Dim tbl As New DataTable
+        Dim dbc As MySqlConnection = Nothing
 
         Try
             Dim sql As String = ""
@@ -125,7 +128,7 @@ Partial Public Class dbSyncTool
             Dim tblLocal As String = ""
 
             Dim cmd As MySqlCommand = New MySqlCommand
-            Dim dbc As MySqlConnection = talderexGV.talderexDbsConnection(False)
+            dbc = talderexGV.talderexDbsConnection(False)
             dbc.Open()
             cmd.CommandText = ""
             cmd.Connection = dbc
@@ -177,16 +180,18 @@ Partial Public Class dbSyncTool
             renriZaVariables.talderexErrorHandler(ex)
             Return False
         Finally
+            If dbc IsNot Nothing Then dbc.Dispose()
         End Try
     End Function
 
     Public Function MergeRecords(ByVal update_flagOf As Date, ByVal trackTblOf As DataTable) As Boolean
+        Dim dbc As MySqlConnection = Nothing
         Try
             Dim sql As String = ""
             Dim aff As Integer = 0
 
             Dim cmd As MySqlCommand = New MySqlCommand
-            Dim dbc As MySqlConnection = talderexGV.talderexDbsConnection(False)
+            dbc = talderexGV.talderexDbsConnection(False)
             dbc.Open()
             cmd.CommandText = ""
             cmd.Connection = dbc
@@ -325,6 +330,7 @@ Partial Public Class dbSyncTool
             renriZaVariables.talderexErrorHandler(ex)
             Return False
         Finally
+            If dbc IsNot Nothing Then dbc.Dispose()
         End Try
     End Function
 End Class
