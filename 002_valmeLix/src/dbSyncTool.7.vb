@@ -14,12 +14,13 @@ Partial Public Class dbSyncTool
     ''' once every table is processed.
     ''' </summary>
     Public Function updateLocalRecords(ByVal dTableTables As System.Data.DataTable) As Boolean
+        Dim cn As MySqlConnection = Nothing
         Try
             Dim cmd As New MySqlCommand
             Dim l_dbs As String
             Dim t_fields As String
             Dim l_rows As Integer
-            Dim cn As MySqlConnection = talderexGV.talderexDbsConnection(False)
+            cn = talderexGV.talderexDbsConnection(False)
 
             cn.Open()
             cmd.CommandText = ""
@@ -133,16 +134,19 @@ Partial Public Class dbSyncTool
             rtbWrite(ex.Message, True, True, "actlog")
             renriZaVariables.talderexErrorHandler(ex)
             Return False
+        Finally
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Function
     Public Function verifyDeletedRecords() As Boolean
+        Dim cn As MySqlConnection = Nothing
         Try
             Dim cmd As New MySqlCommand
             Dim l_dbs As String
             Dim l_dataTable As DataTable
             Dim l_createTables As Boolean
 
-            Dim cn As MySqlConnection = talderexGV.talderexDbsConnection(False)
+            cn = talderexGV.talderexDbsConnection(False)
 
             cn.Open()
             cmd.CommandText = ""
@@ -196,6 +200,8 @@ Partial Public Class dbSyncTool
             rtbWrite(ex.Message, True, True, "actlog")
             renriZaVariables.talderexErrorHandler(ex)
             Return False
+        Finally
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
 
     End Function
@@ -204,12 +210,13 @@ Partial Public Class dbSyncTool
     ''' deleting use the same server.
     ''' </summary>
     Public Function syncDeletedRecords(update_flagOf As String, Optional remoteServerOf As Boolean = False) As Boolean
+        Dim cn As MySqlConnection = Nothing
         Try
             Dim cmd As New MySqlCommand
             Dim l_dbs As String
             Dim l_dataTable As DataTable
 
-            Dim cn As MySqlConnection = talderexGV.talderexDbsConnection(remoteServerOf)
+            cn = talderexGV.talderexDbsConnection(remoteServerOf)
 
             cn.Open()
             cmd.CommandText = ""
@@ -271,17 +278,20 @@ Partial Public Class dbSyncTool
             rtbWrite(ex.Message, True, True, "actlog")
             renriZaVariables.talderexErrorHandler(ex)
             Return False
+        Finally
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
 
     End Function
 
     Public Function mergeDeletedRecords() As Boolean
+        Dim cn As MySqlConnection = Nothing
         Try
             Dim cmd As New MySqlCommand
             Dim l_dbs As String
             Dim l_dataTable As DataTable
 
-            Dim cn As MySqlConnection = talderexGV.talderexDbsConnection(False)
+            cn = talderexGV.talderexDbsConnection(False)
 
             cn.Open()
             cmd.CommandText = ""
@@ -346,6 +356,8 @@ Partial Public Class dbSyncTool
             rtbWrite(ex.Message, True, True, "actlog")
             renriZaVariables.talderexErrorHandler(ex)
             Return False
+        Finally
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
 
     End Function
