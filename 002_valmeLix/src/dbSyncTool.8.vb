@@ -33,10 +33,11 @@ Partial Public Class dbSyncTool
 
         Dim sqlCommand As MySqlCommand
         Dim dtblUpdates As DataTable
+        Dim talderexMySqlConnection As MySqlConnection = Nothing
 
         Try
             sqlCommand = New MySqlCommand
-            Dim talderexMySqlConnection As MySqlConnection = talderexGV.talderexDbsConnection(False)
+            talderexMySqlConnection = talderexGV.talderexDbsConnection(False)
 
             talderexMySqlConnection.Open()
             sqlCommand.CommandText = ""
@@ -117,6 +118,7 @@ Partial Public Class dbSyncTool
         Catch ex As Exception
             rtbWrite(ex.Message, True, True, "actlog")
             talderexErrorHandler(ex)
+            If talderexMySqlConnection IsNot Nothing Then talderexMySqlConnection.Dispose()
             syncDeletedRecords_XXX = False
         End Try
 
@@ -132,6 +134,7 @@ Partial Public Class dbSyncTool
             ByVal trackTblOf As DataTable) As Boolean
 
         Dim newTable As New DataTable
+        Dim talderexMySqlConnection As MySqlConnection = Nothing
         Try
             Dim sqlCommand As MySqlCommand
 
@@ -139,7 +142,7 @@ Partial Public Class dbSyncTool
             Dim isSQLresult As Integer
             Dim CmdTxt, dbName, SqlCmdTxt As String
 
-            Dim talderexMySqlConnection As MySqlConnection = talderexGV.talderexDbsConnection(False)
+            talderexMySqlConnection = talderexGV.talderexDbsConnection(False)
             talderexMySqlConnection.Open()
 
             sqlCommand = New MySqlCommand
@@ -249,18 +252,27 @@ Partial Public Class dbSyncTool
                             Next
 
                             Select Case col.ColumnName.ToLower
-                                Case "ListSno".ToLower, "mautono".ToLower, "dautono".ToLower
+                                Case "ListSno".ToLower, "mautono".ToLower, "dautono".ToLower,
+                                    "cud_status".ToLower
                                     Continue For
                             End Select
 
                             Select Case col.DataType.Name.ToLower
                                 Case "datetime".ToLower
-                                    Dim tempdate As Date = CDate(getRow(col.ColumnName))
-                                    isSQLupdate = "'" & tempdate.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                    If getRow(col.ColumnName) Is DBNull.Value Then
+                                        isSQLupdate = "NULL"
+                                    Else
+                                        Dim tempdate As Date = CDate(getRow(col.ColumnName))
+                                        isSQLupdate = "'" & tempdate.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                    End If
 
                                 Case "timespan".ToLower
-                                    Dim TimeSp As TimeSpan = getRow(col.ColumnName)
-                                    isSQLupdate = "'" & TimeSp.ToString & "'"
+                                    If getRow(col.ColumnName) Is DBNull.Value Then
+                                        isSQLupdate = "NULL"
+                                    Else
+                                        Dim TimeSp As TimeSpan = getRow(col.ColumnName)
+                                        isSQLupdate = "'" & TimeSp.ToString & "'"
+                                    End If
 
                                 Case "String".ToLower
                                     ' A NULL string is written as an empty string, and the fetched
@@ -317,6 +329,7 @@ Partial Public Class dbSyncTool
 
             rtbWrite(ex.Message, True, True, "actlog")
             talderexErrorHandler(ex)
+            If talderexMySqlConnection IsNot Nothing Then talderexMySqlConnection.Dispose()
 
             downloadRecords = False
         End Try
