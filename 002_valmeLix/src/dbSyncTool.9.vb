@@ -5,11 +5,11 @@ Partial Public Class dbSyncTool
 
     Public Function ImportExportRecords(update_flagOf As String, trackTblOf As DataTable, Optional exportFlag As Boolean = False) As Boolean
         Dim dt_getData As New DataTable
+        Dim talderexDbsConnection As MySql.Data.MySqlClient.MySqlConnection = Nothing
+        Dim talderexDbsCommand As New MySql.Data.MySqlClient.MySqlCommand
         Try
-            Dim talderexDbsConnection As MySql.Data.MySqlClient.MySqlConnection
             talderexDbsConnection = talderexGV.talderexDbsConnection(exportFlag)
             talderexDbsConnection.Open()
-            Dim talderexDbsCommand As New MySql.Data.MySqlClient.MySqlCommand
             talderexDbsCommand.Connection = talderexDbsConnection
             talderexDbsCommand.CommandType = CommandType.Text
             Dim rowsAffected As Integer = 0
@@ -114,18 +114,26 @@ Partial Public Class dbSyncTool
                                     Case "ListSno".ToLower, "mautono".ToLower, "dautono".ToLower, "cud_status".ToLower ' fields_to ignore 
                                     Case Else
                                         ' convert all data to string with datatype check
-                                        Dim prmValue As String
+                                        Dim prmValue As Object
                                         Select Case childColumn.DataType.Name.ToLower
                                             Case "datetime".ToLower
                                                 Dim dtStr As Date
-                                                dtStr = CDate(childRow(childColumn.ColumnName))
+                                                If childRow(childColumn.ColumnName) Is DBNull.Value Then
+                                                    prmValue = DBNull.Value
+                                                Else
+                                                    dtStr = CDate(childRow(childColumn.ColumnName))
 
-                                                prmValue = dtStr.ToString("yyyy-MM-dd HH:mm:ss")
+                                                    prmValue = dtStr.ToString("yyyy-MM-dd HH:mm:ss")
+                                                End If
 
                                             Case "timespan".ToLower
                                                 Dim tSpan As TimeSpan
-                                                tSpan = childRow(childColumn.ColumnName)
-                                                prmValue = tSpan.ToString
+                                                If childRow(childColumn.ColumnName) Is DBNull.Value Then
+                                                    prmValue = DBNull.Value
+                                                Else
+                                                    tSpan = childRow(childColumn.ColumnName)
+                                                    prmValue = tSpan.ToString
+                                                End If
                                             Case "String".ToLower
                                                 If childRow(childColumn.ColumnName) Is DBNull.Value Then childRow(childColumn.ColumnName) = ""
                                                 prmValue = CStr(childRow(childColumn.ColumnName))
@@ -178,6 +186,9 @@ Partial Public Class dbSyncTool
             rtbWrite(ex.Message, True, True, "actlog")
             renriZaVariables.talderexErrorHandler(ex)
             Return False
+        Finally
+            If talderexDbsCommand IsNot Nothing Then talderexDbsCommand.Dispose()
+            If talderexDbsConnection IsNot Nothing Then talderexDbsConnection.Dispose()
         End Try
 
     End Function
