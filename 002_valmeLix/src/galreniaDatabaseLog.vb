@@ -243,6 +243,13 @@ Public Class galreniaDatabaseLog
                 End Select
 
 
+                ' As logDBCreate leaves them out of the log database (its only caller passes no
+                ' syncDefaultTblFlag).
+                Select Case druot.Item(column_tblname).ToString.ToLower
+                    Case "trd_24h_posinvoicehold_det".ToLower, "trd_24h_posinvoicehold_mst".ToLower,
+                         "def_0001_sync_tables".ToLower, "def_0002_sync_defaults".ToLower : GoTo nextRow
+                End Select
+
                 ' Column names come from the live source table, and the log table must have the
                 ' same columns plus cud_status. A column added to the source after the log
                 ' database was built makes the log insert fail, and a failing AFTER trigger fails
@@ -265,9 +272,10 @@ Public Class galreniaDatabaseLog
                 ' the closing date, or four parts, "docdate,abc_01_head,headid,parentid". The
                 ' four-part form looks the date up elsewhere: SELECT docdate INTO @mstdate FROM
                 ' `<db for abc>`.`abc_01_head` WHERE headid = OLD.parentid. String.Split always
-                ' returns at least one element, so an empty value gives length 1 with an empty
-                ' column name.
+                ' returns at least one element, so an empty value is replaced with an empty array
+                ' below.
                 Dim colPosArray As String() = druot.Item(column_tblupdate).ToString.Split(",")
+                If druot.Item(column_tblupdate).ToString = String.Empty Then colPosArray = New String() {}
                 Dim fcolID1 = String.Empty
                 Dim fIndId1 = String.Empty
                 Dim fdateRLAT1 = String.Empty
@@ -301,6 +309,7 @@ Public Class galreniaDatabaseLog
                                 swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                                 swOf.WriteLine("END IF;")
                             Case Else
+                                swOf.WriteLine("SET @mstdate = NULL;")
                                 swOf.WriteLine("SELECT " & fcolID1 & " INTO @mstdate FROM `" & talderexGV.talderexDatabaseName(fIndId1.Split("_")(0)) & "`.`" & fIndId1 & "` ")
                                 swOf.WriteLine("WHERE " & fcolName1 & " = OLD." & fdateRLAT1 & ";")
 
@@ -348,6 +357,7 @@ Public Class galreniaDatabaseLog
                         swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                         swOf.WriteLine("END IF;")
                     Case Else
+                        swOf.WriteLine("SET @mstdate = NULL;")
                         swOf.WriteLine("SELECT " & fcolID1 & " INTO @mstdate FROM `" & talderexGV.talderexDatabaseName(fIndId1.Split("_")(0)) & "`.`" & fIndId1 & "` ")
                         swOf.WriteLine("WHERE " & fcolName1 & " = NEW." & fdateRLAT1 & ";")
                         swOf.WriteLine("IF NOT @mstdate IS NULL AND @mstdate < '" & tdATEclose & "' THEN ")
@@ -390,6 +400,7 @@ Public Class galreniaDatabaseLog
                         swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                         swOf.WriteLine("END IF;")
                     Case Else
+                        swOf.WriteLine("SET @mstdate = NULL;")
                         swOf.WriteLine("SELECT " & fcolID1 & " INTO @mstdate FROM `" & talderexGV.talderexDatabaseName(fIndId1.Split("_")(0)) & "`.`" & fIndId1 & "` ")
                         swOf.WriteLine("WHERE " & fcolName1 & " = OLD." & fdateRLAT1 & ";")
                         swOf.WriteLine("IF @mstdate IS NULL THEN ")
@@ -399,6 +410,7 @@ Public Class galreniaDatabaseLog
                         swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                         swOf.WriteLine("END IF;")
 
+                        swOf.WriteLine("SET @mstdate = NULL;")
                         swOf.WriteLine("SELECT " & fcolID1 & " INTO @mstdate FROM `" & talderexGV.talderexDatabaseName(fIndId1.Split("_")(0)) & "`.`" & fIndId1 & "` ")
                         swOf.WriteLine("WHERE " & fcolName1 & " = NEW." & fdateRLAT1 & ";")
                         swOf.WriteLine("IF @mstdate IS NULL THEN ")
@@ -520,8 +532,8 @@ nextRow:
     ''' </summary>
     Public Function logDBCreate(ByVal logDBNameOf As String, ByVal dbsArray() As String, Optional ByVal PartitionFlag As Boolean = False, Optional ByVal syncDefaultTblFlag As Boolean = False, Optional ByVal inserData As Boolean = False)
         talderexDB = talderexFrm
+        Dim SQLCon As MySqlConnection = Nothing
         Try
-            Dim SQLCon As MySqlConnection
             SQLCon = talderexGV.talderexDbsConnection
             SQLCon.Open()
             Dim cmd As New MySqlCommand
@@ -703,6 +715,7 @@ nextRow:
             renriZaVariables.talderexErrorHandler(ex)
             Return Nothing
         Finally
+            If SQLCon IsNot Nothing Then SQLCon.Close()
         End Try
     End Function
     ''' <summary>
