@@ -37,8 +37,8 @@ Partial Public Class galreniaDatabaseUpdate
             Dim partition As String = String.Empty
             If Not partitions Is Nothing AndAlso partitions.Rows.Count > 0 Then
                 For Each dRow As DataRow In partitions.Rows
-                    ' Every bound except MAXVALUE gets a trailing comma. The clause is only valid
-                    ' if the MAXVALUE partition comes last, which the ordinal ordering keeps.
+                    ' Every bound except MAXVALUE gets a trailing comma; one left after the last
+                    ' bound is trimmed once the loop ends.
                     partition &= "PARTITION " & dRow("PARTITION_NAME") & " VALUES LESS THAN "
                     Dim desc As String = dRow("PARTITION_DESCRIPTION").ToString.ToLower
                     If (desc = "MAXVALUE".ToLower) Then
@@ -47,6 +47,7 @@ Partial Public Class galreniaDatabaseUpdate
                         partition &= "(" & dRow("PARTITION_DESCRIPTION") & "), "
                     End If
                 Next
+                partition = partition.TrimEnd(","c, " "c)
             Else
                 ' Used when the voucher table has no partitions: everything before 2020 goes to
                 ' one partition and everything later to the other.
@@ -81,7 +82,7 @@ Partial Public Class galreniaDatabaseUpdate
 
                     Case "cst_97_jobcard_13510".ToLower
 
-                        ra = talderexDB("CREATE `cst_97_jobcard_13510`", "CREATE TABLE IF NOT EXISTS " & talderexGV.talderexDatabaseName("cst", False, "") & ".`cst_97_jobcard_13510` ( `dautono` int(10) unsigned NOT NULL DEFAULT 1, `ctno` char(15) NOT NULL DEFAULT '9750-00000001', `cdate` date NOT NULL DEFAULT '2000-01-01', `jtype` char(12) NOT NULL DEFAULT '', `jbrand` char(500) NOT NULL DEFAULT '', `jmodel` char(50) NOT NULL DEFAULT '', `jyear` char(50) NOT NULL DEFAULT '', `jnote` varchar(100) NOT NULL DEFAULT '', `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, PRIMARY KEY (`ctno`, `cdate`), KEY `ind_jtype` (`jtype`) USING BTREE, KEY `ind_jbrand` (`jbrand`) USING BTREE, KEY `ind_jmodel` (`jmodel`) USING BTREE, KEY `ind_jyear` (`jyear`) USING BTREE )  ENGINE=INNODB DEFAULT CHARSET=UTF8")
+                        ra = talderexDB("CREATE `cst_97_jobcard_13510`", "CREATE TABLE IF NOT EXISTS " & talderexGV.talderexDatabaseName("cst", False, "") & ".`cst_97_jobcard_13510` ( `dautono` int(10) unsigned NOT NULL DEFAULT 1, `ctno` char(15) NOT NULL DEFAULT '9750-00000001', `cdate` date NOT NULL DEFAULT '2000-01-01', `jtype` char(12) NOT NULL DEFAULT '', `jbrand` varchar(500) NOT NULL DEFAULT '', `jmodel` char(50) NOT NULL DEFAULT '', `jyear` char(50) NOT NULL DEFAULT '', `jnote` varchar(100) NOT NULL DEFAULT '', `updated_at` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP, `update_flag` timestamp NOT NULL DEFAULT CURRENT_TIMESTAMP, PRIMARY KEY (`ctno`, `cdate`), KEY `ind_jtype` (`jtype`) USING BTREE, KEY `ind_jbrand` (`jbrand`) USING BTREE, KEY `ind_jmodel` (`jmodel`) USING BTREE, KEY `ind_jyear` (`jyear`) USING BTREE )  ENGINE=INNODB DEFAULT CHARSET=UTF8")
                         lCnt = talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & MySqlHelper.EscapeString(talderexGV.talderexDatabaseName("cst", False, "")) & "' " &
                                                  "AND TABLE_NAME = 'cst_97_jobcard_13510' AND partition_name IS NOT NULL " &
                                                  "ORDER BY PARTITION_ORDINAL_POSITION DESC", False)
