@@ -43,6 +43,7 @@ Partial Public Class galreniaDatabaseUpdate
                             partList &= "(" & partRow("PARTITION_DESCRIPTION") & "), "
                     End Select
                 Next
+                partList = partList.TrimEnd(","c, " "c)
             Else
                 ' Without partition rows for the voucher table, the layout falls back to two
                 ' partitions ending in MAXVALUE.
@@ -67,7 +68,7 @@ Partial Public Class galreniaDatabaseUpdate
                                   "UPDATE `" & tnsAcc & "`.`txt_91_master_det` det " _
                                 & " LEFT JOIN `" & tnsAcc & "`.`txt_68_booking_mst` book " _
                                 & "ON book.mtno = det.jtno " _
-                                & "SET `dexpl` = CONCAT(book.mino, ' - ', book.mtno, ' - ', det.dpname)")
+                                & "SET `dexpl` = IFNULL(CONCAT(book.mino, ' - ', book.mtno, ' - ', det.dpname), '')")
             End If
 
             i = talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) " _
@@ -85,7 +86,7 @@ Partial Public Class galreniaDatabaseUpdate
                                   "UPDATE `" & tnsAcc & "`.`txt_92_tailor_det` det " _
                                 & " LEFT JOIN `" & tnsAcc & "`.`txt_68_booking_mst` book " _
                                 & "ON book.mtno = det.jtno " _
-                                & "SET `dexpl` = CONCAT(book.mino, ' - ', book.mtno, ' - ', det.dpname)")
+                                & "SET `dexpl` = IFNULL(CONCAT(book.mino, ' - ', book.mtno, ' - ', det.dpname), '')")
             End If
 
             ' These run whether or not any column was added.
