@@ -291,8 +291,8 @@ Partial Public Class talderexDBUpdate
                             "KEY `ind_mtcode` (`mtcode`) USING BTREE, " & _
                             "KEY `ind_mtruckno` (`mtruckno`) USING BTREE, " & _
                             "KEY `ind_micode` (`micode`) USING BTREE, " & _
-                            "KEY `ind_mocode` (`micode`) USING BTREE, " & _
-                            "KEY `ind_mdcode` (`micode`) USING BTREE, " & _
+                            "KEY `ind_mocode` (`mocode`) USING BTREE, " & _
+                            "KEY `ind_mdcode` (`mdcode`) USING BTREE, " & _
                             "KEY `ind_mcash` (`mcash`) USING BTREE, " & _
                             "KEY `ind_mpost` (`mpost`) USING BTREE) " & _
                             "ENGINE=InnoDB DEFAULT CHARSET=utf8 /*!50100 PARTITION BY RANGE (to_days(mdate)) " & _
