@@ -646,11 +646,11 @@ Partial Public Class talderexDBUpdate
                 ra = Me("UPDATE `" & dbName & "` - `mtaxable` - 'Y'", "UPDATE `" & dbName & "`.`trd_20_salesinvoice_mst` SET mtaxable = IF(mvatitem > 0, mamt - mvatitem, 0) WHERE mvatinclusive = 'Y'")
                 ' 'I' and 'V' headers take the sum of dqtyamt - dqtyvatamt over their lines. A
                 ' header with no matching line gets NULL from the join, and the outer IF turns
-                ' that into 0, as it does a negative sum. Unlike the tables that follow, this
-                ' subquery has no WHERE on dqtyvatamt.
+                ' that into 0, as it does a negative sum. As in the tables that follow, only
+                ' lines with dqtyvatamt > 0 count.
                 ra = Me("UPDATE `" & dbName & "` - `mtaxable` - 'I, V'", "UPDATE `" & dbName & "`.`trd_20_salesinvoice_mst` mst " &
                                      "LEFT JOIN (SELECT dtno, IF(dqtyvatamt > 0, SUM(dqtyamt - dqtyvatamt), 0) dtaxable " &
-                                     "FROM `" & dbName & "`.`trd_20_salesinvoice_det` GROUP BY dtno) det ON det.dtno = mst.mtno " &
+                                     "FROM `" & dbName & "`.`trd_20_salesinvoice_det` WHERE dqtyvatamt > 0 GROUP BY dtno) det ON det.dtno = mst.mtno " &
                                      "SET mst.mtaxable = IF(det.dtaxable > 0, det.dtaxable, 0) WHERE mst.mvatinclusive IN ('I', 'V')")
             End If
             ra = Me("ALTER `trd_21_salesreturn_mst` - `mtaxable`", "ALTER TABLE " & dbName & ".`trd_21_salesreturn_mst` " &
