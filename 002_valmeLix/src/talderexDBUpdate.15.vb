@@ -257,6 +257,12 @@ Partial Public Class talderexDBUpdate
                                        "ADD COLUMN `mnamt` DECIMAL(13,2) NULL DEFAULT NULL AFTER `mamt`")
 
 
+            ' 'D' is the default for new rows. Only 'Y' counts as VAT-inclusive in the mnamt
+            ' formula.
+            ra = talderexUpdateDataStr("ALTER `txt_68_booking_mst` - mvatinclusive ADD",
+                                       "ALTER TABLE `" & shopCode & "`.`txt_68_booking_mst` " &
+                                       "ADD COLUMN `mvatinclusive` CHAR(1) NULL DEFAULT 'D' AFTER `mvatitem`")
+
             ' The net amount is the amount less the discount, with VAT added on top unless
             ' mvatinclusive is 'Y'. For mamt 100, mdisc 10 and mvatamount 5, 'Y' gives 90, while
             ' 'D' or any other value gives 95. A NULL in any operand gives NULL, and a NULL
@@ -266,12 +272,6 @@ Partial Public Class talderexDBUpdate
                                        "UPDATE `" & shopCode & "`.`txt_68_booking_mst` " &
                                        "SET mnamt = IF((`mvatinclusive` = 'Y'),(`mamt` - `mdisc`),((`mamt` - `mdisc`) + `mvatamount`)) " &
                                        "WHERE mnamt IS NULL")
-
-            ' 'D' is the default for new rows. Only 'Y' counts as VAT-inclusive in the mnamt
-            ' formula.
-            ra = talderexUpdateDataStr("ALTER `txt_68_booking_mst` - mvatinclusive ADD",
-                                       "ALTER TABLE `" & shopCode & "`.`txt_68_booking_mst` " &
-                                       "ADD COLUMN `mvatinclusive` CHAR(1) NULL DEFAULT 'D' AFTER `mvatitem`")
 
             ' Existing rows get '' in place of NULL. Rows inserted later still default to NULL,
             ' because the columns were added as NULL with no default.
