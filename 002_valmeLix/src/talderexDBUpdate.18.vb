@@ -43,9 +43,8 @@ Partial Public Class talderexDBUpdate
                     ' with 739251 and pmax with MAXVALUE give "PARTITION p1 VALUES LESS THAN
                     ' (739251), PARTITION pmax VALUES LESS THAN MAXVALUE".
                     strPartition &= "PARTITION " & drPartition("PARTITION_NAME") & " VALUES LESS THAN "
-                    ' The MAXVALUE entry is the only one written without a trailing comma. The
-                    ' assembled list is therefore valid only when ordinal order puts MAXVALUE
-                    ' last, which MySQL range partitioning requires anyway.
+                    ' The MAXVALUE entry is the only one written without a trailing comma; one
+                    ' left after a last numeric bound is trimmed once the loop ends.
                     Select Case drPartition("PARTITION_DESCRIPTION").ToString.ToLower
                         Case "MAXVALUE".ToLower
                             strPartition &= drPartition("PARTITION_DESCRIPTION")
@@ -53,6 +52,7 @@ Partial Public Class talderexDBUpdate
                             strPartition &= "(" & drPartition("PARTITION_DESCRIPTION") & "), "
                     End Select
                 Next
+                strPartition = strPartition.TrimEnd(","c, " "c)
             Else
                 ' This fallback applies when the reference table has no partitions or the lookup
                 ' returns no rows. Rows before the fixed cut-off go to popening and everything
@@ -79,9 +79,9 @@ Partial Public Class talderexDBUpdate
                 Select Case strVar.Trim.ToLower = galreniaDictionary("clientName").ToLower
                     Case True
 
-                        ' In the journal table below, mconvert, mcurrent, tdeb and tcrd are
+                        ' In the journal table below, mconvert and mcurrent are
                         ' decimal(13,10). Ten of the thirteen digits are decimals, so only values
-                        ' below 1000 fit, at most 999.9999999999. ddeb, dcrd, adeb and acrd are
+                        ' below 1000 fit, at most 999.9999999999. tdeb, tcrd, ddeb, dcrd, adeb and acrd are
                         ' decimal(13,2) and hold up to 99,999,999,999.99. updated_at changes on
                         ' every row update, while update_flag keeps the insert time.
                         Dim strPrefix As String = talderexDatabaseName("acc", False, "")
@@ -99,8 +99,8 @@ Partial Public Class talderexDBUpdate
                                                              "`tcode` varchar(12) NOT NULL DEFAULT '', " &
                                                              "`tname` varchar(100) NOT NULL DEFAULT '', " &
                                                              "`texpl` varchar(100) NOT NULL DEFAULT '', " &
-                                                             "`tdeb` decimal(13,10) NOT NULL DEFAULT 0, " &
-                                                             "`tcrd` decimal(13,10) NOT NULL DEFAULT 0, " &
+                                                             "`tdeb` decimal(13,2) NOT NULL DEFAULT 0, " &
+                                                             "`tcrd` decimal(13,2) NOT NULL DEFAULT 0, " &
                                                              "`dcode` varchar(12) NOT NULL DEFAULT '', " &
                                                              "`dname` varchar(100) NOT NULL DEFAULT '', " &
                                                              "`dexpl` varchar(100) NOT NULL DEFAULT '', " &
