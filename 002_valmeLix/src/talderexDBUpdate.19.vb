@@ -196,8 +196,8 @@ Partial Public Class talderexDBUpdate
                     ' column really differs. With no fldsync columns there is no guard.
                     If Not sqlsyncOLD = String.Empty Then sqlALTER = "IF !((" & sqlsyncOLD & ") <=> (" & sqlsyncNEW & ")) THEN"
                     ' The delete log table gets no delete trigger of its own, so removing its rows
-                    ' is never logged.
-                    If datarow(2).ToString.ToLower <> "def_0003_sync_delete" Then
+                    ' is never logged; nor does a table with no column for the delete record.
+                    If datarow(2).ToString.ToLower <> "def_0003_sync_delete" AndAlso sqlUPDATE <> String.Empty Then
                         fwrite.WriteLine("DROP TRIGGER IF EXISTS `" & datarow(2) & "_SYNC_TRACKING_DELETE`$$")
                         fwrite.WriteLine("CREATE DEFINER = CURRENT_USER TRIGGER ")
                         fwrite.WriteLine("`" & datarow(2) & "_SYNC_TRACKING_DELETE`")
