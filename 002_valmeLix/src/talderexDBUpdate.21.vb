@@ -100,20 +100,22 @@ Partial Public Class talderexDBUpdate
 
             ' This reads COLUMNS, not STATISTICS, so it covers every table that has mautono or
             ' dautono, keyed or not. A table with both columns yields two rows for the same file
-            ' name, and only the later row's script survives.
+            ' name, and the later row's statements are appended to the same script.
             Dim dtColumn As DataTable = talderexDbsTool.GetListTable("SELECT COLUMN_NAME, TABLE_NAME, TABLE_SCHEMA FROM information_schema.COLUMNS WHERE TABLE_SCHEMA = '" & sqlDbsName & "' AND COLUMN_NAME IN ('mautono', 'dautono')", 1, False)
             If (dtColumn IsNot Nothing AndAlso dtColumn.Rows.Count > 0) Then
 
                 pb1.Value = 0
                 pb1.Maximum = dtColumn.Rows.Count
+                Dim doneTables As New HashSet(Of String)
 
                 For Each dr As DataRow In dtColumn.Rows
                     pb1.Value += 1
+                    Dim firstRow As Boolean = doneTables.Add(dr("TABLE_NAME").ToString)
                     Dim tcust As String = My.Computer.FileSystem.CombinePath(stcust, dr("TABLE_NAME") & "_unique_Index.sql")
-                    If (System.IO.File.Exists(tcust)) Then System.IO.File.Delete(tcust)
-                    System.IO.File.Create(tcust).Dispose()
+                    If (firstRow AndAlso System.IO.File.Exists(tcust)) Then System.IO.File.Delete(tcust)
+                    If (firstRow) Then System.IO.File.Create(tcust).Dispose()
 
-                    Dim autoI As New IO.StreamWriter(IO.File.Open(tcust, System.IO.FileMode.OpenOrCreate))
+                    Dim autoI As New IO.StreamWriter(IO.File.Open(tcust, System.IO.FileMode.Append))
                     Dim dataColumn As List(Of talderexRAFiles) = Nothing
                     Dim textColumn As String = String.Empty
                     Using autoI
@@ -131,7 +133,7 @@ Partial Public Class talderexDBUpdate
                         ' _UNIQUE index is added.
                         Dim dtNew As DataTable = talderexDbsTool.GetListTable("SELECT INDEX_NAME FROM INFORMATION_SCHEMA.STATISTICS WHERE TABLE_SCHEMA = '" & sqlDbsName & "' AND TABLE_NAME = '" & sqlTableName & "' AND " & _
                                                                          "INDEX_NAME IN ('dautono', 'mautono') AND " & _
-                                                                         "COLUMN_NAME IN ('mautono', 'dautono')", 1, False)
+                                                                         "COLUMN_NAME = '" & dr("COLUMN_NAME") & "'", 1, False)
                         If (dtNew.Rows.Count > 0) Then
                             For Each drn As DataRow In dtNew.Rows
                                 autoI.Write("ALTER TABLE `" & dr("TABLE_SCHEMA") & "`.`" & dr("TABLE_NAME") & "` " & _
@@ -167,11 +169,13 @@ Partial Public Class talderexDBUpdate
                             dataColumn = talderexGV.talderexListObject(dlistDBupdate, "=", "List", dr("TABLE_NAME").ToString.Split("_")(1), textColumn, "", "", "")
 
                             ' Only the first name in the comma-separated fldname value gets a
-                            ' full-text index, and only if no FULLTEXT index on it exists yet.
+                            ' full-text index, and only if no FULLTEXT index on it exists yet, not
+                            ' counting an `ind_name` that the _remove_AI script drops.
+                            Dim dropsName As Boolean = dtfrom IsNot Nothing AndAlso dtfrom.Select("TABLE_NAME = '" & dr("TABLE_NAME") & "'").Length > 0
                             Dim dtFullText As DataTable = talderexDbsTool.GetListTable("SELECT COUNT(*) AS count FROM INFORMATION_SCHEMA.STATISTICS WHERE TABLE_SCHEMA = '" & sqlDbsName & "' AND TABLE_NAME = '" & sqlTableName & "' AND " & _
-                                                                                  "INDEX_TYPE = 'FULLTEXT' AND " & _
+                                                                                  "INDEX_TYPE = 'FULLTEXT' AND " & If(dropsName, "INDEX_NAME <> 'ind_name' AND ", "") & _
                                                                                   "COLUMN_NAME = '" & talderexGV.talderexListObject(dataColumn, "=", "Value", dr("TABLE_NAME").ToString.Split("_")(1), "", "", "", "fldname").ToString.Split(",")(0) & "'", 1, False)
-                            If (dtFullText.Rows(0).Item("count") = 0) Then
+                            If (firstRow AndAlso dtFullText.Rows(0).Item("count") = 0) Then
                                 autoI.WriteLine("ALTER TABLE `" & dr("TABLE_SCHEMA") & "`.`" & dr("TABLE_NAME") & "` " & _
                                                 "ADD FULLTEXT INDEX `ind_name` " & _
                                                 "(`" & talderexGV.talderexListObject(dataColumn, "=", "Value", dr("TABLE_NAME").ToString.Split("_")(1), "", "", "", "fldname").ToString.Split(",")(0) & "` ASC)$$")
