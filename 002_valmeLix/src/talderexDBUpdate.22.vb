@@ -85,10 +85,9 @@ Partial Public Class talderexDBUpdate
                                     Next
                                 End If
                                 ' Strips the trailing " AND " added by the loop above. If the
-                                ' table has none of the listed key columns, the string is empty,
-                                ' Remove throws, and the error handler ends the whole run with the
-                                ' script only partly written.
-                                productIdQuery = productIdQuery.Remove(productIdQuery.Length - 5, 5)
+                                ' table has none of the listed key columns, the string stays
+                                ' empty and no serial trigger is written for that table.
+                                If productIdQuery.Length >= 5 Then productIdQuery = productIdQuery.Remove(productIdQuery.Length - 5, 5)
 
                                 Dim needTrigger As Boolean = False
                                 Select Case fld
@@ -112,7 +111,7 @@ Partial Public Class talderexDBUpdate
                                                 needTrigger = True
                                         End Select
 
-                                        If needTrigger Then
+                                        If needTrigger AndAlso productIdQuery <> String.Empty Then
                                             ' Dropping first lets the script run again on a
                                             ' database that already has these triggers.
                                             sw.WriteLine($"DROP TRIGGER IF EXISTS `" & row(2) & "_bi_sno`$$")
