@@ -11,7 +11,7 @@ Partial Public Class talderexDBUpdate
 
     ''' <summary>
     ''' Writes &lt;dbsName&gt;_trigger_mino.sql with a BEFORE INSERT and a BEFORE UPDATE
-    ''' receipt-number trigger for every table that has an mcash column. Returns Nothing on success
+    ''' receipt-number trigger for every table that has an mcash and a mino column. Returns Nothing on success
     ''' and failure alike, and errors go only to talderexErrorHandler.
     ''' </summary>
     Function scriptRefnoTrigger(ByVal dbsName As String, Optional ByVal scriptFolder As String = Nothing)
@@ -79,6 +79,8 @@ Partial Public Class talderexDBUpdate
                     srefno = String.Empty
                     If rsTab.Rows.Count <> 0 Then
                         srefno = rsTab.Rows(0)("COLUMN_NAME").ToString
+                    Else
+                        Continue For
                     End If
 
                     ' DROP IF EXISTS lets the script run again over triggers it created before.
