@@ -17,9 +17,10 @@ Partial Public Class talderexDBUpdate
     ''' Nothing, and any error goes to talderexErrorHandler.
     ''' </summary>
     Public Function CreateSingleDatabase(ByVal dbname As String, ByVal dbsArray As String(), Optional ByVal PartitionFlag As Boolean = False, Optional ByVal syncDefaultTblFlag As Boolean = False, Optional ByVal inserData As Boolean = False)
+        Dim conn As MySqlConnection = Nothing
         Try
 
-            Dim conn As MySqlConnection = talderexGV.talderexDbsConnection(False)
+            conn = talderexGV.talderexDbsConnection(False)
             conn.Open()
 
             Dim _command As New MySqlCommand
@@ -179,6 +180,8 @@ proceed:
         Catch ex As Exception
             talderexErrorHandler(ex)
             Return Nothing
+        Finally
+            If conn IsNot Nothing Then conn.Close()
         End Try
     End Function
 
