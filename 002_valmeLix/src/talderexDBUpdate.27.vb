@@ -237,6 +237,7 @@ Partial Public Class talderexDBUpdate
         Catch ex As Exception
             ' Any failure from the steps above ends here. Drops, creates and truncation already
             ' done are not undone.
+            If SQLCon IsNot Nothing AndAlso SQLCon.State <> ConnectionState.Closed Then SQLCon.Close()
             talderexErrorHandler(ex)
         End Try
     End Sub
