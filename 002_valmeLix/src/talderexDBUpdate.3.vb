@@ -91,10 +91,10 @@ Partial Public Class talderexDBUpdate
             ' There is no WHERE clause, so every financial year row is set to OPEN on each run.
             ra = Me("UPDATE `talderex_0011_financialyear`- `flddescription`", "UPDATE " & talderexDBAName & ".`talderex_0011_financialyear` SET `flddescription`= 'OPEN'")
 
+            ra = Me("RENAME " & talderexDBAName & ".`talderex_6500_user`", "ALTER TABLE `" & talderexDBAName & "`.`talderex_6500_user` RENAME TO  `" & talderexDBAName & "`.`talderex_0043_defaults`")
             ' mautono is not auto-increment and has no key here, so the loop below supplies it.
             ' fldgroup is the only unique column.
             ra = Me("CREATE " & talderexDBAName & ".`talderex_0043_defaults`", "CREATE TABLE IF NOT EXISTS " & talderexDBAName & ".`talderex_0043_defaults` (`fldgroup` varchar(255) DEFAULT NULL, `fldtype` varchar(255) DEFAULT NULL, `fldid` varchar(255) DEFAULT NULL, `flddescription` varchar(255) DEFAULT NULL, `fldvalue` varchar(255) DEFAULT NULL, `mautono` int(11) NOT NULL DEFAULT 0, UNIQUE KEY `ind_UNIQUE` (`fldgroup`) USING BTREE, KEY `ind_id` (`fldid`) USING BTREE, KEY `ind_type` (`fldtype`) USING BTREE, KEY `ind_description` (`flddescription`) USING BTREE, KEY `ind_value` (`fldvalue`) USING BTREE ) ENGINE=InnoDB DEFAULT CHARSET=utf8")
-            ra = Me("RENAME " & talderexDBAName & ".`talderex_6500_user`", "ALTER TABLE `" & talderexDBAName & "`.`talderex_6500_user` RENAME TO  `" & talderexDBAName & "`.`talderex_0043_defaults`")
 
             ' This one instance encrypts the inserted rows and the fldgroup lookup in the final
             ' update, so both use the same key.
