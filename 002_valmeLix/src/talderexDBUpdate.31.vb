@@ -168,6 +168,7 @@ Partial Public Class talderexDBUpdate
                         scriptSnoTrigger(talderexGV.talderexDatabaseName("13616"), FolderBrowserDialog1.SelectedPath)
                     Case "XX"
                         scriptSnoTrigger(talderexGV.talderexDatabaseName("clc"), FolderBrowserDialog1.SelectedPath)
+                        scriptSnoTrigger(talderexGV.talderexDatabaseName("cnt"), FolderBrowserDialog1.SelectedPath)
                         scriptSnoTrigger(talderexGV.talderexDatabaseName("doc"), FolderBrowserDialog1.SelectedPath)
                         ' Under XX, del gets a reference-number trigger and no serial-number
                         ' trigger, while doc gets only a serial-number trigger. This is not the
