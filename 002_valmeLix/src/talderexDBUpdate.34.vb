@@ -78,7 +78,8 @@ Partial Public Class talderexDBUpdate
             talderexId = talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexDbsCredential", configSSL & "Id").Trim
             talderexPw = talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexDbsCredential", configSSL & "Pw").Trim
             Dim x As String = Path.Combine(talderexGV.talderexListObject(mlistInitialize, "=", "Value", "ipnpath", "ServerPathDBS"), "bin", "mysqldump.exe")
-            Dim str_cred As String = String.Format("-h{0} -u{1} -p{2}", talderexHostServer, talderexId, talderexPw)
+            Dim str_cred As String = QuoteArgument("--host=" & talderexHostServer) & " " & QuoteArgument("--port=" & talderexPort) & " " & _
+                                     QuoteArgument("--user=" & talderexId) & " " & QuoteArgument("--password=" & talderexPw)
             Dim cmdText As String = ""
             ' Each run writes to its own folder named clientName + "D" + a timestamp to the
             ' second. Two runs in the same second share a folder.
@@ -134,20 +135,31 @@ Partial Public Class talderexDBUpdate
                         ' The schema.table.@#$ name is what restoreDatabase parses to recover the
                         ' schema.
                         backupPathFile = My.Computer.FileSystem.CombinePath(toPathBackup, dr.Item("tblschema").ToString.ToLower & "." & dr.Item("tblname").ToString.ToLower & ".@#$")
-                        ' The stream is opened before the process starts and is closed only after
-                        ' WaitForExit.
+                        ' The stream is opened before the process starts and is closed after
+                        ' WaitForExit, or when an error ends the run early.
+                        Dim exitCode As Integer = -1
+                        Dim errText As String = String.Empty
                         OutputStream = New StreamWriter(backupPathFile, False, System.Text.Encoding.UTF8)
-                        psi.Arguments = cmdText
-                        proc.Start()
-                        proc.BeginOutputReadLine()
-                        ' When asynchronous output reading is in use, WaitForExit with no timeout
-                        ' also waits for the end of redirected output, so every line is handled
-                        ' before the flush.
-                        proc.WaitForExit()
-                        OutputStream.Flush()
-                        OutputStream.Close()
-                        proc.Close()
-                        rtbWrite("Done!", True, True, "rtbLog")
+                        Try
+                            psi.Arguments = cmdText
+                            proc.Start()
+                            proc.BeginOutputReadLine()
+                            errText = proc.StandardError.ReadToEnd()
+                            ' When asynchronous output reading is in use, WaitForExit with no timeout
+                            ' also waits for the end of redirected output, so every line is handled
+                            ' before the flush.
+                            proc.WaitForExit()
+                            OutputStream.Flush()
+                            exitCode = proc.ExitCode
+                        Finally
+                            OutputStream.Close()
+                            proc.Close()
+                        End Try
+                        If exitCode = 0 Then
+                            rtbWrite("Done!", True, True, "rtbLog")
+                        Else
+                            rtbWrite("Failed! " & errText.Trim, True, True, "rtbLog")
+                        End If
                         pb1.Value += 1
                 End Select
             Next
