@@ -187,6 +187,9 @@ Partial Public Class talderexDBUpdate
                     pnlWBControls.Visible = False
                     pnlLogDB.Visible = False
                     pnlWBActions.Visible = True
+                    For Each ctl As Control In pnlWBActions.Controls
+                        ctl.Visible = True
+                    Next
                     ' Query box takes two thirds of the panel less 50, value box one third. For a
                     ' 900-wide panel: query 550, value at x 580 and 300 wide.
                     rtbQuery.Width = CInt(pnlWBActions.Width * 2 / 3 - 50)
