@@ -39,13 +39,14 @@ Partial Public Class talderexDBUpdate
                         parstr &= dr("PARTITION_DESCRIPTION")
                     Else
                         ' A numeric bound is wrapped in parentheses and always followed by ", "
-                        ' for the next entry. The list is therefore well formed only when the last
-                        ' partition is MAXVALUE, which adds no separator. Example: rows (p1,
+                        ' for the next entry. A separator left after a final numeric bound is
+                        ' trimmed once the loop ends. Example: rows (p1,
                         ' 738000) and (p2, MAXVALUE) give "PARTITION p1 VALUES LESS THAN (738000),
                         ' PARTITION p2 VALUES LESS THAN MAXVALUE".
                         parstr &= "(" & dr("PARTITION_DESCRIPTION") & "), "
                     End If
                 Next dr
+                parstr = parstr.TrimEnd(","c, " "c)
             End If
             '---------------------
 
