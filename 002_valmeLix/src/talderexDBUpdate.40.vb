@@ -217,6 +217,9 @@ Partial Public Class talderexDBUpdate
             ' An exception stops the task where it is. Steps already done, such as the SET GLOBAL
             ' or scripts already run, stay in effect.
             renriZa.renriZaVariables.talderexErrorHandler(Ex)
+            If SQLCon IsNot Nothing AndAlso SQLCon.State <> ConnectionState.Closed Then
+                SQLCon.Close()
+            End If
         End Try
 
     End Sub
