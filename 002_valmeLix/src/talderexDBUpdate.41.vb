@@ -283,7 +283,7 @@ Partial Public Class talderexDBUpdate
             emailDetails(4) = CType(talderexGV.talderexListObject(listVersion, "=", "Value", "URL", "FixTool", "EmailHost", "", ""), String)
             emailDetails(5) = CType(talderexGV.talderexListObject(listVersion, "=", "Value", "URL", "FixTool", "EmailPort", "", ""), String)
 
-            Dim smtpClient As New SmtpClient()
+            Using smtpClient As New SmtpClient()
             smtpClient.EnableSsl = True
             smtpClient.DeliveryMethod = SmtpDeliveryMethod.Network
             smtpClient.Host = emailDetails(4)
@@ -294,8 +294,9 @@ Partial Public Class talderexDBUpdate
             smtpClient.Credentials = New System.Net.NetworkCredential(emailDetails(0), emailDetails(1))
             smtpClient.TargetName = ""
 
-            Dim message As New MailMessage()
+            Dim message As MailMessage
             message = New MailMessage()
+            Using message
             message.From = New MailAddress(emailDetails(0))
 
             message.IsBodyHtml = False
@@ -338,6 +339,8 @@ Partial Public Class talderexDBUpdate
             ' Send is synchronous and blocks the form until the server answers or fails; errors go
             ' to talderexErrorHandler.
             smtpClient.Send(message)
+            End Using
+            End Using
 
             Exit Try
         Catch ex As Exception
@@ -352,9 +355,9 @@ Partial Public Class talderexDBUpdate
     Private Sub sendEmailTCP(emailIdOf As String)
         Try
 
-            Dim tcpClientO As New System.Net.Sockets.TcpClient
+            Using tcpClientO As New System.Net.Sockets.TcpClient
             tcpClientO.Connect("mail.vendor.example", 26)
-            Dim tcpStreamO As System.Net.Sockets.NetworkStream = tcpClientO.GetStream()
+            Using tcpStreamO As System.Net.Sockets.NetworkStream = tcpClientO.GetStream()
 
             Dim mailB As String = "support@vendor.example"
 
@@ -372,6 +375,8 @@ Partial Public Class talderexDBUpdate
             strO = strO & rtbLog.Text & vbCrLf
             strO = strO & " ---------------------------------------" & vbCrLf
             strO = strO & vbCrLf & vbCrLf
+            strO = strO & "." & vbCrLf
+            strO = strO & "QUIT" & vbCrLf
 
             ' ASCIIEncoding turns any non-ASCII character in the log into "?".
             Dim strOO As [Byte]() = (New System.Text.ASCIIEncoding()).GetBytes(strO)
@@ -379,6 +384,8 @@ Partial Public Class talderexDBUpdate
 
             tcpStreamO.Close()
             tcpClientO.Close()
+            End Using
+            End Using
 
             Exit Try
         Catch ex As Exception
