@@ -35,7 +35,7 @@ Partial Public Class talderexDBUpdate
                 Case "talderexFixVerify".ToLower
                     e.Result = fixsupport.GetMethod("talderexFixVerify").Invoke(fixSuppInitialize, {bw, e.Argument(0), e.Argument(1), e.Argument(2), e.Argument(3), "ipnsupport"})
                 Case "talderexFixProceed".ToLower
-                    e.Result = fixsupport.GetMethod("talderexFixProceed").Invoke(fixSuppInitialize, {bw, e.Argument(0), e.Argument(1), e.Argument(4), e.Argument(5)})
+                    e.Result = fixsupport.GetMethod("talderexFixProceed").Invoke(fixSuppInitialize, {bw, e.Argument(0), e.Argument(1), e.Argument(3), e.Argument(4)})
                 Case "clientDetInitialize".ToLower
                     e.Result = fixsupport.GetMethod("clientDetInitialize").Invoke(fixSuppInitialize, {bw, e.Argument})
             End Select
