@@ -24,8 +24,8 @@ Partial Public Class talderexDBUpdate
 
                 ' Develop mode pads mdiFrmCall so the slots read below exist when the form was
                 ' opened without them.
-                If UBound(mdiFrmCall) < 3 Then
-                    ReDim Preserve mdiFrmCall(UBound(mdiFrmCall) + 7)
+                If UBound(mdiFrmCall) < 8 Then
+                    ReDim Preserve mdiFrmCall(8)
                 End If
 
                 If mdiFrmCall(1) Is Nothing Then mdiFrmCall(1) = ""
@@ -211,7 +211,7 @@ Partial Public Class talderexDBUpdate
                         ' 12.5 and "abc" gives 0. With no WHERE clause, every product feature row
                         ' gets the rate.
                         ra = talderexDbsTool.talderexExecuteSQL("UPDATE `" & talderexGV.talderexDatabaseName("prd", False, "") & "`" _
-                                                    & ".`prd_05_product_feature` SET " & vatType & " = " & Val(txtValue.Text), 0, False)
+                                                    & ".`prd_05_product_feature` SET " & vatType & " = " & Val(txtValue.Text).ToString(System.Globalization.CultureInfo.InvariantCulture), 0, False)
                         lblMessage_SubHead.Text = cmbUpdate.Text & " - Completed!"
 
                     Case "Regenerate Terminals".ToLower
