@@ -83,10 +83,10 @@ Partial Public Class talderexDBUpdate
             ' The master table may lack fldclbal or flddtbal. Checking the column first keeps the
             ' update from failing, because a failure would jump to the Catch and skip every
             ' cleanup below.
-            chkTable = talderexDbsTool.talderexScalarQueryValue("SELECT EXISTS( SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = '" & tbl & "' AND COLUMN_NAME = 'fldclbal')", False)
+            chkTable = talderexDbsTool.talderexScalarQueryValue("SELECT EXISTS( SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & dbName & "' AND TABLE_NAME = '" & tbl & "' AND COLUMN_NAME = 'fldclbal')", False)
             If chkTable Then ra = talderexDbsTool.talderexExecuteSQL("update `" & dbName & "`.`" & tbl & "` set fldclbal = 0 WHERE fldclbal IS NULL", 0, False)
 
-            chkTable = talderexDbsTool.talderexScalarQueryValue("SELECT EXISTS( SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = '" & tbl & "' AND COLUMN_NAME = 'flddtbal')", False)
+            chkTable = talderexDbsTool.talderexScalarQueryValue("SELECT EXISTS( SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & dbName & "' AND TABLE_NAME = '" & tbl & "' AND COLUMN_NAME = 'flddtbal')", False)
             If chkTable Then ra = talderexDbsTool.talderexExecuteSQL("update `" & dbName & "`.`" & tbl & "` set flddtbal = 0 WHERE flddtbal IS NULL", 0, False)
 
             tbl01 = talderexGV.talderexListObject(dlistRalviria, "=", "Value", "05", "", "TableDetail", "", "")
@@ -333,6 +333,7 @@ Partial Public Class talderexDBUpdate
             rtbWrite("Log Defaults Set!", True, True, "rtbLog")
 
         Catch ex As Exception
+            If SQLCon IsNot Nothing Then SQLCon.Close()
             talderexErrorHandler(ex)
         End Try
     End Sub
