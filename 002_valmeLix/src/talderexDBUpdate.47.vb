@@ -199,7 +199,7 @@ Partial Public Class talderexDBUpdate
                 ck = talderexDbsTool.talderexScalarQueryValue("SELECT PARTITION_EXPRESSION FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & dr("tblschema") & "' AND " & _
                                                     "TABLE_NAME = '" & dr("tblname") & "' AND " & _
                                                     "PARTITION_NAME = 'pcurrent'")
-                If Not ck Is Nothing AndAlso ck.Length > 7 Then
+                If Not ck Is Nothing AndAlso ck.Length > 8 Then
                     ' Drops the first eight characters and the last one of the expression. For
                     ' example, a 20-character expression keeps characters 8 through 18, which is
                     ' 11 characters.
