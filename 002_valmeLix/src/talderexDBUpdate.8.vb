@@ -64,16 +64,17 @@ Partial Public Class talderexDBUpdate
                     End If
                 Next
             End If
-            ' Only IDs are copied into fldid. The balance and period columns of new rows take
-            ' their 0.00 defaults. If an ID already exists, the no-op update runs instead of
+            ' IDs are copied into fldid with their debit and credit balances. The period columns of
+            ' new rows take their 0.00 defaults. If an ID already exists, the no-op update runs instead of
             ' raising a duplicate-key error, so that row keeps its balances.
             ra = dbUpdateRA("INSERT `mst_01_customer_balance`", _
-                            "INSERT INTO `" & mstDbsOf & "`.`mst_01_customer_balance` (`fldid`) " & _
-                                            "(SELECT flddebtorid " & _
-                                            " FROM `" & mstDbsOf & "`.`mst_01_customer`) " & _
+                            "INSERT INTO `" & mstDbsOf & "`.`mst_01_customer_balance` (`mautono`, `fldid`, `flddtbal`, `fldclbal`) " & _
+                                            "(SELECT @bal_no := @bal_no + 1, flddebtorid, flddebtordtbal, flddebtorclbal " & _
+                                            " FROM `" & mstDbsOf & "`.`mst_01_customer`, " & _
+                                            "(SELECT @bal_no := COALESCE(MAX(`mautono`), 0) FROM `" & mstDbsOf & "`.`mst_01_customer_balance`) AS bal_start) " & _
                             "ON DUPLICATE KEY UPDATE `fldid` = `fldid`")
-            ' This runs after the ID copy and is not guarded by a column check. The old debit and
-            ' credit balance values are not moved into the new table before they are dropped.
+            ' This runs after the ID and balance copy and is not guarded by a column check. The old
+            ' debit and credit balance values are copied into the new table before they are dropped.
             ra = dbUpdateRA("ALTER TABLE `mst_01_customer` - DROP `flddebtordtbal`, `flddebtorclbal`", _
                             "ALTER TABLE `" & mstDbsOf & "`.`mst_01_customer` " & _
                             "DROP COLUMN `flddebtordtbal`, " & _
@@ -121,14 +122,15 @@ Partial Public Class talderexDBUpdate
                 Next
             End If
             ' An existing supplier ID keeps its row and balances. Only IDs not yet present get a
-            ' new row with zero balances.
+            ' new row with their debit and credit balances copied.
             ra = dbUpdateRA("INSERT `mst_02_supplier_balance`", _
-                            "INSERT INTO `" & mstDbsOf & "`.`mst_02_supplier_balance` (`fldid`) " & _
-                                            "(SELECT fldcreditorid " & _
-                                            " FROM `" & mstDbsOf & "`.`mst_02_supplier`) " & _
+                            "INSERT INTO `" & mstDbsOf & "`.`mst_02_supplier_balance` (`mautono`, `fldid`, `flddtbal`, `fldclbal`) " & _
+                                            "(SELECT @bal_no := @bal_no + 1, fldcreditorid, fldcreditordtbal, fldcreditorclbal " & _
+                                            " FROM `" & mstDbsOf & "`.`mst_02_supplier`, " & _
+                                            "(SELECT @bal_no := COALESCE(MAX(`mautono`), 0) FROM `" & mstDbsOf & "`.`mst_02_supplier_balance`) AS bal_start) " & _
                             "ON DUPLICATE KEY UPDATE `fldid` = `fldid`")
-            ' This drop is not guarded by a column check, so the old supplier balance values are
-            ' not carried over.
+            ' This drop is not guarded by a column check. The old supplier balance values were
+            ' copied by the insert above.
             ra = dbUpdateRA("ALTER TABLE `mst_02_supplier` - DROP `fldcreditordtbal`, `fldcreditorclbal`", _
                             "ALTER TABLE `" & mstDbsOf & "`.`mst_02_supplier` " & _
                             "DROP COLUMN `fldcreditordtbal`, " & _
@@ -176,11 +178,12 @@ Partial Public Class talderexDBUpdate
                 Next
             End If
             ' An existing employee ID keeps its row and balances. Only IDs not yet present get a
-            ' new row with zero balances.
+            ' new row with their debit and credit balances copied.
             ra = dbUpdateRA("INSERT `mst_03_employees_balance`", _
-                            "INSERT INTO `" & mstDbsOf & "`.`mst_03_employees_balance` (`fldid`) " & _
-                                            "(SELECT fldemployeeid " & _
-                                            " FROM `" & mstDbsOf & "`.`mst_03_employees`) " & _
+                            "INSERT INTO `" & mstDbsOf & "`.`mst_03_employees_balance` (`mautono`, `fldid`, `flddtbal`, `fldclbal`) " & _
+                                            "(SELECT @bal_no := @bal_no + 1, fldemployeeid, fldemployeedtbal, fldemployeeclbal " & _
+                                            " FROM `" & mstDbsOf & "`.`mst_03_employees`, " & _
+                                            "(SELECT @bal_no := COALESCE(MAX(`mautono`), 0) FROM `" & mstDbsOf & "`.`mst_03_employees_balance`) AS bal_start) " & _
                             "ON DUPLICATE KEY UPDATE `fldid` = `fldid`")
             ra = dbUpdateRA("ALTER TABLE `mst_03_employees` - DROP `fldemployeedtbal`, `fldemployeeclbal`", _
                             "ALTER TABLE `" & mstDbsOf & "`.`mst_03_employees` " & _
@@ -228,11 +231,12 @@ Partial Public Class talderexDBUpdate
                 Next
             End If
             ' An existing account ID keeps its row and balances. Only IDs not yet present get a
-            ' new row with zero balances.
+            ' new row with their debit and credit balances copied.
             ra = dbUpdateRA("INSERT `mst_04_accounts_balance`", _
-                            "INSERT INTO `" & mstDbsOf & "`.`mst_04_accounts_balance` (`fldid`) " & _
-                                            "(SELECT fldaccountid " & _
-                                            " FROM `" & mstDbsOf & "`.`mst_04_accounts`) " & _
+                            "INSERT INTO `" & mstDbsOf & "`.`mst_04_accounts_balance` (`mautono`, `fldid`, `flddtbal`, `fldclbal`) " & _
+                                            "(SELECT @bal_no := @bal_no + 1, fldaccountid, fldaccountdtbal, fldaccountclbal " & _
+                                            " FROM `" & mstDbsOf & "`.`mst_04_accounts`, " & _
+                                            "(SELECT @bal_no := COALESCE(MAX(`mautono`), 0) FROM `" & mstDbsOf & "`.`mst_04_accounts_balance`) AS bal_start) " & _
                             "ON DUPLICATE KEY UPDATE `fldid` = `fldid`")
             ' This is the last step. Once it runs, the account master no longer holds balances,
             ' and they are kept only in mst_04_accounts_balance.
