@@ -229,8 +229,8 @@ Partial Public Class talderexDBUpdate
                                         ' Class 04 ledger rows also carry mtrntype and mcounter,
                                         ' cut from the transaction number. A dtno of 'AB12...'
                                         ' gives mtrntype 'AB' and mcounter '12'.
-                                        writeFile.WriteLine("                        NEW.damt, " & _
-                                                            "0, NEW.dpost, SUBSTRING(NEW.dtno, 1, 2), SUBSTRING(NEW.dtno, 3, 2));")
+                                        writeFile.WriteLine("                        " & vdeb & ", " & _
+                                                            vcrd & ", NEW.dpost, SUBSTRING(NEW.dtno, 1, 2), SUBSTRING(NEW.dtno, 3, 2));")
                                 End Select
 
                                 writeFile.WriteLine(" ")
@@ -350,7 +350,7 @@ Partial Public Class talderexDBUpdate
                                 writeFile.WriteLine("                       UPDATE `" & _
                                                     talderexGV.talderexDatabaseName("mst") & "`.`" & dctBal & "` ")
 
-                                writeFile.WriteLine("                       SET fldclbal = fldclbal - OLD.damt ")
+                                writeFile.WriteLine("                       SET fldclbal = fldclbal " & If(vsing = "+", "-", "+") & " OLD.damt ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "WHERE fldid = OLD.dlcode;")
                                 writeFile.WriteLine(" ")
@@ -376,7 +376,7 @@ Partial Public Class talderexDBUpdate
                                         ' written by the insert trigger is removed. Rows under
                                         ' this transaction number whose ajno points at another
                                         ' transaction stay.
-                                        writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "WHERE atno = OLD.dtno AND atsno = OLD.dsno AND atno = ajno;")
+                                        writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "WHERE atno = OLD.dtno AND atsno = OLD.dispsno AND atno = ajno;")
 
                                 End Select
                                 writeFile.WriteLine(" ")
@@ -462,7 +462,7 @@ Partial Public Class talderexDBUpdate
                                                     talderexGV.talderexDatabaseName("mst") & "`.`" & dctBal & "` ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab &
-                                                    "            SET fldclbal = fldclbal - OLD.damt ")
+                                                    "            SET fldclbal = fldclbal " & If(vsing = "+", "-", "+") & " OLD.damt ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "    WHERE fldid = OLD.dlcode;")
                                 writeFile.WriteLine(" ")
@@ -481,7 +481,7 @@ Partial Public Class talderexDBUpdate
                                                                                 talderexGV.talderexDatabaseName("mjl") & _
                                                                                 "`.`" & dctaging & "` PARTITION (`pcurrent`) ")
 
-                                        writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "    WHERE atno = OLD.dtno AND atsno = OLD.dsno AND atno = ajno;")
+                                        writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "    WHERE atno = OLD.dtno AND atsno = OLD.dispsno AND atno = ajno;")
 
                                 End Select
                                 writeFile.WriteLine(" ")
@@ -532,8 +532,8 @@ Partial Public Class talderexDBUpdate
 
                                 Select Case loopSTFDetails
                                     Case "01", "02", "03", "04"
-                                        vdeb = "NEW.damt"
-                                        vcrd = "0"
+                                        vdeb = If(vsing = "+", "NEW.damt", "0")
+                                        vcrd = If(vsing = "+", "0", "NEW.damt")
                                         addeb = "adeb"
                                 End Select
 
@@ -578,8 +578,8 @@ Partial Public Class talderexDBUpdate
                                         writeFile.WriteLine("                        IF(@valuedate = 'ENABLE', @cvdate, NEW.ddate), " & _
                                                             "NEW.dexpl, ")
 
-                                        writeFile.WriteLine("                        NEW.damt, " & _
-                                                            "0, NEW.dpost, SUBSTRING(NEW.dtno, 1, 2), SUBSTRING(NEW.dtno, 3, 2));")
+                                        writeFile.WriteLine("                        " & vdeb & ", " & _
+                                                            vcrd & ", NEW.dpost, SUBSTRING(NEW.dtno, 1, 2), SUBSTRING(NEW.dtno, 3, 2));")
                                 End Select
 
                                 writeFile.WriteLine(" ")
