@@ -166,7 +166,7 @@ Partial Public Class talderexSetup
                         renriZa.talderexRAFiles.talderexStreamWrite(filePath, masterList)
                     End If
                     fileNext = folderPath & "\" & fileName & "_A1.TALDEREX"
-                    My.Computer.FileSystem.CopyFile(filePath, fileNext, True)
+                    My.Computer.FileSystem.CopyFile(folderPath & "\" & fileName & "_1.TALDEREX", fileNext, True)
                     If renriZa.renriZaVariables.galreniaDictionary("galreniaStream").ToLower = "XML".ToLower Then
                         fileNext = fileNext.Replace("TALDEREX", "XML").Replace("talderex", "xml")
                         My.Computer.FileSystem.CopyFile(filePath, fileNext, True)
@@ -181,7 +181,7 @@ Partial Public Class talderexSetup
                         renriZa.talderexRAFiles.talderexStreamWrite(filePath, detailList)
                     End If
                     fileNext = folderPath & "\" & fileName & "_A2.TALDEREX"
-                    My.Computer.FileSystem.CopyFile(filePath, fileNext, True)
+                    My.Computer.FileSystem.CopyFile(folderPath & "\" & fileName & "_2.TALDEREX", fileNext, True)
                     If renriZa.renriZaVariables.galreniaDictionary("galreniaStream").ToLower = "XML".ToLower Then
                         fileNext = fileNext.Replace("TALDEREX", "XML").Replace("talderex", "xml")
                         My.Computer.FileSystem.CopyFile(filePath, fileNext, True)
