@@ -206,25 +206,25 @@ Partial Public Class talderexSetup
 
                 Dim pBoolean As Boolean = False
 
-                If q.fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
+                If q.fldValue.Split(",").Length > 1 AndAlso q.fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
                     pBoolean = True
                     ' Menus are hidden by the code in field 2 of the value. IT, MC, TL and TS hide
                     ' three codes; DC and CQ hide the same seven; any other edition shows every
                     ' enabled menu.
                     Select Case renriZa.renriZaVariables.galreniaDictionary("versionName")
                         Case "IT", "MC", "TL", "TS" '-- Let menu to be displayed
-                            Select Case q.fldValue.Split(",")(2)
+                            Select Case (q.fldValue & ",").Split(",")(2)
                                 Case "0016", "0017", "0031" '-- Client and version may not be displayed 
                                     pBoolean = False
                             End Select
 
                         Case "DC"
-                            Select Case q.fldValue.Split(",")(2)
+                            Select Case (q.fldValue & ",").Split(",")(2)
                                 Case "0014", "0016", "0017", "0022", "0030", "0031", "0035"
                                     pBoolean = False
                             End Select
                         Case "CQ"
-                            Select Case q.fldValue.Split(",")(2)
+                            Select Case (q.fldValue & ",").Split(",")(2)
                                 Case "0014", "0016", "0017", "0022", "0030", "0031", "0035"
                                     pBoolean = False
                             End Select
