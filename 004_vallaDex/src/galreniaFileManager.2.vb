@@ -96,6 +96,9 @@ Partial Public Class galreniaFileManager
 
     Private Sub btnActivateDetail_Click(sender As System.Object, e As System.EventArgs) Handles btnActivateDetail.Click
         Try
+            btnActivateUpdate.Enabled = False
+            btnDeleteActivate.Enabled = False
+
             Dim detailDT As New DataTable
             detailDT.Columns.Add("Description", GetType(String))
             detailDT.Columns.Add("Value", GetType(String))
@@ -136,8 +139,8 @@ Partial Public Class galreniaFileManager
                         detailDT.Rows.Add(joinArray(ctr).Split("=")(0), joinArray(ctr).Split("=")(1))
                     End If
                 Next
-                ' Update and delete are enabled only when at least two pairs came back; a single
-                ' pair leaves them as they were.
+                ' Update and delete are enabled only when at least two pairs came back; otherwise
+                ' they stay disabled.
                 If detailDT.Rows.Count > 1 Then
                     btnActivateUpdate.Enabled = True
                     btnDeleteActivate.Enabled = True

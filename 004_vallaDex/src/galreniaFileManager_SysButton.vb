@@ -348,6 +348,8 @@ Partial Public Class galreniaFileManager
                 dt.Rows.Add("systemPath", "PATH")
                 dt.Rows.Add("systemName", "NAME")
                 dt.Rows.Add("systemType", "X")
+                ' A new sheet is stored with Update, even after a detail search that found nothing.
+                btnActivateUpdate.Enabled = True
             End If
 
         Catch ex As Exception
