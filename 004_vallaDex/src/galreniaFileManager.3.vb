@@ -89,7 +89,7 @@ Partial Public Class galreniaFileManager
                 TpnurlString = TpnurlString & "?"
                 For Each r As DataGridViewRow In dgvDetail.Rows
                     If Trim(r.Cells(0).Value).Length > 0 Then
-                        TpnurlString = TpnurlString & Trim(r.Cells(0).Value) & "=" & Trim(r.Cells(1).Value) & "&"
+                        TpnurlString = TpnurlString & Uri.EscapeDataString(Trim(r.Cells(0).Value)) & "=" & Uri.EscapeDataString(Trim(r.Cells(1).Value)) & "&"
                     End If
                 Next
                 TpnurlString = TpnurlString.Remove(TpnurlString.Length - 1)
@@ -119,7 +119,7 @@ Partial Public Class galreniaFileManager
                 TpnurlString = TpnurlString & "?"
                 For Each r As DataGridViewRow In dgvDetail.Rows
                     If Trim(r.Cells(0).Value).Length > 0 Then
-                        TpnurlString = TpnurlString & Trim(r.Cells(0).Value) & "=" & Trim(r.Cells(1).Value) & "&"
+                        TpnurlString = TpnurlString & Uri.EscapeDataString(Trim(r.Cells(0).Value)) & "=" & Uri.EscapeDataString(Trim(r.Cells(1).Value)) & "&"
                     End If
                 Next
                 TpnurlString = TpnurlString.Remove(TpnurlString.Length - 1)
@@ -149,10 +149,10 @@ Partial Public Class galreniaFileManager
                 TpnurlString = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
                 TpnurlString = TpnurlString & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "UserUpdate", "", "")
                 TpnurlString = TpnurlString & "?"
-                TpnurlString = TpnurlString & "ausername=" & Trim(dgvDetail.CurrentRow.Cells(0).Value)
-                TpnurlString = TpnurlString & "&auserpassword=" & Trim(dgvDetail.CurrentRow.Cells(1).Value)
-                TpnurlString = TpnurlString & "&auserpermission=" & Trim(dgvDetail.CurrentRow.Cells(2).Value)
-                TpnurlString = TpnurlString & "&ausernote=" & Trim(dgvDetail.CurrentRow.Cells(3).Value)
+                TpnurlString = TpnurlString & "ausername=" & Uri.EscapeDataString(Trim(dgvDetail.CurrentRow.Cells(0).Value))
+                TpnurlString = TpnurlString & "&auserpassword=" & Uri.EscapeDataString(Trim(dgvDetail.CurrentRow.Cells(1).Value))
+                TpnurlString = TpnurlString & "&auserpermission=" & Uri.EscapeDataString(Trim(dgvDetail.CurrentRow.Cells(2).Value))
+                TpnurlString = TpnurlString & "&ausernote=" & Uri.EscapeDataString(Trim(dgvDetail.CurrentRow.Cells(3).Value))
                 ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
 
                 MsgBox(ipnbackFile)
@@ -177,7 +177,7 @@ Partial Public Class galreniaFileManager
                 TpnurlString = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
                 TpnurlString = TpnurlString & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "UserDelete", "", "")
                 TpnurlString = TpnurlString & "?"
-                TpnurlString = TpnurlString & "ausername=" & Trim(dgvDetail.CurrentRow.Cells(0).Value)
+                TpnurlString = TpnurlString & "ausername=" & Uri.EscapeDataString(Trim(dgvDetail.CurrentRow.Cells(0).Value))
                 ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
 
                 MsgBox(ipnbackFile)
