@@ -235,7 +235,9 @@ Partial Public Class galreniaFileManager
 
     Private Sub txtSearch_TextChanged(sender As Object, e As EventArgs) Handles txtSearch.TextChanged
         Try
-            talderexGV.talderexFindString(dgvList, dgvList.SortedColumn.Index, txtSearch.Text)
+            If dgvList.SortedColumn IsNot Nothing Then
+                talderexGV.talderexFindString(dgvList, dgvList.SortedColumn.Index, txtSearch.Text)
+            End If
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)
         Finally
@@ -249,7 +251,7 @@ Partial Public Class galreniaFileManager
         Dim bkFile As String
         Dim tmpDB As String
         Dim downText As String
-        Dim myWc As WebClient
+        Dim myWc As WebClient = Nothing
         Dim fileList = {"virtuemart_categories", "virtuemart_categories_en_gb",
                         "virtuemart_category_categories", "virtuemart_category_medias",
                         "virtuemart_manufacturer_medias", "virtuemart_manufacturercategories",
@@ -301,7 +303,9 @@ Partial Public Class galreniaFileManager
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)
         Finally
-
+            If myWc IsNot Nothing Then
+                myWc.Dispose()
+            End If
         End Try
     End Sub
 
@@ -311,7 +315,7 @@ Partial Public Class galreniaFileManager
         Dim bkFile As String
         Dim tmpDB As String
         Dim downText As String
-        Dim myWc As WebClient
+        Dim myWc As WebClient = Nothing
         Dim fileList = {"virtuemart_categories", "virtuemart_categories_en_gb",
                         "virtuemart_category_categories", "virtuemart_category_medias",
                         "virtuemart_manufacturer_medias", "virtuemart_manufacturercategories",
@@ -381,7 +385,9 @@ Partial Public Class galreniaFileManager
             MsgBox(ex.Message)
             renriZaVariables.talderexErrorHandler(ex)
         Finally
-
+            If myWc IsNot Nothing Then
+                myWc.Dispose()
+            End If
         End Try
     End Sub
 
