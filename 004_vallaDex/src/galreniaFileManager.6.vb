@@ -240,15 +240,23 @@ Partial Public Class galreniaFileManager
                                 Select Case column.DataType.Name.ToLower
                                     Case "datetime".ToLower
                                         Dim dateValue As Date
-                                        dateValue = row(column.ColumnName)
-                                        fillerValue = "'" & dateValue.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                        If row(column.ColumnName) Is System.DBNull.Value Then
+                                            fillerValue = "NULL"
+                                        Else
+                                            dateValue = row(column.ColumnName)
+                                            fillerValue = "'" & dateValue.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                        End If
                                     Case "timespan".ToLower
                                         Dim timeValue As TimeSpan
-                                        timeValue = row(column.ColumnName)
-                                        fillerValue = "'" & timeValue.ToString & "'"
+                                        If row(column.ColumnName) Is System.DBNull.Value Then
+                                            fillerValue = "NULL"
+                                        Else
+                                            timeValue = row(column.ColumnName)
+                                            fillerValue = "'" & timeValue.ToString & "'"
+                                        End If
                                     Case "String".ToLower
                                         If row(column.ColumnName) Is System.DBNull.Value Then row(column.ColumnName) = ""
-                                        Dim sanString As String = row(column.ColumnName).Replace("\", "\\").Replace(",", "\,").Replace("'", "\'").Replace("""", "\""").Replace("'", "\:")
+                                        Dim sanString As String = row(column.ColumnName).Replace("\", "\\").Replace(",", "\,").Replace("'", "\'").Replace("""", "\""").Replace(":", "\:")
                                         fillerValue = "'" & sanString & "'"
                                     Case Else
                                         If row(column.ColumnName) Is System.DBNull.Value Then row(column.ColumnName) = 0
