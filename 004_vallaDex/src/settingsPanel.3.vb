@@ -53,12 +53,12 @@ Partial Public Class settingsPanel
                             ' the path that is written.
                             If Path.GetFileNameWithoutExtension(strToSave(0)).ToLower <> "infoplusnet".ToLower Then
                                 ' The mirror name swaps the two characters before the first dot in
-                                ' the whole path: "O" there gives "T2", anything else gives "O2".
+                                ' the file name: "O" there gives "T2", anything else gives "O2".
                                 ' For example, "ABCO1.talderex" (dot at 5) also writes "ABCT2.talderex", and
                                 ' "ABCT2.talderex" also writes "ABCO2.talderex". With no dot, or fewer than
                                 ' two characters before it, Substring throws after the primary
                                 ' write has already happened.
-                                Dim dotPoint As Integer = strToSave(1).ToString.IndexOf(".")
+                                Dim dotPoint As Integer = strToSave(1).ToString.IndexOf(".", strToSave(1).Length - Path.GetFileName(strToSave(1)).Length)
                                 If strToSave(1).Substring(dotPoint - 2, 1) = "O" Then
                                     renriZa.talderexRAFiles.talderexStreamWrite(strToSave(1).Substring(0, dotPoint - 2) & "T2" & strToSave(1).Substring(dotPoint), detailList)
                                 Else
@@ -193,10 +193,10 @@ Partial Public Class settingsPanel
 
                         Dim qList As New List(Of renriZa.talderexRAFiles)
 
-                        ' Substring(0, 6) throws for base names shorter than six characters, and
-                        ' then nothing is written. Names starting with "_00667" sort by value
+                        ' Base names shorter than six characters are padded before the first six
+                        ' characters are compared. Names starting with "_00667" sort by value
                         ' only; all others sort by all five fields.
-                        Dim detvalue As String = Path.GetFileNameWithoutExtension(strToSave(0)).Substring(0, 6).ToLower
+                        Dim detvalue As String = Path.GetFileNameWithoutExtension(strToSave(0)).PadRight(6).Substring(0, 6).ToLower
                         If detvalue = "_00667".ToLower Then
                             qList = (From t In detailList Order By t.fldValue).ToList
                         Else
@@ -209,7 +209,7 @@ Partial Public Class settingsPanel
                             Case 0
                                 renriZa.talderexRAFiles.talderexStreamWrite(strToSave(1), qList)
                                 If Path.GetFileNameWithoutExtension(strToSave(0)).ToLower <> "infoplusnet".ToLower Then
-                                    Dim dotPoint As Integer = strToSave(1).ToString.IndexOf(".")
+                                    Dim dotPoint As Integer = strToSave(1).ToString.IndexOf(".", strToSave(1).Length - Path.GetFileName(strToSave(1)).Length)
                                     If strToSave(1).Substring(dotPoint - 2, 1) = "O" Then
                                         renriZa.talderexRAFiles.talderexStreamWrite(strToSave(1).Substring(0, dotPoint - 2) & "T2" & strToSave(1).Substring(dotPoint), qList)
                                     Else
