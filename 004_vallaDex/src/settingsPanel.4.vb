@@ -169,7 +169,7 @@ Partial Public Class settingsPanel
             Select Case e.KeyCode
                 Case Keys.Return
                     celWasEndEdit = dgvMaster.CurrentCell
-                    If celWasEndEdit.RowIndex = dgvMaster.Rows.Count - 1 Then
+                    If Not celWasEndEdit Is Nothing AndAlso celWasEndEdit.RowIndex = dgvMaster.Rows.Count - 1 Then
                         If Not dgvMaster.CurrentCell Is Nothing Then
                             moveNextColumngvItem()
                         End If
@@ -270,11 +270,11 @@ Partial Public Class settingsPanel
             tkv = Nothing
             tkn = sNode.Tag.Split(";")
             tkv = tkn(4).ToString.Split(",")
-            ' The text after the first seven characters of the value's first token is read as a
+            ' The text after the first six characters of the value's first token is read as a
             ' number. Above zero means the state is looked up in the detail file, otherwise in the
             ' master file. A shorter token throws here, so the node stays unchecked and its
             ' children are not visited.
-            If Val(Trim(tkv(0).ToString).Substring(7)) > 0 Then
+            If Val(Trim(tkv(0).ToString).Substring(6)) > 0 Then
                 str = _talderexGV.talderexListObject(detailList, "=", "Value", tkn(0), tkn(2), tkn(3), "", tkn(1))
                 tkv = str.Split(",")
                 If tkv.Length > 1 Then
@@ -381,10 +381,10 @@ Partial Public Class settingsPanel
                     Dim idx As Integer
                     renriZa.talderexRAFiles.talderexStreamWrite(flist(0), masterList)
                     renriZa.talderexRAFiles.talderexStreamWrite(flist(1), detailList)
-                    idx = flist(0).ToString.IndexOf(".")
+                    idx = flist(0).ToString.IndexOf(".", flist(0).Length - System.IO.Path.GetFileName(flist(0)).Length)
                     ' The twin set is named by the character two places before the first dot. For
                     ' example, "SETO1.TALDEREX" is also written as "SETT1.TALDEREX", and any other letter
-                    ' there gives "..O1"/"..O2". IndexOf takes the first dot of the whole path,
+                    ' there gives "..O1"/"..O2". IndexOf takes the first dot of the file name,
                     ' and both paths are cut at the master path's position, so they must line up
                     ' up to that dot.
                     If flist(0).Substring(idx - 2, 1) = "O" Then
