@@ -85,7 +85,9 @@ Partial Public Class settingsPanel
             If fdlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 If fdlg.FileName <> String.Empty Then
                     ' Image.FromFile keeps the picked file locked while pbImage holds the image.
+                    Dim oldImage As Image = pbImage.Image
                     pbImage.Image = Image.FromFile(fdlg.FileName)
+                    If oldImage IsNot Nothing Then oldImage.Dispose()
                 End If
             End If
 
@@ -203,15 +205,25 @@ Partial Public Class settingsPanel
                     ' Only root nodes are set: left double-click unchecks them all and right
                     ' double-click checks them all.
                     For nc = 0 To Me.menuTree.Nodes.Count - 1
-                        Me.menuTree.Nodes(nc).Checked = False
                         Me.menuTree.Nodes(nc).ToolTipText = "MDC"
+                        Me.menuTree.Nodes(nc).Checked = False
+                        If Me.menuTree.Nodes(nc).ToolTipText = "MDC" Then
+                            ' Mono raises no AfterCheck when the state does not change.
+                            Me.menuTree.Nodes(nc).ToolTipText = ""
+                            Me.CheckAllChildNodes(Me.menuTree.Nodes(nc), False)
+                        End If
                     Next
 
                 Case MouseButtons.Right
                     Dim nc As Integer
                     For nc = 0 To Me.menuTree.Nodes.Count - 1
-                        Me.menuTree.Nodes(nc).Checked = True
                         Me.menuTree.Nodes(nc).ToolTipText = "MDC"
+                        Me.menuTree.Nodes(nc).Checked = True
+                        If Me.menuTree.Nodes(nc).ToolTipText = "MDC" Then
+                            ' Mono raises no AfterCheck when the state does not change.
+                            Me.menuTree.Nodes(nc).ToolTipText = ""
+                            Me.CheckAllChildNodes(Me.menuTree.Nodes(nc), True)
+                        End If
                     Next
                 Case Else
             End Select
@@ -401,10 +413,9 @@ Partial Public Class settingsPanel
                     ' A first file named infoplusnet, in any case and with any extension, gets
                     ' only the main write.
                     If Path.GetFileNameWithoutExtension(rfile(0)).ToLower <> "infoplusnet".ToLower Then
-                        ' The first dot in the whole path is used, so a dot in a folder name moves
-                        ' the split; at least two characters must come before it, and a path with
-                        ' no dot throws.
-                        idx = rfile(1).ToString.IndexOf(".")
+                        ' The first dot in the file name is used; at least two characters must
+                        ' come before it, and a name with no dot throws.
+                        idx = rfile(1).ToString.IndexOf(".", rfile(1).Length - Path.GetFileName(rfile(1)).Length)
                         ' The two characters before the dot are replaced: "C:\cfg\CLIO1.dat" also
                         ' writes "C:\cfg\CLIT2.dat", while any other letter in that place gives
                         ' "O2".
