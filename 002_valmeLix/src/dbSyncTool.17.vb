@@ -237,13 +237,19 @@ Partial Public Class dbSyncTool
                                     ' 90 minutes becomes '01:30:00'.
                                     Select Case clm.DataType.Name.ToLower
                                         Case "datetime".ToLower()
-                                            ' A null date or time value cannot be cast here. It
-                                            ' throws, and the Catch ends the run with False.
-                                            dateValue = row(clm.ColumnName)
-                                            defClmValue = "'" & dateValue.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                            If row(clm.ColumnName) Is DBNull.Value Then
+                                                defClmValue = "NULL"
+                                            Else
+                                                dateValue = row(clm.ColumnName)
+                                                defClmValue = "'" & dateValue.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                            End If
                                         Case "timespan".ToLower()
-                                            timeSpnValue = row(clm.ColumnName)
-                                            defClmValue = "'" & timeSpnValue.ToString() & "'"
+                                            If row(clm.ColumnName) Is DBNull.Value Then
+                                                defClmValue = "NULL"
+                                            Else
+                                                timeSpnValue = row(clm.ColumnName)
+                                                defClmValue = "'" & timeSpnValue.ToString() & "'"
+                                            End If
                                         Case "String".ToLower()
                                         ' A null string is inserted as '' rather than NULL.
                                         If row(clm.ColumnName) Is DBNull.Value Then
