@@ -13,6 +13,7 @@ Partial Public Class dbSyncTool
 
     Public Function dump_simulateRecords(ByVal update_flagOf As String) As Boolean
         Dim talderexRet_dt As New DataTable
+        Dim my_talderexDbsConnection As MySqlConnection = Nothing
         Try
             Dim msqlcmd As MySqlCommand
             Dim ckDbs As String
@@ -20,7 +21,6 @@ Partial Public Class dbSyncTool
             Dim toDbs As String
             Dim fileName As String
 
-            Dim my_talderexDbsConnection As MySqlConnection
             Dim sqlcmdline As String
 
             Dim talderexTable_dt As DataTable
@@ -142,14 +142,22 @@ Partial Public Class dbSyncTool
                                 Case Else
                                     Select Case dtColumn.DataType.Name.ToLower
                                         Case "datetime".ToLower
-                                            Dim dateValue As Date = talderexTableRow_dr(dtColumn.ColumnName)
-                                            fieldValue = "'" & dateValue.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                            If talderexTableRow_dr(dtColumn.ColumnName) Is DBNull.Value Then
+                                                fieldValue = "NULL"
+                                            Else
+                                                Dim dateValue As Date = talderexTableRow_dr(dtColumn.ColumnName)
+                                                fieldValue = "'" & dateValue.ToString("yyyy-MM-dd HH:mm:ss") & "'"
+                                            End If
                                         Case "timespan".ToLower
-                                            Dim timeValue As TimeSpan = talderexTableRow_dr(dtColumn.ColumnName)
-                                            fieldValue = "'" & timeValue.ToString & "'"
+                                            If talderexTableRow_dr(dtColumn.ColumnName) Is DBNull.Value Then
+                                                fieldValue = "NULL"
+                                            Else
+                                                Dim timeValue As TimeSpan = talderexTableRow_dr(dtColumn.ColumnName)
+                                                fieldValue = "'" & timeValue.ToString & "'"
+                                            End If
                                         Case "String".ToLower
                                             If talderexTableRow_dr(dtColumn.ColumnName) Is DBNull.Value Then talderexTableRow_dr(dtColumn.ColumnName) = ""
-                                            Dim tmpstr As String = talderexTableRow_dr(dtColumn.ColumnName).Replace("\", "\\").Replace(",", "\,").Replace("'", "\'").Replace("""", "\""").Replace("'", "\:")
+                                            Dim tmpstr As String = talderexTableRow_dr(dtColumn.ColumnName).Replace("\", "\\").Replace(",", "\,").Replace("'", "\'").Replace("""", "\""").Replace(":", "\:")
                                             fieldValue = "'" & tmpstr & "'"
 
 
@@ -192,6 +200,7 @@ Partial Public Class dbSyncTool
             talderexErrorHandler(ex)
             Return False
         Finally
+            If my_talderexDbsConnection IsNot Nothing Then my_talderexDbsConnection.Dispose()
 
         End Try
     End Function
