@@ -96,7 +96,8 @@ Partial Public Class talderexDBUpdate
                             ' unchanged.
                             If Not OldfldSync = String.Empty Then updFieldList = "IF !((" & OldfldSync & ") <=> (" & NewfldSync & ")) THEN"
 
-                            If Not dr(2).ToString.ToLower = "def_0003_sync_delete" Then
+                            ' A table with no column for the delete record gets no delete trigger.
+                            If Not dr(2).ToString.ToLower = "def_0003_sync_delete" AndAlso delFieldList <> String.Empty Then
                                 ' Dropping first lets the script be run again over existing
                                 ' triggers.
                                 .WriteLine("DROP TRIGGER IF EXISTS `" & dr(2) & "_SYNC_TRACKING_DELETE`$$")
