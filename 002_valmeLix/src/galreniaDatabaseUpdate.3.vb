@@ -34,6 +34,7 @@ Partial Public Class galreniaDatabaseUpdate
                         ls_part &= "(" & lDR("PARTITION_DESCRIPTION") & "), "
                     End If
                 Next
+                ls_part = ls_part.TrimEnd(","c, " "c)
             Else
                 ' This layout is used when the payment voucher table has no partitions or the
                 ' query returns nothing. It gives one bounded opening partition and one catch-all
