@@ -22,8 +22,8 @@ Partial Public Class galreniaDatabaseUpdate
                         ipartition &= "PARTITION " & rw.Item("PARTITION_NAME") & " VALUES LESS THAN "
                         ' The source layout is read in ordinal order because RANGE partitions must
                         ' be listed in ascending order. Every bound except MAXVALUE is written as
-                        ' "(value), ", so the list is only well formed when the last partition
-                        ' read is MAXVALUE. The comparison is done in lower case.
+                        ' "(value), ", and a separator left after the last partition is trimmed
+                        ' once the loop ends. The comparison is done in lower case.
                         Select Case rw.Item("PARTITION_DESCRIPTION").ToString.ToLower
                             Case "MAXVALUE".ToLower
                                 ipartition &= rw.Item("PARTITION_DESCRIPTION")
@@ -32,6 +32,7 @@ Partial Public Class galreniaDatabaseUpdate
                         End Select
 
                     Next
+                    ipartition = ipartition.TrimEnd(","c, " "c)
                 Else
                     ' If the payment voucher table has no partitions, two ranges are used. Rows
                     ' dated before 2020-01-01 go to popening, and all later rows go to pcurrent.
