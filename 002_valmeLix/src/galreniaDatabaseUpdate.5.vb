@@ -41,13 +41,14 @@ Partial Public Class galreniaDatabaseUpdate
                     If ldrow("PARTITION_DESCRIPTION").ToString.ToLower = "MAXVALUE".ToLower Then
                         lscriptx &= ldrow("PARTITION_DESCRIPTION")
                     Else
-                        ' Only bounded partitions get a following separator, so the finished
-                        ' clause is valid only when the last row is the MAXVALUE partition.
+                        ' Only bounded partitions get a following separator; one left after a final
+                        ' bounded partition is trimmed once the loop ends.
                         ' Example: rows (p1, 737790) and (pmax, MAXVALUE) give "PARTITION p1
                         ' VALUES LESS THAN (737790), PARTITION pmax VALUES LESS THAN MAXVALUE".
                         lscriptx &= "(" & ldrow("PARTITION_DESCRIPTION") & "), "
                     End If
                 Next
+                lscriptx = lscriptx.TrimEnd(","c, " "c)
             Else
                 ' If the lookup returns Nothing or no rows, a two-way split is used instead.
                 ' to_days('2020-01-01') is 737790, so a row dated 2019-12-31 goes to popening and
