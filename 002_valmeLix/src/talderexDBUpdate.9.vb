@@ -213,13 +213,14 @@ Partial Public Class talderexDBUpdate
             If dtbl IsNot Nothing AndAlso dtbl.Rows.Count > 0 Then
                 For Each dr As DataRow In dtbl.Rows
                     ' Each partition becomes "PARTITION name VALUES LESS THAN (bound), ". A
-                    ' MAXVALUE entry is appended bare, with no parentheses and no trailing comma,
-                    ' so it has to come last.
+                    ' MAXVALUE entry is appended bare, with no parentheses and no trailing comma;
+                    ' a comma left after a last numeric bound is trimmed once the loop ends.
                     dStr &= "PARTITION " & dr("PARTITION_NAME") & " VALUES LESS THAN "
                     ddd = dr("PARTITION_DESCRIPTION").ToString.ToLower
                     ' The comparison is lowercased, so MAXVALUE matches in any letter case.
                     If ddd = "MAXVALUE".ToLower Then dStr &= dr("PARTITION_DESCRIPTION") Else dStr &= "(" & dr("PARTITION_DESCRIPTION") & "), "
                 Next
+                dStr = dStr.TrimEnd(","c, " "c)
             End If
 
             ' When the voucher table has no partitions, dStr stays empty and neither ticket table
