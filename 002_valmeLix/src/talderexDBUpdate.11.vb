@@ -118,7 +118,7 @@ Partial Public Class talderexDBUpdate
             End If
 
             'update `prd_05_product_balance`
-            ra = talderexTasks("INSERT `prd_05_product_balance`", "INSERT INTO `" + strDBName + "`.`prd_05_product_balance` (`fldid`) " + "(SELECT fldproductid  FROM `" + strDBName + "`.`prd_05_product`) " + "ON DUPLICATE KEY UPDATE `fldid` = `fldid`")
+            ra = talderexTasks("INSERT `prd_05_product_balance`", "INSERT INTO `" + strDBName + "`.`prd_05_product_balance` (`mautono`, `fldid`, `flddtbal`, `fldclbal`) " + "(SELECT @bal_no := @bal_no + 1, fldproductid, fldproductdtbal, fldproductclbal FROM `" + strDBName + "`.`prd_05_product`, (SELECT @bal_no := COALESCE(MAX(`mautono`), 0) FROM `" + strDBName + "`.`prd_05_product_balance`) AS bal_start) " + "ON DUPLICATE KEY UPDATE `fldid` = `fldid`")
 
             'alter `prd_05_product` - DROP `fldproductdtbal`, `fldproductclbal`
             ra = talderexTasks("ALTER TABLE `prd_05_product` - DROP `fldproductdtbal`, `fldproductclbal`", "ALTER TABLE `" + strDBName + "`.`prd_05_product` " + "DROP COLUMN `fldproductdtbal`, " + "DROP COLUMN `fldproductclbal`")
@@ -159,8 +159,9 @@ Partial Public Class talderexDBUpdate
                     ' therefore only adds new store/product pairs. Example: 3 stores and 50
                     ' products give 150 rows, and adding one product later adds 3 rows.
                     ra = talderexTasks("INSERT `prd_08_stores_balance`",
-                                  "INSERT INTO `" + strDBName + "`.`prd_08_stores_balance` (`fldstorid`, `fldprodid`) " +
-                                  "(SELECT '" & MySqlHelper.EscapeString(row.Item("fldstoreid").ToString()) & "', fldproductid  FROM `" & strDBName & "`.`prd_05_product`) " &
+                                  "INSERT INTO `" + strDBName + "`.`prd_08_stores_balance` (`mautono`, `fldstorid`, `fldprodid`) " +
+                                  "(SELECT @bal_no := @bal_no + 1, '" & MySqlHelper.EscapeString(row.Item("fldstoreid").ToString()) & "', fldproductid  FROM `" & strDBName & "`.`prd_05_product`, " &
+                                  "(SELECT @bal_no := COALESCE(MAX(`mautono`), 0) FROM `" & strDBName & "`.`prd_08_stores_balance`) AS bal_start) " &
                                   "ON DUPLICATE KEY UPDATE `fldstorid` = `fldstorid`")
 
                 Next
