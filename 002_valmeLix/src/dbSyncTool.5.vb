@@ -11,6 +11,7 @@ Partial Public Class dbSyncTool
     ''' InComplete).
     ''' </summary>
     Public Function UploadDownloadData(ByVal dTableDefaultsOf As DataTable)
+        Dim mySqlconn As MySqlConnection = Nothing
         Try
             ' Cleared at the start so that a cancel from an earlier run does not stop this one.
             syncCancelFlag = False
@@ -20,7 +21,6 @@ Partial Public Class dbSyncTool
             Dim mySqlcmd As MySqlCommand
             Dim r As String
             Dim sQ As String = String.Empty
-            Dim mySqlconn As MySqlConnection
             ' The lowered value selects the transfer routine: "disable" uses the local routines
             ' and "enable" uses the dump routines. Any other value runs neither, but the steps
             ' around them still run.
@@ -558,13 +558,15 @@ Partial Public Class dbSyncTool
             If updatePushStatusServerDefaults("pushStatus", "InComplete", Nothing) = False Then
                 logString = " --> Failed"
                 rtbWrite(logString, True, False, "actlog")
+            Else
+                logString = " --> Done"
+                rtbWrite(logString, True, False, "actlog")
             End If
-            logString = " --> Done"
-            rtbWrite(logString, True, False, "actlog")
             Return Nothing
         Finally
             ' Finally runs on every exit, including cancels, so on success logWrite runs a second
             ' time after the call above.
+            If mySqlconn IsNot Nothing Then mySqlconn.Dispose()
             logWrite(actlog, "rtbName")
             btnCancel.Text = "Cancel Sync"
             pnlMenu.Enabled = True
