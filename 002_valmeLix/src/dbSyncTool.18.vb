@@ -16,8 +16,8 @@ Partial Public Class dbSyncTool
     ''' returns False.
     ''' </summary>
     Function updatePushStatusServerDefaults(ByVal updateType As String, ByVal valueOf As String, Optional ByVal dTableDefaultsOf As DataTable = Nothing) As Boolean
+        Dim MyConn1 As MySqlConnection = Nothing
         Try
-            Dim MyConn1 As MySqlConnection
             Dim MyCmd As MySqlCommand
             MyConn1 = talderexGV.talderexDbsConnection(True)
             MyConn1.Open()
@@ -138,6 +138,7 @@ Partial Public Class dbSyncTool
             renriZa.renriZaVariables.talderexErrorHandler(ex)
             Return False
         Finally
+            If MyConn1 IsNot Nothing Then MyConn1.Dispose()
         End Try
     End Function
 
@@ -146,8 +147,8 @@ Partial Public Class dbSyncTool
     ''' flag is written as an empty string.
     ''' </summary>
     Function updateServerSyncTrackTable(ByVal update_flagOf As String, ByVal trackTblOf As DataTable) As Boolean
+        Dim MyConn1 As MySqlConnection = Nothing
         Try
-            Dim MyConn1 As MySqlConnection
             Dim MyCmd As MySqlCommand
             MyConn1 = talderexGV.talderexDbsConnection(True)
             MyConn1.Open()
@@ -186,6 +187,7 @@ Partial Public Class dbSyncTool
             renriZa.renriZaVariables.talderexErrorHandler(ex)
             Return False
         Finally
+            If MyConn1 IsNot Nothing Then MyConn1.Dispose()
         End Try
     End Function
 
@@ -196,8 +198,8 @@ Partial Public Class dbSyncTool
     ''' change but the success message is still shown.
     ''' </summary>
     Private Sub lnklblDisableUpdate_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnklblDisableUpdate.LinkClicked
+        Dim MyConn1 As MySqlConnection = Nothing
         Try
-            Dim MyConn1 As MySqlConnection
             Dim MyCmd As MySqlCommand
             Dim ExstCmd As String
             rtbLog.Text = ""
@@ -256,6 +258,7 @@ Partial Public Class dbSyncTool
         Catch ex As Exception
             renriZa.renriZaVariables.talderexErrorHandler(ex)
         Finally
+            If MyConn1 IsNot Nothing Then MyConn1.Dispose()
         End Try
     End Sub
 
@@ -264,8 +267,8 @@ Partial Public Class dbSyncTool
     ''' </summary>
     Private Sub lnklblEnableCounter_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnklblEnableCounter.LinkClicked
 
+        Dim MyConn1 As MySqlConnection = Nothing
         Try
-            Dim MyConn1 As MySqlConnection
             Dim MyCmd As MySqlCommand
             Dim ExstCmd As String
             rtbLog.Text = ""
@@ -332,6 +335,7 @@ Partial Public Class dbSyncTool
             renriZa.renriZaVariables.talderexErrorHandler(ex)
 
         Finally
+            If MyConn1 IsNot Nothing Then MyConn1.Dispose()
         End Try
     End Sub
 
