@@ -214,6 +214,7 @@ Partial Public Class talderexDBUpdate
             If Not talderexCn.State = ConnectionState.Open Then lblMessage_SubHead.Text = "Verify Settings" : Exit Sub
             talderexErrorHandler(ex)
         Finally
+            talderexCn.Dispose()
         End Try
     End Sub
 #End Region
