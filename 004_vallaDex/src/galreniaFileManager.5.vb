@@ -405,7 +405,7 @@ Partial Public Class galreniaFileManager
                 ' create layout of Field, Description, Value. Rows with a blank key are left out.
                 For Each r In dgvFlag.Rows
                     If Trim(r.Cells(0).Value).Length > 0 Then varUpdtLNK = varUpdtLNK & _
-                                Trim(r.Cells(0).Value) & "=" & Trim(r.Cells(2).Value) & "&"
+                                Uri.EscapeDataString(Trim(r.Cells(0).Value)) & "=" & Uri.EscapeDataString(Trim(r.Cells(2).Value)) & "&"
                 Next
                 ' This drops the trailing "&", turning "?talderexClass=A&talderexType=B&" into
                 ' "?talderexClass=A&talderexType=B". If no row had a key, it drops the "?" instead.
