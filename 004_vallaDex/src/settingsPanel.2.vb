@@ -137,9 +137,8 @@ Partial Public Class settingsPanel
           Dim fileNames As String() = strFileToSave()
           Dim sortedNames As New List(Of talderexRAFiles)()
 
-          ' Names shorter than six characters throw here, so the error handler reports it and
-          ' nothing is written.
-          Select Case (System.IO.Path.GetFileNameWithoutExtension(fileNames(0)).Substring(0, 6).ToLower)
+          ' Names shorter than six characters are padded before the first six are compared.
+          Select Case (System.IO.Path.GetFileNameWithoutExtension(fileNames(0)).PadRight(6).Substring(0, 6).ToLower)
             ' Files whose name starts with "_00667" are ordered by description only. All others
             ' are ordered by group, type, id, value, then description.
             Case Is = "_00667".ToLower
@@ -157,10 +156,10 @@ Partial Public Class settingsPanel
               talderexRAFiles.talderexStreamWrite(fileNames(0), sortedNames)
               ' A file named "callato" gets no paired copy.
               If System.IO.Path.GetFileNameWithoutExtension(fileNames(0)).ToLower <> "callato".ToLower Then
-                ' The paired copy swaps the two characters before the first ".": if the first of
-                ' them is "O" it becomes "T1", otherwise "O1". Example: "SETO1.talderex" has sPos = 5
+                ' The paired copy swaps the two characters before the file name's first ".": if
+                ' the first of them is "O" it becomes "T1", otherwise "O1". Example: "SETO1.talderex" has sPos = 5
                 ' and "O" at index 3, so the copy is "SETT1.talderex".
-                Dim sPos As Integer = fileNames(0).ToString.IndexOf(".")
+                Dim sPos As Integer = fileNames(0).ToString.IndexOf(".", fileNames(0).Length - System.IO.Path.GetFileName(fileNames(0)).Length)
                 If fileNames(0).Substring(sPos - 2, 1) = "O" Then
                   talderexRAFiles.talderexStreamWrite(fileNames(0).Substring(0, sPos - 2) & "T1" & fileNames(0).Substring(sPos), sortedNames)
                 Else
