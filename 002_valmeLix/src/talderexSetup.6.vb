@@ -227,11 +227,11 @@ Partial Public Class talderexSetup
             mapping = sNode.Tag.Split(";")
             menuPriv = mapping(4).ToString.Split(",")
 
-            ' Field 4 of the tag is a comma list. Its first item, trimmed, must be at least 7
+            ' Field 4 of the tag is a comma list. Its first item, trimmed, must be at least 6
             ' characters long, or Substring throws and the nodes below this one are left unmarked.
-            ' A number above zero after the seventh character reads the node from the detail list;
-            ' zero or no number reads it from the master list.
-            If Val(Trim(menuPriv(0).ToString).Substring(7)) > 0 Then
+            ' A number above zero after the sixth character reads the node from the detail list,
+            ' as the save splits them; zero or no number reads it from the master list.
+            If Val(Trim(menuPriv(0).ToString).Substring(6)) > 0 Then
 
                 Dim isSaved As String = talderexGV.talderexListObject(detailList, "=", "Value", mapping(0), mapping(2), mapping(3), , mapping(1))
                 If isSaved <> String.Empty Then
