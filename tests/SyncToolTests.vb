@@ -126,7 +126,7 @@ Public Class SyncToolTests
 
     Private Shared ReadOnly SyncSchemas As String() = {"srv_local_tables", "srv_remote_tables", "srv_lsync_tables", "srv_rsync_tables", "srv_lsyncdel_tables", "srv_rsyncdel_tables"}
 
-    Private Shared ReadOnly SyncTables As String() = {"clc_38_patient", "mst_01_customer"}
+    Private Shared ReadOnly SyncTables As String() = {"clc_38_patient", "mst_01_customer", "mst_03_employees"}
 
     ' The test's tables taken off both sync lists (their rows there, numbered by the shipped autono trigger).
     Private Shared ReadOnly Unlisted As String = String.Concat({"srv", "web"}.Select(Function(prefix) "DELETE FROM " & prefix & "_01_def.def_0001_sync_tables WHERE fldtblname IN ('" & String.Join("', '", SyncTables) & "');"))
@@ -136,7 +136,7 @@ Public Class SyncToolTests
     ' The copies as Create Sync Databases makes them from a Create Single Database schema: without
     ' the unique key on mautono.
     Private Shared Sub ListSyncTable(moduleName As String, table As String)
-        Dim script As New Text.StringBuilder(Unlisted)
+        Dim script As New Text.StringBuilder(String.Concat({"srv", "web"}.Select(Function(prefix) "DELETE FROM " & prefix & "_01_def.def_0001_sync_tables WHERE fldtblname = '" & table & "';")))
         For Each db In SyncSchemas
             script.Append("DROP TABLE IF EXISTS `" & db & "`.`" & table & "`; CREATE TABLE `" & db & "`.`" & table & "` LIKE srv_01_" & moduleName & "." & table & ";" &
                           "ALTER TABLE `" & db & "`.`" & table & "` DROP INDEX IF EXISTS `mautono_UNIQUE`;")
@@ -157,12 +157,25 @@ Public Class SyncToolTests
             "INSERT INTO web_01_clc.clc_38_patient (fldpatientid, fldpatientregno, fldpatientname, updated_at) VALUES ('S901R', 'S901R', 'made there', '2025-01-02 10:00:00'), ('S901O', 'S901O', 'old', '2023-01-01 00:00:00');")
     End Sub
 
+    ' mst_03_employees listed, one row made on each side with an apostrophe in its name and no
+    ' date or time (msdate and mstime are nullable there).
+    Private Shared Sub PrepareEmployees()
+        ListSyncTable("mst", "mst_03_employees")
+        Sql("INSERT INTO srv_01_mst.mst_03_employees (fldemployeeid, fldemployeename, updated_at) VALUES ('VTE-1', 'O''Brien here', '2025-01-01 10:00:00');" &
+            "INSERT INTO web_01_mst.mst_03_employees (fldemployeeid, fldemployeename, updated_at) VALUES ('VTE-2', 'O''Neil there', '2025-01-02 10:00:00');")
+    End Sub
+
+    Private Shared Function EmployeeIn(db As String, id As String) As String
+        Return Scalar("SELECT CONCAT(fldemployeename, ',', IFNULL(msdate, 'no date'), ',', IFNULL(mstime, 'no time')) FROM " & db & "_01_mst.mst_03_employees WHERE fldemployeeid = '" & id & "'")
+    End Function
+
     ' After each test: the sync defaults as they were, and the rows and working tables that the test adds.
     Public Sub Dispose() Implements IDisposable.Dispose
         Dim script As New Text.StringBuilder("DELETE FROM web_01_def.def_0002_sync_defaults; INSERT INTO web_01_def.def_0002_sync_defaults SELECT * FROM srv_tmp.sync_defaults_kept; DROP TABLE srv_tmp.sync_defaults_kept;" &
                                              Unlisted &
                                              "DELETE FROM srv_01_clc.clc_38_patient WHERE fldpatientid LIKE 'S901%'; DELETE FROM web_01_clc.clc_38_patient WHERE fldpatientid LIKE 'S901%';" &
-                                             "DELETE FROM srv_01_mst.mst_01_customer WHERE flddebtorid LIKE 'VTC-%'; DELETE FROM web_01_mst.mst_01_customer WHERE flddebtorid LIKE 'VTC-%';")
+                                             "DELETE FROM srv_01_mst.mst_01_customer WHERE flddebtorid LIKE 'VTC-%'; DELETE FROM web_01_mst.mst_01_customer WHERE flddebtorid LIKE 'VTC-%';" &
+                                             "DELETE FROM srv_01_mst.mst_03_employees WHERE fldemployeeid LIKE 'VTE-%'; DELETE FROM web_01_mst.mst_03_employees WHERE fldemployeeid LIKE 'VTE-%';")
         For Each db In SyncSchemas
             For Each table In SyncTables
                 script.Append("DROP TABLE IF EXISTS `" & db & "`.`" & table & "`;")
@@ -180,6 +193,7 @@ Public Class SyncToolTests
     Public Sub SynchroniseMovesAChangedRowBothWays()
         PrepareDefaults("Synchronise")
         PrepareSyncTable()
+        PrepareEmployees()
         Dim log As String = Nothing
         Dim messages = WithTool(Sub(tool)
                                     Find(Of TextBox)(tool, "txtConfirm").Text = "PROCEED"
@@ -190,6 +204,8 @@ Public Class SyncToolTests
         Assert.Contains("Sync Completed", log)
         Assert.Equal("made there", NameIn("srv", "S901R"))
         Assert.Equal("made here", NameIn("web", "S901L"))
+        Assert.Equal("O'Neil there,no date,no time", EmployeeIn("srv", "VTE-2"))
+        Assert.Equal("O'Brien here,no date,no time", EmployeeIn("web", "VTE-1"))
         Assert.Equal("Completed", Scalar("SELECT fldvalue FROM web_01_def.def_0002_sync_defaults WHERE fldgroup = 'pushStatus' AND fldid = 'Status'"))
         Assert.Equal("OPEN", Scalar("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear"))
     End Sub
@@ -315,6 +331,7 @@ Public Class SyncToolTests
     Public Sub SynchroniseThroughTheSyncServer()
         PrepareDefaults("Synchronise")
         PrepareSyncTable()
+        PrepareEmployees()
         Dim log As String = Nothing
         Dim messages = WithTool(Sub(tool)
                                     renriZaVariables.mlistInitialize.First(Function(r) r.fldId = "talderexDbsDisconnectRemote").fldValue = "ENABLE"
@@ -330,6 +347,8 @@ Public Class SyncToolTests
         Assert.Contains("Sync Completed", log)
         Assert.Equal("made there", NameIn("srv", "S901R"))
         Assert.Equal("made here", NameIn("web", "S901L"))
+        Assert.Equal("O'Neil there,no date,no time", EmployeeIn("srv", "VTE-2"))
+        Assert.Equal("O'Brien here,no date,no time", EmployeeIn("web", "VTE-1"))
     End Sub
 
 End Class
