@@ -186,6 +186,27 @@ Public Class MainWindowTests
         Assert.Equal({"Stand-in Company,01,SC,True", "Stand-in Company,01,SC,True"}, kept)
     End Sub
 
+    ' Reset on 0015 reloads the group's rows from the settings file (customT1.xml: Inventory
+    ' System is Periodic), and they are stored.
+    <Fact>
+    Public Sub SettingsEditorResetStoresTheFileRows()
+        Dim before As String = Scalar("SELECT fldvalue FROM srv_01_def.def_0000_defaults WHERE fldgroup = '0015' AND flddescription = 'Inventory System'")
+        Scalar("UPDATE srv_01_def.def_0000_defaults SET fldvalue = 'Perpetual' WHERE fldgroup = '0015' AND flddescription = 'Inventory System'")
+        Try
+            Dim messages = RunUi(Sub()
+                                     Dim window As talderexMdiParent = MainWindow.Open()
+                                     MenuItem(window, "0015").PerformClick()
+                                     CType(Find(Of ToolStrip)(window.optionlist1, "toolStrip1").Items("tsbReset"), ToolStripButton).PerformClick()
+                                     ExitEditor(window)
+                                     window.Dispose()
+                                 End Sub)
+            Assert.Empty(messages)
+            Assert.Equal("Periodic", Scalar("SELECT fldvalue FROM srv_01_def.def_0000_defaults WHERE fldgroup = '0015' AND flddescription = 'Inventory System'"))
+        Finally
+            Scalar("UPDATE srv_01_def.def_0000_defaults SET fldvalue = @p0 WHERE fldgroup = '0015' AND flddescription = 'Inventory System'", before)
+        End Try
+    End Sub
+
     ' 6800 Textile Settings opens with its rows, the group rows (type 06) looked up by the
     ' group table's field list, and closes.
     <Fact>
@@ -207,7 +228,8 @@ Public Class MainWindowTests
     ' 6800 by mouse and keyboard, for two groups of the test's own: Cutting Master clicked, Return,
     ' a part of the first group's name typed, Return, the group chosen in the code list and Return;
     ' Tailor clicked, Return, the second group's code typed and Return. Saved on Exit, each value
-    ' is in the row it was entered on, and so the editor shows them when opened again.
+    ' is in the row it was entered on, and so the editor shows them when opened again. Escape in the
+    ' code box then leaves Cutting Master's value as it was.
     <Fact>
     Public Sub SettingsEditorKeepsReturnEditsInTheirRows()
         Dim codes As String() = {"0650-T" & Guid.NewGuid.ToString("N").Substring(0, 6).ToUpper, "0650-T" & Guid.NewGuid.ToString("N").Substring(0, 6).ToUpper}
@@ -238,6 +260,10 @@ Public Class MainWindowTests
                                      PressKey(grid, Keys.Enter)
                                      mcode.Text = codes(1)
                                      PressKey(mcode, Keys.Enter)
+                                     ' Return on a row that holds a value, then Escape in the code box, keeps the value.
+                                     ClickCell(row("Cutting Master").Cells("fldDescription"))
+                                     PressKey(grid, Keys.Enter)
+                                     PressKey(mcode, Keys.Escape)
                                      ExitEditor(window)
                                      MenuItem(window, "6800").PerformClick()
                                      reopened = row("Cutting Master").Cells("fldValue").Value & "," & row("Tailor").Cells("fldValue").Value
