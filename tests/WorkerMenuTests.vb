@@ -86,8 +86,11 @@ Public Class WorkerMenuTests
                                  WaitForWorker(window)
                                  MenuItem(window, "0032").PerformClick()
                                  WaitForWorker(window)
+                                 ' Confirmed, then the backup dialog cancelled: no backup runs.
+                                 MenuItem(window, "0032").PerformClick()
+                                 WaitForWorker(window)
                                  window.Dispose()
-                             End Sub, "confirm", "SECURE|" & secure, "confirm", "DUMP|" & dump)
+                             End Sub, "confirm", "SECURE|" & secure, "confirm", "DUMP|" & dump, "confirm")
         Scalar("DROP TABLE srv_tmp." & table)
         Dim dumped As String = File.ReadAllText(Path.Combine(Directory.GetDirectories(dump).Single, "srv_tmp." & table & ".@#$"))
         Dim secured As Integer = Directory.GetFiles(Directory.GetDirectories(secure).Single, "*", SearchOption.AllDirectories).Length
