@@ -324,7 +324,7 @@ Public Class FileManagerTests
     End Sub
 
     ' Two users typed into the new row of the empty user list, each saved with Update; the list
-    ' shown again holds them.
+    ' shown again holds them, and their notes are stored whole ("&" included).
     <Fact>
     Public Sub UsersAreAddedToTheEmptyListAndSaved()
         Dim users As String() = {Id(), Id()}.OrderBy(Function(u) u).ToArray
@@ -338,7 +338,7 @@ Public Class FileManagerTests
                                            Dim row = grid.CurrentRow
                                            TypeInto(row.Cells(1), "pw")
                                            TypeInto(row.Cells(2), "USER")
-                                           TypeInto(row.Cells(3), "note of " & user)
+                                           TypeInto(row.Cells(3), "note of R&D " & user)
                                            Find(Of TextBox)(m, "txtUserConfirm").Text = "UPDATE"
                                            Click(m, "btnUserUpdate")
                                        Next
@@ -348,7 +348,7 @@ Public Class FileManagerTests
         Assert.Equal(String.Join(",", users), listed)
         Assert.Equal(2, messages.Count)
         Assert.All(messages, Sub(message) Assert.Contains("User Updated", message))
-        Assert.Equal(users.Select(Function(u) u & ",note of " & u), Sql("SELECT CONCAT(AUserName, ',', AUserNote) FROM users WHERE AUserName IN (@p0, @p1) ORDER BY AUserName", users).Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString))
+        Assert.Equal(users.Select(Function(u) u & ",note of R&D " & u), Sql("SELECT CONCAT(AUserName, ',', AUserNote) FROM users WHERE AUserName IN (@p0, @p1) ORDER BY AUserName", users).Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString))
     End Sub
 
     <Fact>
