@@ -485,7 +485,7 @@ Public Class FileManagerTests
            "mstdate DATE NOT NULL DEFAULT '2000-01-01', meddate DATE NOT NULL DEFAULT '2000-01-01', mpost VARCHAR(6) NOT NULL DEFAULT 'Post', mstat VARCHAR(6) NOT NULL DEFAULT 'Active')")
         Db("CREATE TABLE IF NOT EXISTS web_01_ctv.ctv_j7_contract_mst LIKE srv_01_ctv.ctv_j7_contract_mst")
         Db("INSERT INTO srv_01_ctv.ctv_j7_contract_mst (mtno, mdate, mgrano, mcode, mname, mcompany) VALUES " &
-           "('J750-A" & grano.Substring(2, 6) & "', '2026-01-05', '" & grano & "', 'C1', 'Client A', 'Company A'), ('J750-B" & grano.Substring(2, 6) & "', '2026-02-05', '" & grano & "', 'C1', 'Client A', 'Company A')")
+           "('J750-A" & grano.Substring(2, 6) & "', '2026-01-05', '" & grano & "', 'C1', 'Client O''Brien', 'Company A'), ('J750-B" & grano.Substring(2, 6) & "', '2026-02-05', '" & grano & "', 'C1', 'Client O''Brien', 'Company A')")
         Dim listed As Integer
         Try
             Dim messages = WithManager(Sub(m)
@@ -503,7 +503,7 @@ Public Class FileManagerTests
             Assert.Contains("Completed", messages(1))
             Using cn As New MySqlConnection("Server=127.0.0.1;Uid=talderex;Pwd=talderex;SslMode=None")
                 cn.Open()
-                Assert.Equal("Client A", New MySqlCommand("SELECT mname FROM web_01_ctv.ctv_j7_contract_mst WHERE mgrano = '" & grano & "'", cn).ExecuteScalar)
+                Assert.Equal("Client O'Brien", New MySqlCommand("SELECT mname FROM web_01_ctv.ctv_j7_contract_mst WHERE mgrano = '" & grano & "'", cn).ExecuteScalar)
             End Using
             ' The pushed script is kept in the program's own server folder.
             Assert.Contains(grano, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "server", "ipdatasync", "uploadClient", "ctv_j7_contract_mst.sql")))
