@@ -131,15 +131,17 @@ Public Class DbUpdateScriptTests
             renriZaVariables.galreniaDictionary("databaseYear") & "', 'OPEN', '" & company & "')")
     End Sub
 
+    ' t3_z has a line number but no transaction column, and gets no trigger.
     <Fact>
     Public Sub SnoScriptNumbersLinesWithinTheirTransaction()
-        Assert.Equal("A1,A2,B1", Generated("lnklblSno_Font_7", "CREATE TABLE t3_s (dtno VARCHAR(10), dsno INT NOT NULL DEFAULT 0)", Nothing,
+        Assert.Equal("A1,A2,B1", Generated("lnklblSno_Font_7", "CREATE TABLE t3_s (dtno VARCHAR(10), dsno INT NOT NULL DEFAULT 0); CREATE TABLE t3_z (dsno INT NOT NULL DEFAULT 0)", Nothing,
                                     "INSERT INTO `{s}`.t3_s (dtno) VALUES ('A'), ('A'), ('B'); SELECT GROUP_CONCAT(CONCAT(dtno, dsno) ORDER BY dtno, dsno) FROM `{s}`.t3_s", AddressOf OpenYear))
     End Sub
 
+    ' t3_n has a payment type but no number column, and gets no trigger.
     <Fact>
     Public Sub RefnoScriptNumbersReceiptsByPaymentTypeForDocuments()
-        Assert.Equal("CAS-00000001,CAS-00000002,CRD-00000001", Generated("lnklblSno_Font_7", "CREATE SCHEMA srv_{c}_doc; CREATE TABLE srv_{c}_doc.t3_m (mcash VARCHAR(10), mino VARCHAR(15))", "srv_{c}_doc_",
+        Assert.Equal("CAS-00000001,CAS-00000002,CRD-00000001", Generated("lnklblSno_Font_7", "CREATE SCHEMA srv_{c}_doc; CREATE TABLE srv_{c}_doc.t3_m (mcash VARCHAR(10), mino VARCHAR(15)); CREATE TABLE srv_{c}_doc.t3_n (mcash VARCHAR(10))", "srv_{c}_doc_",
                                     "INSERT INTO srv_{c}_doc.t3_m (mcash) VALUES ('Cash'), ('Card'), ('Cash'); SELECT GROUP_CONCAT(mino ORDER BY mino) FROM srv_{c}_doc.t3_m", AddressOf OpenYear, "DC"))
     End Sub
 
@@ -175,12 +177,15 @@ Public Class DbUpdateScriptTests
                                "SELECT GROUP_CONCAT(TRIGGER_NAME ORDER BY TRIGGER_NAME) FROM information_schema.TRIGGERS WHERE TRIGGER_SCHEMA = 'srv_{c}_acc'", AddressOf LedgerFields, "AM"))
     End Sub
 
-    ' A table of the test's own (group 77) in the field lists: key fldid, kept in the delete record.
+    ' A table of the test's own (group 77) in the field lists: key fldid, kept in the delete record;
+    ' and one (group 78) with no field kept in the delete record, which gets no delete trigger.
     Private Shared Sub SyncFields(schema As String)
         OpenYear(schema)
         renriZaVariables.mlistDBupdate.Add(New talderexRAFiles With {.fldGroup = "77", .fldType = "Table", .fldId = "t3_77_sync", .fldDescription = "fldid,fldvalue", .fldValue = "fldid"})
         renriZaVariables.dlistDBupdate.Add(New talderexRAFiles With {.fldGroup = "77", .fldType = "fldid", .fldId = "t3_77_sync", .fldDescription = "fldid", .fldValue = "fldid,VarChar,25,True"})
         renriZaVariables.dlistDBupdate.Add(New talderexRAFiles With {.fldGroup = "77", .fldType = "fldvalue", .fldId = "t3_77_sync", .fldDescription = "fldsync", .fldValue = "fldvalue,VarChar,25,False"})
+        renriZaVariables.mlistDBupdate.Add(New talderexRAFiles With {.fldGroup = "78", .fldType = "Table", .fldId = "t3_78_sync", .fldDescription = "fldid", .fldValue = "fldid"})
+        renriZaVariables.dlistDBupdate.Add(New talderexRAFiles With {.fldGroup = "78", .fldType = "fldid", .fldId = "t3_78_sync", .fldDescription = "fldsync", .fldValue = "fldid,VarChar,25,False"})
     End Sub
 
     <Fact>
@@ -189,9 +194,10 @@ Public Class DbUpdateScriptTests
             "CREATE TABLE def_0001_sync_tables (flddbname VARCHAR(100), fldtblname VARCHAR(100), update_flag TIMESTAMP NULL); " &
             "CREATE TABLE def_0003_sync_delete (flddbname VARCHAR(100), fldtblname VARCHAR(100), fldid VARCHAR(25), fldwhere VARCHAR(255), update_flag TIMESTAMP NULL, updated_at TIMESTAMP NULL, PRIMARY KEY (flddbname, fldtblname, fldid)); " &
             "CREATE TABLE t3_77_sync (fldid VARCHAR(25) PRIMARY KEY, fldvalue VARCHAR(25), updated_at TIMESTAMP DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP); " &
-            "INSERT INTO def_0001_sync_tables VALUES ('srv_{c}_def', 't3_77_sync', NULL)", "srv_{c}_def_",
+            "CREATE TABLE t3_78_sync (fldid VARCHAR(25) PRIMARY KEY, updated_at TIMESTAMP DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP); " &
+            "INSERT INTO def_0001_sync_tables VALUES ('srv_{c}_def', 't3_77_sync', NULL), ('srv_{c}_def', 't3_78_sync', NULL)", "srv_{c}_def_",
             "INSERT INTO `{s}`.t3_77_sync (fldid, fldvalue) VALUES ('k1', 'a'); DELETE FROM `{s}`.t3_77_sync; " &
-            "SELECT CONCAT(d.fldtblname, ':', d.fldid, ':', d.fldwhere, ':', t.update_flag IS NOT NULL) FROM `{s}`.def_0003_sync_delete d, `{s}`.def_0001_sync_tables t", AddressOf SyncFields)
+            "SELECT CONCAT(d.fldtblname, ':', d.fldid, ':', d.fldwhere, ':', t.update_flag IS NOT NULL) FROM `{s}`.def_0003_sync_delete d, `{s}`.def_0001_sync_tables t WHERE t.fldtblname = d.fldtblname", AddressOf SyncFields)
         Assert.Equal("t3_77_sync:k1:fldid= k1:1", result)
     End Sub
 
