@@ -56,8 +56,8 @@ Public Class DbUpdateClientTests
     End Function
 
     ' The log tools in the order a user runs them: list the tables afresh (Reset Link Fields runs
-    ' BackUp Log Settings and empties the logged tables), tick one (Refresh Link Fields lists it)
-    ' and give its date field (Update Link Fields), set the log defaults and read them
+    ' BackUp Log Settings and empties the logged tables), tick two (Refresh Link Fields lists them)
+    ' and give one its date field (Update Link Fields), set the log defaults and read them
     ' back, create the log database, generate the log triggers and run them, then the block
     ' triggers; the drop script of the triggers on the server is written too.
     <Fact>
@@ -66,12 +66,13 @@ Public Class DbUpdateClientTests
         Dim logDb As String = "log_tst_" & tbl.Substring(7)
         Dim folder As String = Path.Combine(Path.GetTempPath, logDb)
         Directory.CreateDirectory(folder)
-        Sql("DELETE FROM srv_01_def.def_0044_log_default; CREATE TABLE srv_01_def." & tbl & " (id INT PRIMARY KEY, flddate DATE, fldvalue VARCHAR(20))")
+        Sql("DELETE FROM srv_01_def.def_0044_log_default; CREATE TABLE srv_01_def." & tbl & " (id INT PRIMARY KEY, flddate DATE, fldvalue VARCHAR(20));" &
+            "CREATE TABLE srv_01_def." & tbl & "n (id INT PRIMARY KEY, fldvalue VARCHAR(20))")
         Dim got As New List(Of String)
         Try
             Dim messages = WithConsole(Sub(console)
                                            ClickLink(Link(console, "lnklblLogResetFields_Font_7"))
-                                           Sql("UPDATE srv_tmp.schemaTables SET tblyn = (tblschema = 'srv_01_def' AND tblname = '" & tbl & "')")
+                                           Sql("UPDATE srv_tmp.schemaTables SET tblyn = (tblschema = 'srv_01_def' AND tblname IN ('" & tbl & "', '" & tbl & "n'))")
                                            ClickLink(Link(console, "lnklblLogRefreshFields_Font_7"))
                                            Dim schemas = Member(Of DataGridView)(console, "dgvSchema")
                                            schemas.CurrentCell = schemas.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("tblschema").Value.ToString = "srv_01_def").Cells("tblschema")
@@ -95,13 +96,16 @@ Public Class DbUpdateClientTests
             Assert.Equal(logDb & "|1|2024-06-30|1", got.Single)
             Sql("INSERT INTO srv_01_def." & tbl & " VALUES (1, '2024-07-01', 'a'); UPDATE srv_01_def." & tbl & " SET fldvalue = 'b'")
             Assert.Equal("INSERT,UPDATE", Sql("SELECT GROUP_CONCAT(cud_status ORDER BY cud_autono) FROM " & logDb & "." & tbl))
+            ' A table given no date field is logged with no closing-date check.
+            Sql("INSERT INTO srv_01_def." & tbl & "n VALUES (1, 'a')")
+            Assert.Equal("INSERT", Sql("SELECT GROUP_CONCAT(cud_status) FROM " & logDb & "." & tbl & "n"))
             Assert.Throws(Of MySqlException)(Sub() Sql("INSERT INTO srv_01_def." & tbl & " VALUES (2, '2024-01-01', 'closed')"))
             RunScript(Path.Combine(folder, "srv_01_def_block_trigger.sql"))
             Assert.Throws(Of MySqlException)(Sub() Sql("UPDATE srv_01_def." & tbl & " SET fldvalue = 'blocked'"))
             Assert.Contains("IF EXISTS BACKUPLOG_INSERT_" & tbl & ";", File.ReadAllText(Path.Combine(folder, "log_trigger_drop.sql")))
         Finally
-            Sql("DROP TABLE IF EXISTS srv_01_def." & tbl & "; DROP DATABASE IF EXISTS " & logDb & "; DELETE FROM srv_01_def.def_0044_log_default;" &
-                "DELETE FROM srv_01_def.def_0044_log_tables WHERE fldtblname = '" & tbl & "'")
+            Sql("DROP TABLE IF EXISTS srv_01_def." & tbl & ", srv_01_def." & tbl & "n; DROP DATABASE IF EXISTS " & logDb & "; DELETE FROM srv_01_def.def_0044_log_default;" &
+                "DELETE FROM srv_01_def.def_0044_log_tables WHERE fldtblname IN ('" & tbl & "', '" & tbl & "n')")
         End Try
     End Sub
 
