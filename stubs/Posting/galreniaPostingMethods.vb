@@ -1,8 +1,8 @@
 ''' <summary>
 ''' Stands for the posting engine of the larger product, which is not part of this project: the
 ''' posting jobs that the main window runs by reflection (assembly code 6519, the version list's
-''' Posting.dll, class galreniaPostingMethods): its worker (talderexMdiParent.9.vb bw_DoWork) for
-''' menus 0030, 0031, 0035, 6801, SR01, J001 and 9611, and menu 6501 (talderexMdiParent.5.vb). It
+''' Posting.dll, class galreniaPostingMethods): its worker (talderexMdiParent.BackgroundWorker.vb bw_DoWork) for
+''' menus 0030, 0031, 0035, 6801, SR01, J001 and 9611, and menu 6501 (talderexMdiParent.MenuClickHandler.vb). It
 ''' posts nothing: no file of this project holds what these postings do (no stored procedure, no
 ''' bulk posting SQL), so each answers "<name>: posting not available" for the status bar instead
 ''' of "TRUE". Only the members those callers call are here.
