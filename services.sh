@@ -9,7 +9,7 @@ if ! mysqladmin ping --silent >/dev/null 2>&1; then
   (mysqld_safe --user=mysql >/dev/null 2>&1 &)
   for i in $(seq 60); do mysqladmin ping --silent >/dev/null 2>&1 && break; sleep 1; done
 fi
-for sql in "$here"/003_IPSupport/database/*.sql; do
+for sql in "$here"/IPSupport/database/*.sql; do
   [ -f "$sql" ] && mysql -uroot < "$sql"
 done
 if ! listening 8642; then
@@ -36,7 +36,7 @@ lowerLinks() {
 # that the workbench writes to), backups, the server folder with the sync folders that the file
 # manager writes to (and the one that the sync tool's Upload writes its scripts to), and the
 # database tools under ServerPathDBS\bin with the backup certificate (SSLKey).
-for root in "$here/003_IPSupport/src/bin/Debug" "$here/tests/bin/Debug"; do
+for root in "$here/IPSupport/src/bin/Debug" "$here/tests/bin/Debug"; do
   mkdir -p "$root"/{tools/Scripts,backup,server/ipdatasync/{uploadClient/dumpexportrsync,downloadClient},dbs/bin}
   lowerLinks "$root"
   for tool in mysqldump mysql openssl; do ln -sf "$(command -v $tool)" "$root/dbs/bin/$tool.exe"; done
@@ -48,7 +48,7 @@ for root in "$here/003_IPSupport/src/bin/Debug" "$here/tests/bin/Debug"; do
   fi
 done
 # The file manager's web folders: the version list's SystemPath rows, with their sync folders.
-for web in $(sed -n '/<fldDescription>SystemPath</{n;s/.*<fldValue>\(.*\)<\/fldValue>.*/\1/p}' "$here/003_IPSupport/settings/versionT2.xml"); do
+for web in $(sed -n '/<fldDescription>SystemPath</{n;s/.*<fldValue>\(.*\)<\/fldValue>.*/\1/p}' "$here/IPSupport/settings/versionT2.xml"); do
   mkdir -p "$web"ipdatasync/{uploadClient,downloadClient}
 done
 export MONO_IOMAP=all LANG=en_GB.UTF-8

@@ -5,5 +5,5 @@ set -euo pipefail
 cd "$(dirname "$0")"
 dotnet build BackEnd.slnx -nologo -v q
 source ./services.sh
-if [ -n "${DISPLAY:-}" ]; then mono 003_IPSupport/src/bin/Debug/IPSupport.exe
-else xvfb-run -a mono 003_IPSupport/src/bin/Debug/IPSupport.exe; fi
+if [ -n "${DISPLAY:-}" ]; then mono IPSupport/src/bin/Debug/IPSupport.exe
+else xvfb-run -a mono IPSupport/src/bin/Debug/IPSupport.exe; fi

@@ -31,7 +31,7 @@ Public Class DbUpdateSchemaTests
     ' An empty MariaDB with the shipped scripts; the program's host settings point at it until
     ' the action ends, then the server is stopped by its process id.
     Friend Shared Sub OnScratchServer(action As Action)
-        Dim scripts As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "003_IPSupport", "database"))
+        Dim scripts As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "IPSupport", "database"))
         Shell("([ -f {0}/pid ] && kill $(cat {0}/pid) && sleep 2; true) && rm -rf {0} && mkdir -p {0} && mariadb-install-db --user=root --datadir={0}/data --skip-test-db >/dev/null 2>&1 && " &
               "(setsid mariadbd --user=root --datadir={0}/data --port=3410 --bind-address=127.0.0.1 --socket={0}/sock --pid-file={0}/pid >{0}/log 2>&1 &) && " &
               "for i in $(seq 120); do mysqladmin -S {0}/sock ping >/dev/null 2>&1 && break; sleep 0.5; done; " &
