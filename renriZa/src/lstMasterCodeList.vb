@@ -8,12 +8,12 @@ Public Class lstMasterCodeList
     ''' <summary>
     ''' While True, MouseMove drags the control; MouseUp clears it.
     ''' </summary>
-    Dim allowCoolMove As Boolean = False
+    Dim isDragging As Boolean = False
     ''' <summary>
     ''' Grab offset within the control, subtracted in MouseMove so the same spot stays under the
     ''' pointer.
     ''' </summary>
-    Dim myCoolPoint As New Point
+    Dim dragOffset As New Point
     Dim masterfoundRow As DataRow
     Private WithEvents talderexDbsTool As New talderexDatabaseTools
     Private talderexGV As New renriZaVariables
@@ -1216,8 +1216,8 @@ Public Class lstMasterCodeList
     Private Sub lstMasterCodeList_MouseDown(sender As Object, e As MouseEventArgs)
         Try
             ' Joined in New; starts the drag that MouseMove follows, from the grabbed point.
-            allowCoolMove = True
-            myCoolPoint = New Point(e.X, e.Y)
+            isDragging = True
+            dragOffset = New Point(e.X, e.Y)
             Cursor = Cursors.SizeAll
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)
@@ -1228,7 +1228,7 @@ Public Class lstMasterCodeList
         Try
             ' Moves the control by the pointer's offset from where the drag began. With X at 100,
             ' the pointer at 40 and the grab point at 10, the new X is 130.
-            If allowCoolMove Then Me.Location = New Point((Me.Location.X + e.X) - myCoolPoint.X, (Me.Location.Y + e.Y) - myCoolPoint.Y)
+            If isDragging Then Me.Location = New Point((Me.Location.X + e.X) - dragOffset.X, (Me.Location.Y + e.Y) - dragOffset.Y)
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)
         End Try
@@ -1236,7 +1236,7 @@ Public Class lstMasterCodeList
 
     Private Sub lstMasterCodeList_MouseUp(sender As Object, e As MouseEventArgs) Handles MyBase.MouseUp
         Try
-            allowCoolMove = False
+            isDragging = False
             Cursor = Cursors.Default
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)

@@ -4,8 +4,8 @@ Partial Public Class optionlist
 
 #Region "Variables"
 
-    Private allowCoolMove As Boolean = False
-    Private myCoolPoint As Point = New Point
+    Private isDragging As Boolean = False
+    Private dragOffset As Point = New Point
 
     Private talderexGV As New renriZaVariables
     Private Ftype As String = String.Empty

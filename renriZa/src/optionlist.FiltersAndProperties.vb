@@ -159,8 +159,8 @@ Partial Public Class optionlist
     Private Sub optionlist_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         Try
             ' Starts the drag that MouseMove follows, from the grabbed point.
-            allowCoolMove = True
-            myCoolPoint = New Point(e.X, e.Y)
+            isDragging = True
+            dragOffset = New Point(e.X, e.Y)
             Me.Cursor = Cursors.SizeAll
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)
@@ -169,12 +169,12 @@ Partial Public Class optionlist
 
     Private Sub optionlist_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         Try
-            If allowCoolMove Then
+            If isDragging Then
 
                 ' e.X and e.Y are relative to the control, so shifting by their offset from
-                ' myCoolPoint keeps the grabbed point under the cursor. At X 100, grabbed at 10, a
+                ' dragOffset keeps the grabbed point under the cursor. At X 100, grabbed at 10, a
                 ' mouse at 15 moves the control to 105.
-                Me.Location = New Point((Me.Location.X + e.X - myCoolPoint.X), (Me.Location.Y + e.Y - myCoolPoint.Y))
+                Me.Location = New Point((Me.Location.X + e.X - dragOffset.X), (Me.Location.Y + e.Y - dragOffset.Y))
 
             End If
         Catch ex As Exception
@@ -190,7 +190,7 @@ Partial Public Class optionlist
         Try
             ' Clearing the flag ends the drag, so later mouse moves no longer reposition the
             ' control.
-            allowCoolMove = False
+            isDragging = False
             Me.Cursor = Cursors.Default
         Catch ex As Exception
 
