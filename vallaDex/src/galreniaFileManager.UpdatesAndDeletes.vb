@@ -43,10 +43,10 @@ Partial Public Class galreniaFileManager
                 .Columns("AUserNote").Width = 250
             End With
 
-            Dim TpnurlString As String = ""
-            TpnurlString = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
-            TpnurlString = TpnurlString & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "UserList", "", "")
-            Dim talderexBack As String = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
+            Dim controlPanelUrl As String = ""
+            controlPanelUrl = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
+            controlPanelUrl = controlPanelUrl & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "UserList", "", "")
+            Dim talderexBack As String = cPnl.isaisrunWebFile(controlPanelUrl, "ISAISY20")
             Dim talderexAllData As String() = talderexBack.Split("#")
             For i As Integer = 0 To talderexAllData.Length - 1
                 If talderexAllData(i).Length > 0 Then
@@ -82,18 +82,18 @@ Partial Public Class galreniaFileManager
 
             If txtConfirm.Text.Trim = "UPDATE" Then
                 txtConfirm.Text = ""
-                Dim TpnurlString As String = ""
+                Dim controlPanelUrl As String = ""
                 Dim ipnbackFile As String = ""
-                TpnurlString = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
-                TpnurlString = TpnurlString & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "SystemUpdate", "", "")
-                TpnurlString = TpnurlString & "?"
+                controlPanelUrl = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
+                controlPanelUrl = controlPanelUrl & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "SystemUpdate", "", "")
+                controlPanelUrl = controlPanelUrl & "?"
                 For Each r As DataGridViewRow In dgvDetail.Rows
                     If Trim(r.Cells(0).Value).Length > 0 Then
-                        TpnurlString = TpnurlString & Uri.EscapeDataString(Trim(r.Cells(0).Value)) & "=" & Uri.EscapeDataString(Trim(r.Cells(1).Value)) & "&"
+                        controlPanelUrl = controlPanelUrl & Uri.EscapeDataString(Trim(r.Cells(0).Value)) & "=" & Uri.EscapeDataString(Trim(r.Cells(1).Value)) & "&"
                     End If
                 Next
-                TpnurlString = TpnurlString.Remove(TpnurlString.Length - 1)
-                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
+                controlPanelUrl = controlPanelUrl.Remove(controlPanelUrl.Length - 1)
+                ipnbackFile = cPnl.isaisrunWebFile(controlPanelUrl, "ISAISY20")
 
                 MsgBox(ipnbackFile)
 
@@ -112,18 +112,18 @@ Partial Public Class galreniaFileManager
 
             If txtConfirm.Text.Trim = "UPDATE" Then
                 txtConfirm.Text = ""
-                Dim TpnurlString As String = ""
+                Dim controlPanelUrl As String = ""
                 Dim ipnbackFile As String = ""
-                TpnurlString = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
-                TpnurlString = TpnurlString & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ActivateUpdate", "", "")
-                TpnurlString = TpnurlString & "?"
+                controlPanelUrl = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
+                controlPanelUrl = controlPanelUrl & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ActivateUpdate", "", "")
+                controlPanelUrl = controlPanelUrl & "?"
                 For Each r As DataGridViewRow In dgvDetail.Rows
                     If Trim(r.Cells(0).Value).Length > 0 Then
-                        TpnurlString = TpnurlString & Uri.EscapeDataString(Trim(r.Cells(0).Value)) & "=" & Uri.EscapeDataString(Trim(r.Cells(1).Value)) & "&"
+                        controlPanelUrl = controlPanelUrl & Uri.EscapeDataString(Trim(r.Cells(0).Value)) & "=" & Uri.EscapeDataString(Trim(r.Cells(1).Value)) & "&"
                     End If
                 Next
-                TpnurlString = TpnurlString.Remove(TpnurlString.Length - 1)
-                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
+                controlPanelUrl = controlPanelUrl.Remove(controlPanelUrl.Length - 1)
+                ipnbackFile = cPnl.isaisrunWebFile(controlPanelUrl, "ISAISY20")
 
                 MsgBox(ipnbackFile)
 
@@ -144,16 +144,16 @@ Partial Public Class galreniaFileManager
 
             If txtUserConfirm.Text.Trim = "UPDATE" Then
                 txtUserConfirm.Text = ""
-                Dim TpnurlString As String = ""
+                Dim controlPanelUrl As String = ""
                 Dim ipnbackFile As String = ""
-                TpnurlString = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
-                TpnurlString = TpnurlString & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "UserUpdate", "", "")
-                TpnurlString = TpnurlString & "?"
-                TpnurlString = TpnurlString & "ausername=" & Uri.EscapeDataString(Trim(dgvDetail.CurrentRow.Cells(0).Value))
-                TpnurlString = TpnurlString & "&auserpassword=" & Uri.EscapeDataString(Trim(dgvDetail.CurrentRow.Cells(1).Value))
-                TpnurlString = TpnurlString & "&auserpermission=" & Uri.EscapeDataString(Trim(dgvDetail.CurrentRow.Cells(2).Value))
-                TpnurlString = TpnurlString & "&ausernote=" & Uri.EscapeDataString(Trim(dgvDetail.CurrentRow.Cells(3).Value))
-                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
+                controlPanelUrl = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
+                controlPanelUrl = controlPanelUrl & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "UserUpdate", "", "")
+                controlPanelUrl = controlPanelUrl & "?"
+                controlPanelUrl = controlPanelUrl & "ausername=" & Uri.EscapeDataString(Trim(dgvDetail.CurrentRow.Cells(0).Value))
+                controlPanelUrl = controlPanelUrl & "&auserpassword=" & Uri.EscapeDataString(Trim(dgvDetail.CurrentRow.Cells(1).Value))
+                controlPanelUrl = controlPanelUrl & "&auserpermission=" & Uri.EscapeDataString(Trim(dgvDetail.CurrentRow.Cells(2).Value))
+                controlPanelUrl = controlPanelUrl & "&ausernote=" & Uri.EscapeDataString(Trim(dgvDetail.CurrentRow.Cells(3).Value))
+                ipnbackFile = cPnl.isaisrunWebFile(controlPanelUrl, "ISAISY20")
 
                 MsgBox(ipnbackFile)
 
@@ -172,13 +172,13 @@ Partial Public Class galreniaFileManager
 
             If txtUserConfirm.Text.Trim = "DELETE" Then
                 txtUserConfirm.Text = ""
-                Dim TpnurlString As String = ""
+                Dim controlPanelUrl As String = ""
                 Dim ipnbackFile As String = ""
-                TpnurlString = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
-                TpnurlString = TpnurlString & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "UserDelete", "", "")
-                TpnurlString = TpnurlString & "?"
-                TpnurlString = TpnurlString & "ausername=" & Uri.EscapeDataString(Trim(dgvDetail.CurrentRow.Cells(0).Value))
-                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
+                controlPanelUrl = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
+                controlPanelUrl = controlPanelUrl & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "UserDelete", "", "")
+                controlPanelUrl = controlPanelUrl & "?"
+                controlPanelUrl = controlPanelUrl & "ausername=" & Uri.EscapeDataString(Trim(dgvDetail.CurrentRow.Cells(0).Value))
+                ipnbackFile = cPnl.isaisrunWebFile(controlPanelUrl, "ISAISY20")
 
                 MsgBox(ipnbackFile)
 
@@ -197,13 +197,13 @@ Partial Public Class galreniaFileManager
 
             If txtConfirm.Text.Trim = "DELETE" Then
                 txtConfirm.Text = ""
-                Dim TpnurlString As String = ""
+                Dim controlPanelUrl As String = ""
                 Dim ipnbackFile As String = ""
-                TpnurlString = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
-                TpnurlString = TpnurlString & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ActivateDelete", "", "")
-                TpnurlString = TpnurlString & "?"
-                TpnurlString = TpnurlString & "prodNo=" & txtPid.Text
-                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
+                controlPanelUrl = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
+                controlPanelUrl = controlPanelUrl & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ActivateDelete", "", "")
+                controlPanelUrl = controlPanelUrl & "?"
+                controlPanelUrl = controlPanelUrl & "prodNo=" & txtPid.Text
+                ipnbackFile = cPnl.isaisrunWebFile(controlPanelUrl, "ISAISY20")
 
                 MsgBox(ipnbackFile)
 
@@ -223,13 +223,13 @@ Partial Public Class galreniaFileManager
 
             If txtConfirm.Text.Trim = "DELETE" Then
                 txtConfirm.Text = ""
-                Dim TpnurlString As String = ""
+                Dim controlPanelUrl As String = ""
                 Dim ipnbackFile As String = ""
-                TpnurlString = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
-                TpnurlString = TpnurlString & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "SystemDelete", "", "")
-                TpnurlString = TpnurlString & "?"
-                TpnurlString = TpnurlString & "prodNo=" & txtPid.Text
-                ipnbackFile = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
+                controlPanelUrl = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
+                controlPanelUrl = controlPanelUrl & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "SystemDelete", "", "")
+                controlPanelUrl = controlPanelUrl & "?"
+                controlPanelUrl = controlPanelUrl & "prodNo=" & txtPid.Text
+                ipnbackFile = cPnl.isaisrunWebFile(controlPanelUrl, "ISAISY20")
 
                 MsgBox(ipnbackFile)
 
@@ -295,12 +295,12 @@ Partial Public Class galreniaFileManager
             End With
 
 
-            Dim TpnurlString As String = ""
-            TpnurlString = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
-            TpnurlString = TpnurlString & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ActivateRegList", "", "")
-            TpnurlString = TpnurlString & "?" & "prodNo=" & txtRegPId.Text.Trim
+            Dim controlPanelUrl As String = ""
+            controlPanelUrl = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ControlFolder", "", "")
+            controlPanelUrl = controlPanelUrl & "/" & talderexGV.talderexListObject(renriZa.renriZaVariables.dlistVersion, "=", "Value", "URL", "ControlPanel", "ActivateRegList", "", "")
+            controlPanelUrl = controlPanelUrl & "?" & "prodNo=" & txtRegPId.Text.Trim
 
-            Dim talderexBack As String = cPnl.isaisrunWebFile(TpnurlString, "ISAISY20")
+            Dim talderexBack As String = cPnl.isaisrunWebFile(controlPanelUrl, "ISAISY20")
             Dim talderexAllData As String() = talderexBack.Split("#")
             For i As Integer = 0 To talderexAllData.Length - 1
                 If talderexAllData(i).Length > 0 Then
