@@ -18,12 +18,12 @@ Partial Public Class talderexDBUpdate
 
         Try
 
-            Dim stcust As String = scriptFolder
+            Dim scriptDir As String = scriptFolder
             ' In VB, comparing a string to Nothing with = is also true for "", so both a null and
             ' an empty folder fall back to ToolsPath\Scripts.
-            If stcust = Nothing Then stcust = talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "") & "\Scripts"
+            If scriptDir = Nothing Then scriptDir = talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "") & "\Scripts"
 
-            If (Not System.IO.Directory.Exists(stcust)) Then System.IO.Directory.CreateDirectory(stcust)
+            If (Not System.IO.Directory.Exists(scriptDir)) Then System.IO.Directory.CreateDirectory(scriptDir)
 
             ' The escaped name is used only inside quoted SQL literals. The USE lines write
             ' dbsName as given.
@@ -45,24 +45,24 @@ Partial Public Class talderexDBUpdate
                     ' Value goes up once per row and Maximum equals the row count, so it stays
                     ' within range. Setting Value above Maximum throws.
                     pb1.Value += 1
-                    Dim tcust As String = My.Computer.FileSystem.CombinePath(stcust, dr("TABLE_NAME") & "_remove_AI.sql")
-                    If (System.IO.File.Exists(tcust)) Then System.IO.File.Delete(tcust)
+                    Dim scriptPath As String = My.Computer.FileSystem.CombinePath(scriptDir, dr("TABLE_NAME") & "_remove_AI.sql")
+                    If (System.IO.File.Exists(scriptPath)) Then System.IO.File.Delete(scriptPath)
                     ' The file is deleted and recreated empty because FileMode.OpenOrCreate does
                     ' not truncate, so a shorter new script would otherwise keep the tail of an
                     ' older, longer one. Dispose releases the handle so the Open below can reopen
                     ' the file.
-                    System.IO.File.Create(tcust).Dispose()
+                    System.IO.File.Create(scriptPath).Dispose()
 
-                    Dim autoI As New IO.StreamWriter(IO.File.Open(tcust, System.IO.FileMode.OpenOrCreate))
+                    Dim scriptWriter As New IO.StreamWriter(IO.File.Open(scriptPath, System.IO.FileMode.OpenOrCreate))
                     Dim dataColumn As List(Of talderexRAFiles) = Nothing
                     Dim textColumn As String = String.Empty
-                    Using autoI
+                    Using scriptWriter
                         ' DELIMITER $$ lets each statement end with $$, so every statement written
                         ' below must end with $$ as well. The script needs a client that
                         ' understands DELIMITER.
-                        autoI.WriteLine("DELIMITER $$")
-                        autoI.WriteLine("USE `" & dbsName & "`$$")
-                        autoI.WriteLine(" ")
+                        scriptWriter.WriteLine("DELIMITER $$")
+                        scriptWriter.WriteLine("USE `" & dbsName & "`$$")
+                        scriptWriter.WriteLine(" ")
 
                         If (dr("TABLE_NAME") = "mst_01_customer" OrElse dr("TABLE_NAME") = "mst_02_supplier" OrElse _
                             dr("TABLE_NAME") = "mst_03_employees" OrElse dr("TABLE_NAME") = "mst_04_accounts" OrElse _
@@ -77,7 +77,7 @@ Partial Public Class talderexDBUpdate
 
                             ' Dropping `ind_name` here pairs with the _unique_Index script, which
                             ' adds `ind_name` back as a full-text index.
-                            autoI.WriteLine("ALTER TABLE `" & dr("TABLE_SCHEMA") & "`.`" & dr("TABLE_NAME") & "` " & _
+                            scriptWriter.WriteLine("ALTER TABLE `" & dr("TABLE_SCHEMA") & "`.`" & dr("TABLE_NAME") & "` " & _
                                             "DROP INDEX `ind_name`$$")
 
                         End If
@@ -85,16 +85,16 @@ Partial Public Class talderexDBUpdate
                         ' Redefining the column without AUTO_INCREMENT must come before DROP
                         ' PRIMARY KEY, because MySQL requires an auto-increment column to be part
                         ' of a key.
-                        autoI.WriteLine("ALTER TABLE `" & dr("TABLE_SCHEMA") & "`.`" & dr("TABLE_NAME") & "` " & _
+                        scriptWriter.WriteLine("ALTER TABLE `" & dr("TABLE_SCHEMA") & "`.`" & dr("TABLE_NAME") & "` " & _
                                         "CHANGE COLUMN `" & dr("COLUMN_NAME") & "` `" & dr("COLUMN_NAME") & "` INT(11) UNSIGNED NOT NULL DEFAULT 0$$")
-                        autoI.WriteLine("ALTER TABLE `" & dr("TABLE_SCHEMA") & "`.`" & dr("TABLE_NAME") & "` " & _
+                        scriptWriter.WriteLine("ALTER TABLE `" & dr("TABLE_SCHEMA") & "`.`" & dr("TABLE_NAME") & "` " & _
                                         "DROP PRIMARY KEY$$")
 
-                        autoI.WriteLine(" ")
+                        scriptWriter.WriteLine(" ")
 
                     End Using
 
-                    autoI.Close()
+                    scriptWriter.Close()
                 Next
             End If
 
@@ -111,17 +111,17 @@ Partial Public Class talderexDBUpdate
                 For Each dr As DataRow In dtColumn.Rows
                     pb1.Value += 1
                     Dim firstRow As Boolean = doneTables.Add(dr("TABLE_NAME").ToString)
-                    Dim tcust As String = My.Computer.FileSystem.CombinePath(stcust, dr("TABLE_NAME") & "_unique_Index.sql")
-                    If (firstRow AndAlso System.IO.File.Exists(tcust)) Then System.IO.File.Delete(tcust)
-                    If (firstRow) Then System.IO.File.Create(tcust).Dispose()
+                    Dim scriptPath As String = My.Computer.FileSystem.CombinePath(scriptDir, dr("TABLE_NAME") & "_unique_Index.sql")
+                    If (firstRow AndAlso System.IO.File.Exists(scriptPath)) Then System.IO.File.Delete(scriptPath)
+                    If (firstRow) Then System.IO.File.Create(scriptPath).Dispose()
 
-                    Dim autoI As New IO.StreamWriter(IO.File.Open(tcust, System.IO.FileMode.Append))
+                    Dim scriptWriter As New IO.StreamWriter(IO.File.Open(scriptPath, System.IO.FileMode.Append))
                     Dim dataColumn As List(Of talderexRAFiles) = Nothing
                     Dim textColumn As String = String.Empty
-                    Using autoI
-                        autoI.WriteLine("DELIMITER $$")
-                        autoI.WriteLine("USE `" & dbsName & "`$$")
-                        autoI.WriteLine(" ")
+                    Using scriptWriter
+                        scriptWriter.WriteLine("DELIMITER $$")
+                        scriptWriter.WriteLine("USE `" & dbsName & "`$$")
+                        scriptWriter.WriteLine(" ")
 
                         Dim sqlTableName As String = MySqlHelper.EscapeString(dr("TABLE_NAME").ToString)
 
@@ -136,9 +136,9 @@ Partial Public Class talderexDBUpdate
                                                                          "COLUMN_NAME = '" & dr("COLUMN_NAME") & "'", 1, False)
                         If (dtNew.Rows.Count > 0) Then
                             For Each drn As DataRow In dtNew.Rows
-                                autoI.Write("ALTER TABLE `" & dr("TABLE_SCHEMA") & "`.`" & dr("TABLE_NAME") & "` " & _
+                                scriptWriter.Write("ALTER TABLE `" & dr("TABLE_SCHEMA") & "`.`" & dr("TABLE_NAME") & "` " & _
                                             "DROP INDEX `" & drn("INDEX_NAME") & "`")
-                                autoI.WriteLine("$$")
+                                scriptWriter.WriteLine("$$")
                             Next
                         End If
 
@@ -148,13 +148,13 @@ Partial Public Class talderexDBUpdate
                                                         "INDEX_NAME IN ('dautono_UNIQUE', 'mautono_UNIQUE') AND " & _
                                                         "COLUMN_NAME IN ('mautono', 'dautono')", 1, False)
                         If (dtNew.Rows(0).Item("count") = 0) Then
-                            autoI.Write("ALTER TABLE `" & dr("TABLE_SCHEMA") & "`.`" & dr("TABLE_NAME") & "` " & _
+                            scriptWriter.Write("ALTER TABLE `" & dr("TABLE_SCHEMA") & "`.`" & dr("TABLE_NAME") & "` " & _
                                         "ADD UNIQUE INDEX `" & dr("COLUMN_NAME") & "_UNIQUE` " & _
                                         "(`" & dr("COLUMN_NAME") & "` ASC")
                             If (nonUnique IsNot Nothing) Then _
-                                autoI.Write(", `" & nonUnique & "` ASC")
+                                scriptWriter.Write(", `" & nonUnique & "` ASC")
 
-                            autoI.WriteLine(")$$")
+                            scriptWriter.WriteLine(")$$")
 
                         End If
 
@@ -176,18 +176,18 @@ Partial Public Class talderexDBUpdate
                                                                                   "INDEX_TYPE = 'FULLTEXT' AND " & If(dropsName, "INDEX_NAME <> 'ind_name' AND ", "") & _
                                                                                   "COLUMN_NAME = '" & talderexGV.talderexListObject(dataColumn, "=", "Value", dr("TABLE_NAME").ToString.Split("_")(1), "", "", "", "fldname").ToString.Split(",")(0) & "'", 1, False)
                             If (firstRow AndAlso dtFullText.Rows(0).Item("count") = 0) Then
-                                autoI.WriteLine("ALTER TABLE `" & dr("TABLE_SCHEMA") & "`.`" & dr("TABLE_NAME") & "` " & _
+                                scriptWriter.WriteLine("ALTER TABLE `" & dr("TABLE_SCHEMA") & "`.`" & dr("TABLE_NAME") & "` " & _
                                                 "ADD FULLTEXT INDEX `ind_name` " & _
                                                 "(`" & talderexGV.talderexListObject(dataColumn, "=", "Value", dr("TABLE_NAME").ToString.Split("_")(1), "", "", "", "fldname").ToString.Split(",")(0) & "` ASC)$$")
                             End If
 
                         End If
 
-                        autoI.WriteLine(" ")
+                        scriptWriter.WriteLine(" ")
 
                     End Using
 
-                    autoI.Close()
+                    scriptWriter.Close()
                 Next
             End If
 
@@ -215,13 +215,13 @@ Partial Public Class talderexDBUpdate
     Public Function scriptRemovePartition(ByVal dbsName As String, Optional ByVal scriptFolder As String = Nothing)
 
         Try
-            Dim stcust As String = scriptFolder
-            If stcust = Nothing Then stcust = talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "") & "\Scripts"
+            Dim scriptDir As String = scriptFolder
+            If scriptDir = Nothing Then scriptDir = talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "") & "\Scripts"
 
-            Dim tcust As String = My.Computer.FileSystem.CombinePath(stcust, dbsName & "_partition_remove.sql")
-            If (Not System.IO.Directory.Exists(stcust)) Then System.IO.Directory.CreateDirectory(stcust)
-            If (System.IO.File.Exists(tcust)) Then System.IO.File.Delete(tcust)
-            System.IO.File.Create(tcust).Dispose()
+            Dim scriptPath As String = My.Computer.FileSystem.CombinePath(scriptDir, dbsName & "_partition_remove.sql")
+            If (Not System.IO.Directory.Exists(scriptDir)) Then System.IO.Directory.CreateDirectory(scriptDir)
+            If (System.IO.File.Exists(scriptPath)) Then System.IO.File.Delete(scriptPath)
+            System.IO.File.Create(scriptPath).Dispose()
 
             ' PARTITIONS has one row per partition, so DISTINCT reduces this to one statement per
             ' table. Non-partitioned tables have a NULL PARTITION_NAME and are excluded.
@@ -230,20 +230,20 @@ Partial Public Class talderexDBUpdate
             ' When nothing is partitioned, the empty file created above is left in place.
             If (dtfrom.Rows.Count = 0) Then Return Nothing
 
-            Dim autoI As New IO.StreamWriter(IO.File.Open(tcust, System.IO.FileMode.OpenOrCreate))
-            Using autoI
-                autoI.WriteLine("USE `" & dbsName & "`;")
+            Dim scriptWriter As New IO.StreamWriter(IO.File.Open(scriptPath, System.IO.FileMode.OpenOrCreate))
+            Using scriptWriter
+                scriptWriter.WriteLine("USE `" & dbsName & "`;")
 
                 pb1.Value = 0
                 pb1.Maximum = dtfrom.Rows.Count
 
                 For Each dr As DataRow In dtfrom.Rows
                     pb1.Value += 1
-                    autoI.WriteLine(dr("removeStr"))
+                    scriptWriter.WriteLine(dr("removeStr"))
                 Next
-                autoI.WriteLine(" ")
+                scriptWriter.WriteLine(" ")
             End Using
-            autoI.Close()
+            scriptWriter.Close()
 
             pb1.Value = 0
 
@@ -266,13 +266,13 @@ Partial Public Class talderexDBUpdate
     Public Function scriptDropTriggers(ByVal dbsName As String, Optional ByVal scriptFolder As String = Nothing)
 
         Try
-            Dim stcust As String = scriptFolder
-            If stcust = Nothing Then stcust = talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "") & "\Scripts"
+            Dim scriptDir As String = scriptFolder
+            If scriptDir = Nothing Then scriptDir = talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "") & "\Scripts"
 
-            Dim tcust As String = My.Computer.FileSystem.CombinePath(stcust, dbsName & "_trigger_drop.sql")
-            If (Not System.IO.Directory.Exists(stcust)) Then System.IO.Directory.CreateDirectory(stcust)
-            If (System.IO.File.Exists(tcust)) Then System.IO.File.Delete(tcust)
-            System.IO.File.Create(tcust).Dispose()
+            Dim scriptPath As String = My.Computer.FileSystem.CombinePath(scriptDir, dbsName & "_trigger_drop.sql")
+            If (Not System.IO.Directory.Exists(scriptDir)) Then System.IO.Directory.CreateDirectory(scriptDir)
+            If (System.IO.File.Exists(scriptPath)) Then System.IO.File.Delete(scriptPath)
+            System.IO.File.Create(scriptPath).Dispose()
 
             ' The DROP statements name no schema, so they depend on the USE line written first.
             Dim dtfrom As DataTable = talderexDbsTool.GetListTable("SELECT CONCAT('DROP TRIGGER  IF EXISTS ', TRIGGER_NAME, ';') as dropStr " & _
@@ -280,20 +280,20 @@ Partial Public Class talderexDBUpdate
             ' When there are no triggers, the empty file created above is left in place.
             If (dtfrom.Rows.Count = 0) Then Return Nothing
 
-            Dim autoI As New IO.StreamWriter(IO.File.Open(tcust, System.IO.FileMode.OpenOrCreate))
-            Using autoI
-                autoI.WriteLine("USE `" & dbsName & "`;")
+            Dim scriptWriter As New IO.StreamWriter(IO.File.Open(scriptPath, System.IO.FileMode.OpenOrCreate))
+            Using scriptWriter
+                scriptWriter.WriteLine("USE `" & dbsName & "`;")
 
                 pb1.Value = 0
                 pb1.Maximum = dtfrom.Rows.Count
 
                 For Each dr As DataRow In dtfrom.Rows
                     pb1.Value += 1
-                    autoI.WriteLine(dr("dropStr"))
+                    scriptWriter.WriteLine(dr("dropStr"))
                 Next
-                autoI.WriteLine(" ")
+                scriptWriter.WriteLine(" ")
             End Using
-            autoI.Close()
+            scriptWriter.Close()
 
             pb1.Value = 0
 
