@@ -80,11 +80,11 @@ Partial Public Class talderexDBUpdate
                     Dim stfDetails As String() = New String() {"01", "02", "03", "04"}
                     Dim dctMst As String = String.Empty
                     Dim dctBal As String = String.Empty
-                    Dim dctldg As String = String.Empty
-                    Dim dctaging As String = String.Empty
-                    Dim vsing As String = String.Empty
-                    Dim vdeb As String = String.Empty
-                    Dim vcrd As String = String.Empty
+                    Dim ledgerTable As String = String.Empty
+                    Dim agingTable As String = String.Empty
+                    Dim balanceSign As String = String.Empty
+                    Dim debitAmount As String = String.Empty
+                    Dim creditAmount As String = String.Empty
                     Dim addeb As String = String.Empty
 
                     ' Only the two voucher detail tables get triggers. Every other table still
@@ -98,14 +98,14 @@ Partial Public Class talderexDBUpdate
                                     ' post it as a debit. Receipt vouchers subtract it and post it
                                     ' as a credit. These strings are SQL fragments pasted into the
                                     ' trigger text, not values.
-                                    vsing = "+"
-                                    vdeb = "NEW.damt"
-                                    vcrd = "0"
+                                    balanceSign = "+"
+                                    debitAmount = "NEW.damt"
+                                    creditAmount = "0"
                                     addeb = "adeb"
                                 Case "acc_41_receiptvoucher_det"
-                                    vsing = "-"
-                                    vdeb = "0"
-                                    vcrd = "NEW.damt"
+                                    balanceSign = "-"
+                                    debitAmount = "0"
+                                    creditAmount = "NEW.damt"
                                     addeb = "adeb"
                             End Select
 
@@ -169,9 +169,9 @@ Partial Public Class talderexDBUpdate
                                                                                       "=", "Value", loopSTFDetails, "", "TableMaster", "", "")
                                 dctBal = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "TableBalance", "", "")
-                                dctldg = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                ledgerTable = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsLedger", "", "")
-                                dctaging = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                agingTable = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsAging", "", "")
 
                                 Dim listFile As List(Of renriZa.talderexRAFiles) =
@@ -187,7 +187,7 @@ Partial Public Class talderexDBUpdate
                                                     talderexGV.talderexDatabaseName("mst") & "`.`" & dctBal & "` ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab &
-                                                    "SET fldclbal = fldclbal " & vsing & " NEW.damt")
+                                                    "SET fldclbal = fldclbal " & balanceSign & " NEW.damt")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "WHERE fldid = NEW.dlcode;")
                                 writeFile.WriteLine(" ")
@@ -198,7 +198,7 @@ Partial Public Class talderexDBUpdate
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO `" & _
                                                                                                 talderexGV.talderexDatabaseName("mjl") & _
-                                                                                                "`.`" & dctldg & "` PARTITION (`pcurrent`)")
+                                                                                                "`.`" & ledgerTable & "` PARTITION (`pcurrent`)")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & _
                                                             "(cod, tno, tsno, ino, dat, vdat, expl, deb, crd, post) ")
@@ -211,11 +211,11 @@ Partial Public Class talderexDBUpdate
                                         ' used, so @cvdate is not written when it was not
                                         ' refreshed.
                                         writeFile.WriteLine("                        IF(@valuedate = 'ENABLE', @cvdate, NEW.ddate), " & _
-                                                            "NEW.dexpl, " & vdeb & ", " & vcrd & ", NEW.dpost);")
+                                                            "NEW.dexpl, " & debitAmount & ", " & creditAmount & ", NEW.dpost);")
                                     Case "04"
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO `" & _
                                                                                             talderexGV.talderexDatabaseName("mjl") & _
-                                                                                            "`.`" & dctldg & "` PARTITION (`pcurrent`) ")
+                                                                                            "`.`" & ledgerTable & "` PARTITION (`pcurrent`) ")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "(cod, tno, tsno, ino, dat, vdat, expl, " & _
                                                                                   "deb, crd, post, mtrntype, mcounter) ")
@@ -229,8 +229,8 @@ Partial Public Class talderexDBUpdate
                                         ' Class 04 ledger rows also carry mtrntype and mcounter,
                                         ' cut from the transaction number. A dtno of 'AB12...'
                                         ' gives mtrntype 'AB' and mcounter '12'.
-                                        writeFile.WriteLine("                        " & vdeb & ", " & _
-                                                            vcrd & ", NEW.dpost, SUBSTRING(NEW.dtno, 1, 2), SUBSTRING(NEW.dtno, 3, 2));")
+                                        writeFile.WriteLine("                        " & debitAmount & ", " & _
+                                                            creditAmount & ", NEW.dpost, SUBSTRING(NEW.dtno, 1, 2), SUBSTRING(NEW.dtno, 3, 2));")
                                 End Select
 
                                 writeFile.WriteLine(" ")
@@ -254,7 +254,7 @@ Partial Public Class talderexDBUpdate
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO `" & _
                                             talderexGV.talderexDatabaseName("mjl") & _
-                                            "`.`" & dctaging & "` PARTITION (`pcurrent`) ")
+                                            "`.`" & agingTable & "` PARTITION (`pcurrent`) ")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & _
                                                             "(acode, atno, aino, adate, atsno, ajno, ajino, ajdate, ")
@@ -268,7 +268,7 @@ Partial Public Class talderexDBUpdate
                                         ' aino, ajdate = adate, ajsno = atsno), with adorc set to
                                         ' the literal 'adeb'. The delete and update triggers rely
                                         ' on atno = ajno to find it again.
-                                        writeFile.WriteLine("                             NEW.ddate, NEW.dispsno, 0, NEW.dexpl, " & vdeb & ", " & vcrd & ", 0, '" & addeb & "', NEW.dpost);")
+                                        writeFile.WriteLine("                             NEW.ddate, NEW.dispsno, 0, NEW.dexpl, " & debitAmount & ", " & creditAmount & ", 0, '" & addeb & "', NEW.dpost);")
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & "END IF;")
                                         writeFile.WriteLine(" ")
                                 End Select
@@ -329,9 +329,9 @@ Partial Public Class talderexDBUpdate
                                                                                       "=", "Value", loopSTFDetails, "", "TableMaster", "", "")
                                 dctBal = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "TableBalance", "", "")
-                                dctldg = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                ledgerTable = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsLedger", "", "")
-                                dctaging = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                agingTable = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsAging", "", "")
 
                                 Dim listFile As List(Of renriZa.talderexRAFiles) =
@@ -340,8 +340,8 @@ Partial Public Class talderexDBUpdate
 
                                 Select Case loopSTFDetails
                                     Case "01", "02", "03", "04"
-                                        vdeb = "NEW.damt"
-                                        vcrd = "0"
+                                        debitAmount = "NEW.damt"
+                                        creditAmount = "0"
                                         addeb = "adeb"
                                 End Select
 
@@ -350,14 +350,14 @@ Partial Public Class talderexDBUpdate
                                 writeFile.WriteLine("                       UPDATE `" & _
                                                     talderexGV.talderexDatabaseName("mst") & "`.`" & dctBal & "` ")
 
-                                writeFile.WriteLine("                       SET fldclbal = fldclbal " & If(vsing = "+", "-", "+") & " OLD.damt ")
+                                writeFile.WriteLine("                       SET fldclbal = fldclbal " & If(balanceSign = "+", "-", "+") & " OLD.damt ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "WHERE fldid = OLD.dlcode;")
                                 writeFile.WriteLine(" ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "DELETE FROM `" & _
                                                                                 talderexGV.talderexDatabaseName("mjl") & _
-                                                                                "`.`" & dctldg & "` PARTITION (`pcurrent`) ")
+                                                                                "`.`" & ledgerTable & "` PARTITION (`pcurrent`) ")
 
                                 ' Ledger rows are found again by transaction number and serial,
                                 ' the same tno and tsno that the insert wrote. Only the pcurrent
@@ -370,7 +370,7 @@ Partial Public Class talderexDBUpdate
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "DELETE FROM `" & _
                                                                                 talderexGV.talderexDatabaseName("mjl") & _
-                                                                                "`.`" & dctaging & "` PARTITION (`pcurrent`) ")
+                                                                                "`.`" & agingTable & "` PARTITION (`pcurrent`) ")
 
                                         ' Only the self-referencing aging row (atno = ajno)
                                         ' written by the insert trigger is removed. Rows under
@@ -440,9 +440,9 @@ Partial Public Class talderexDBUpdate
                                                                                       "=", "Value", loopSTFDetails, "", "TableMaster", "", "")
                                 dctBal = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "TableBalance", "", "")
-                                dctldg = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                ledgerTable = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsLedger", "", "")
-                                dctaging = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                agingTable = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsAging", "", "")
 
                                 Dim listFile As List(Of renriZa.talderexRAFiles) =
@@ -451,8 +451,8 @@ Partial Public Class talderexDBUpdate
 
                                 Select Case loopSTFDetails
                                     Case "01", "02", "03", "04"
-                                        vdeb = "NEW.damt"
-                                        vcrd = "0"
+                                        debitAmount = "NEW.damt"
+                                        creditAmount = "0"
                                         addeb = "adeb"
                                 End Select
 
@@ -462,14 +462,14 @@ Partial Public Class talderexDBUpdate
                                                     talderexGV.talderexDatabaseName("mst") & "`.`" & dctBal & "` ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab &
-                                                    "            SET fldclbal = fldclbal " & If(vsing = "+", "-", "+") & " OLD.damt ")
+                                                    "            SET fldclbal = fldclbal " & If(balanceSign = "+", "-", "+") & " OLD.damt ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "    WHERE fldid = OLD.dlcode;")
                                 writeFile.WriteLine(" ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "    DELETE FROM `" & _
                                                                                 talderexGV.talderexDatabaseName("mjl") & _
-                                                                                "`.`" & dctldg & "` PARTITION (`pcurrent`) ")
+                                                                                "`.`" & ledgerTable & "` PARTITION (`pcurrent`) ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "    WHERE tno = OLD.dtno AND tsno = OLD.dsno;")
 
@@ -479,7 +479,7 @@ Partial Public Class talderexDBUpdate
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "    DELETE FROM `" & _
                                                                                 talderexGV.talderexDatabaseName("mjl") & _
-                                                                                "`.`" & dctaging & "` PARTITION (`pcurrent`) ")
+                                                                                "`.`" & agingTable & "` PARTITION (`pcurrent`) ")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "    WHERE atno = OLD.dtno AND atsno = OLD.dispsno AND atno = ajno;")
 
@@ -521,9 +521,9 @@ Partial Public Class talderexDBUpdate
                                                                                       "=", "Value", loopSTFDetails, "", "TableMaster", "", "")
                                 dctBal = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "TableBalance", "", "")
-                                dctldg = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                ledgerTable = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsLedger", "", "")
-                                dctaging = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
+                                agingTable = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistInfoplus,
                                                                                       "=", "Value", loopSTFDetails, "", "AccountsAging", "", "")
 
                                 Dim listFile As List(Of renriZa.talderexRAFiles) =
@@ -532,8 +532,8 @@ Partial Public Class talderexDBUpdate
 
                                 Select Case loopSTFDetails
                                     Case "01", "02", "03", "04"
-                                        vdeb = If(vsing = "+", "NEW.damt", "0")
-                                        vcrd = If(vsing = "+", "0", "NEW.damt")
+                                        debitAmount = If(balanceSign = "+", "NEW.damt", "0")
+                                        creditAmount = If(balanceSign = "+", "0", "NEW.damt")
                                         addeb = "adeb"
                                 End Select
 
@@ -543,7 +543,7 @@ Partial Public Class talderexDBUpdate
                                                     talderexGV.talderexDatabaseName("mst") & "`.`" & dctBal & "` ")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab &
-                                                    "SET fldclbal = fldclbal " & vsing & " NEW.damt")
+                                                    "SET fldclbal = fldclbal " & balanceSign & " NEW.damt")
 
                                 writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "WHERE fldid = NEW.dlcode;")
                                 writeFile.WriteLine(" ")
@@ -554,7 +554,7 @@ Partial Public Class talderexDBUpdate
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO `" & _
                                                                                                 talderexGV.talderexDatabaseName("mjl") & _
-                                                                                                "`.`" & dctldg & "` PARTITION (`pcurrent`)")
+                                                                                                "`.`" & ledgerTable & "` PARTITION (`pcurrent`)")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & _
                                                             "(cod, tno, tsno, ino, dat, vdat, expl, deb, crd, post) ")
@@ -563,11 +563,11 @@ Partial Public Class talderexDBUpdate
                                                             "VALUES (NEW.dlcode, NEW.dtno, NEW.dsno, NEW.dino, NEW.ddate, ")
 
                                         writeFile.WriteLine("                        IF(@valuedate = 'ENABLE', @cvdate, NEW.ddate), " & _
-                                                            "NEW.dexpl, " & vdeb & ", " & vcrd & ", NEW.dpost);")
+                                                            "NEW.dexpl, " & debitAmount & ", " & creditAmount & ", NEW.dpost);")
                                     Case "04"
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO `" & _
                                                             talderexGV.talderexDatabaseName("mjl") & _
-                                                            "`.`" & dctldg & "` PARTITION (`pcurrent`) ")
+                                                            "`.`" & ledgerTable & "` PARTITION (`pcurrent`) ")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "(cod, tno, tsno, ino, dat, vdat, expl, " & _
                                                             "deb, crd, post, mtrntype, mcounter) ")
@@ -578,8 +578,8 @@ Partial Public Class talderexDBUpdate
                                         writeFile.WriteLine("                        IF(@valuedate = 'ENABLE', @cvdate, NEW.ddate), " & _
                                                             "NEW.dexpl, ")
 
-                                        writeFile.WriteLine("                        " & vdeb & ", " & _
-                                                            vcrd & ", NEW.dpost, SUBSTRING(NEW.dtno, 1, 2), SUBSTRING(NEW.dtno, 3, 2));")
+                                        writeFile.WriteLine("                        " & debitAmount & ", " & _
+                                                            creditAmount & ", NEW.dpost, SUBSTRING(NEW.dtno, 1, 2), SUBSTRING(NEW.dtno, 3, 2));")
                                 End Select
 
                                 writeFile.WriteLine(" ")
@@ -596,7 +596,7 @@ Partial Public Class talderexDBUpdate
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO `" & _
                                             talderexGV.talderexDatabaseName("mjl") & _
-                                            "`.`" & dctaging & "` PARTITION (`pcurrent`) ")
+                                            "`.`" & agingTable & "` PARTITION (`pcurrent`) ")
 
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & _
                                                             "(acode, atno, aino, adate, atsno, ajno, ajino, ajdate, ")
@@ -606,7 +606,7 @@ Partial Public Class talderexDBUpdate
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & "VALUES ")
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & _
                                                             "(NEW.dlcode, NEW.dtno, NEW.dino, NEW.ddate, NEW.dispsno, NEW.dtno, NEW.dino, ")
-                                        writeFile.WriteLine("                             NEW.ddate, NEW.dispsno, 0, NEW.dexpl, " & vdeb & ", " & vcrd & ", 0, '" & addeb & "', NEW.dpost);")
+                                        writeFile.WriteLine("                             NEW.ddate, NEW.dispsno, 0, NEW.dexpl, " & debitAmount & ", " & creditAmount & ", 0, '" & addeb & "', NEW.dpost);")
                                         writeFile.WriteLine(vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "END IF;")
                                         writeFile.WriteLine(" ")
                                 End Select
