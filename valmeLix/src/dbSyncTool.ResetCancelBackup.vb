@@ -14,51 +14,51 @@ Partial Public Class dbSyncTool
     ''' </summary>
     Private Sub lnklblResetStatus_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnklblResetStatus.LinkClicked
         Try
-            Dim dd As DialogResult
+            Dim answer As DialogResult
             rtbLog.Text = "" : actlog.Text = ""
-            Dim mso As String = String.Empty
-            Dim msb As MessageBoxButtons = MessageBoxButtons.OK
+            Dim statusText As String = String.Empty
+            Dim buttons As MessageBoxButtons = MessageBoxButtons.OK
 
             Dim syncStatus As String = talderexDbsTool.talderexScalarDataValue("flddescription", talderexGV.talderexListObject(RenriZa.renriZaVariables.dlistRalviria, "=", "Value", "0011", "", "TableFinancialYear", "", ""), "fldtype = '" & RenriZa.renriZaVariables.galreniaDictionary.Item("companyId") & "' AND " & _
                                                                                          "fldid = '" & RenriZa.renriZaVariables.galreniaDictionary.Item("databaseYear") & "'", False)
             Select Case syncStatus.ToLower
                 Case "OPEN".ToLower
-                    mso &= "No Changes to make (Status - " & syncStatus & ")" & vbCrLf
-                    msb = MessageBoxButtons.OK
+                    statusText &= "No Changes to make (Status - " & syncStatus & ")" & vbCrLf
+                    buttons = MessageBoxButtons.OK
                 Case Else
                     ' A SYNC value without a comma throws at the index below and is reported as
                     ' failed.
                     Select Case syncStatus.Split(",")(0).ToLower
                         Case "SYNC".ToLower
                             If syncStatus.Split(",")(1) = RenriZa.renriZaVariables.galreniaDictionary.Item("counterNo") Then
-                                mso &= "Data Syncronization not complete. " & vbCrLf
-                                mso &= vbCrLf
-                                mso &= "Internet Connection was possibly disrupted " & vbCrLf
-                                mso &= "or the process was terminated manually." & vbCrLf
-                                mso &= vbCrLf
-                                mso &= "Restarting the Sync Process should resolve " & vbCrLf
-                                mso &= "the matter automatically." & vbCrLf
-                                mso &= vbCrLf
-                                mso &= "However, if you wish to manually override " & vbCrLf
-                                mso &= "(make sure Internet is Connected), " & vbCrLf
-                                mso &= "Data inconsistency might occur." & vbCrLf
-                                mso &= vbCrLf
-                                mso &= "Do you wish to continue reset?" & vbCrLf
-                                msb = MessageBoxButtons.YesNo
+                                statusText &= "Data Syncronization not complete. " & vbCrLf
+                                statusText &= vbCrLf
+                                statusText &= "Internet Connection was possibly disrupted " & vbCrLf
+                                statusText &= "or the process was terminated manually." & vbCrLf
+                                statusText &= vbCrLf
+                                statusText &= "Restarting the Sync Process should resolve " & vbCrLf
+                                statusText &= "the matter automatically." & vbCrLf
+                                statusText &= vbCrLf
+                                statusText &= "However, if you wish to manually override " & vbCrLf
+                                statusText &= "(make sure Internet is Connected), " & vbCrLf
+                                statusText &= "Data inconsistency might occur." & vbCrLf
+                                statusText &= vbCrLf
+                                statusText &= "Do you wish to continue reset?" & vbCrLf
+                                buttons = MessageBoxButtons.YesNo
 
                             Else
-                                mso &= "Sync in Progress at Terminal - " & syncStatus.Split(",")(1) & vbCrLf
-                                mso &= "Please try Reset from Terminal - " & syncStatus.Split(",")(1)
-                                msb = MessageBoxButtons.OK
+                                statusText &= "Sync in Progress at Terminal - " & syncStatus.Split(",")(1) & vbCrLf
+                                statusText &= "Please try Reset from Terminal - " & syncStatus.Split(",")(1)
+                                buttons = MessageBoxButtons.OK
                             End If
                         Case Else
-                            mso &= "No Changes to make (Status - " & syncStatus & ")" & vbCrLf
-                            msb = MessageBoxButtons.OK
+                            statusText &= "No Changes to make (Status - " & syncStatus & ")" & vbCrLf
+                            buttons = MessageBoxButtons.OK
                     End Select
             End Select
             ' Only the Yes/No prompt can return Yes. Every other case just shows the message.
-            dd = MessageBox.Show(mso, renriZa.renriZaVariables.galreniaDictionary.Item("messageTitle"), msb, MessageBoxIcon.Warning)
-            Select Case dd
+            answer = MessageBox.Show(statusText, renriZa.renriZaVariables.galreniaDictionary.Item("messageTitle"), buttons, MessageBoxIcon.Warning)
+            Select Case answer
                 Case DialogResult.Yes
                     logString = "Reset Sync Status" : rtbWrite(logString, False, True, "actlog") : rtbWrite(logString, False, True, "rtbLog")
                     ' Puts the status back to OPEN before deleted records are re-synced.
@@ -175,11 +175,11 @@ Partial Public Class dbSyncTool
             Dim backupCount, curcnt As Integer
             curcnt = 0 : backupCount = 0
 
-            Dim muOfServerDirectory, muOfBackupDirectory, muOfBackupSyncFile As String
+            Dim serverDirectory, backupDirectory, backupSyncFile As String
 
-            muOfServerDirectory = String.Empty
-            muOfServerDirectory &= talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "ipnpath", "serverpath", "", "", "").ToLower & "/"
-            muOfServerDirectory &= "ipdatasync/backup"
+            serverDirectory = String.Empty
+            serverDirectory &= talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "ipnpath", "serverpath", "", "", "").ToLower & "/"
+            serverDirectory &= "ipdatasync/backup"
 
             Dim useServerBackup As Boolean = False
             Dim inDbsDisconnect As String = talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexDbsActive", "talderexDbsDisconnect", "", "", "").Trim
@@ -187,41 +187,41 @@ Partial Public Class dbSyncTool
             ' ones when disconnect is enabled, server ones otherwise.
             Dim backupType As String = IIf(inDbsDisconnect.ToLower = "enable", "talderexTerminal", "talderexServer")
             If useServerBackup Then backupType = "talderexServer"
-            Dim muOfServerHost As String = talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexDbsHost", backupType & "Host", "", "", "").Trim
-            Dim muOfServerPort As String = talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexDbsHost", backupType & "Port", "", "", "").Trim
-            Dim muOfServerUser As String = talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexDbsCredential", backupType & "Id", "", "", "").Trim
-            Dim muOfServerPswd As String = talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexDbsCredential", backupType & "Pw", "", "", "").Trim
-            Dim muOfServerApp As String = Path.Combine(talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "ipnpath", "ServerPathDBS", "", "", ""), "bin", "mysqldump.exe")
-            Dim connArgs As String = String.Format("{0} {1} {2} {3}", quoteArgument("-h" & muOfServerHost), quoteArgument("-P" & muOfServerPort), quoteArgument("-u" & muOfServerUser), quoteArgument("-p" & muOfServerPswd))
+            Dim serverHost As String = talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexDbsHost", backupType & "Host", "", "", "").Trim
+            Dim serverPort As String = talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexDbsHost", backupType & "Port", "", "", "").Trim
+            Dim serverUser As String = talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexDbsCredential", backupType & "Id", "", "", "").Trim
+            Dim serverPassword As String = talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "talderexDbsCredential", backupType & "Pw", "", "", "").Trim
+            Dim mysqldumpPath As String = Path.Combine(talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "ipnpath", "ServerPathDBS", "", "", ""), "bin", "mysqldump.exe")
+            Dim connArgs As String = String.Format("{0} {1} {2} {3}", quoteArgument("-h" & serverHost), quoteArgument("-P" & serverPort), quoteArgument("-u" & serverUser), quoteArgument("-p" & serverPassword))
             Dim dbsCommand As String = ""
             Dim strDirectory As String = Path.Combine(talderexGV.talderexListObject(RenriZa.renriZaVariables.mlistInitialize, "=", "Value", "ipnpath", "ServerPathDBS", "", "", ""), "bin")
 
-            Dim muOfSSLLocation As String = talderexGV.talderexListObject(RenriZa.renriZaVariables.dlistClient, "=", "Value", "General", "SSLKey", "", "", "1").Trim
-            Dim muOfSSLLocationChk As Boolean = True
-            If (muOfSSLLocation Is Nothing) Or muOfSSLLocation.Length = 0 Then muOfSSLLocationChk = False
+            Dim sslCertFile As String = talderexGV.talderexListObject(RenriZa.renriZaVariables.dlistClient, "=", "Value", "General", "SSLKey", "", "", "1").Trim
+            Dim hasSslCert As Boolean = True
+            If (sslCertFile Is Nothing) Or sslCertFile.Length = 0 Then hasSslCert = False
             ' The certificate is looked up under the mysqldump bin folder. If it is absent, the
             ' method returns False before any directory or file is created.
-            If Not System.IO.File.Exists(My.Computer.FileSystem.CombinePath(strDirectory, muOfSSLLocation)) Then
-                muOfSSLLocationChk = False
+            If Not System.IO.File.Exists(My.Computer.FileSystem.CombinePath(strDirectory, sslCertFile)) Then
+                hasSslCert = False
             End If
-            If muOfSSLLocationChk = False Then Return ra
+            If hasSslCert = False Then Return ra
 
             ' The folder name is clientName, then the first letter of syncTypeOf (for example "U"
             ' for Upload), then a timestamp to the second. An empty syncTypeOf throws here and the
             ' method returns False.
-            muOfBackupDirectory = Path.Combine(muOfServerDirectory, _
+            backupDirectory = Path.Combine(serverDirectory, _
                                                renriZa.renriZaVariables.galreniaDictionary.Item("clientName") & _
                                                syncTypeOf.Substring(0, 1) & _
                                                Now.ToString("yyyyMMddHHmmss"))
-            If Not System.IO.Directory.Exists(muOfBackupDirectory) Then
-                System.IO.Directory.CreateDirectory(muOfBackupDirectory)
+            If Not System.IO.Directory.Exists(backupDirectory) Then
+                System.IO.Directory.CreateDirectory(backupDirectory)
             End If
-            muOfBackupSyncFile = ""
-            muOfBackupSyncFile = My.Computer.FileSystem.CombinePath(muOfBackupDirectory, talderexGV.talderexDatabaseName("talderex", False, "") & "." & muOfSSLLocation.Split(".")(0) & ".@#$")
-            System.IO.File.Create(muOfBackupSyncFile).Close()
+            backupSyncFile = ""
+            backupSyncFile = My.Computer.FileSystem.CombinePath(backupDirectory, talderexGV.talderexDatabaseName("talderex", False, "") & "." & sslCertFile.Split(".")(0) & ".@#$")
+            System.IO.File.Create(backupSyncFile).Close()
 
             Dim psi As New System.Diagnostics.ProcessStartInfo()
-            psi.FileName = muOfServerApp
+            psi.FileName = mysqldumpPath
             ' Only stdout is redirected, because it carries the dump into openssl.
             psi.RedirectStandardError = False : psi.RedirectStandardInput = False : psi.RedirectStandardOutput = True
             psi.UseShellExecute = False : psi.CreateNoWindow = True
@@ -273,13 +273,13 @@ Partial Public Class dbSyncTool
                              "  --routines --events --triggers " & _
                              quoteArgument(row("flddbname").ToString.ToLower) & " " & quoteArgument(row("fldtblname").ToString.ToLower)
 
-                muOfBackupSyncFile = My.Computer.FileSystem.CombinePath(muOfBackupDirectory, row("flddbname").ToString.ToLower & "." & _
+                backupSyncFile = My.Computer.FileSystem.CombinePath(backupDirectory, row("flddbname").ToString.ToLower & "." & _
                                                                                              row("fldtblname").ToString.ToLower & ".@#$")
                 psi.Arguments = dbsCommand
                 ' Encrypts to the certificate with S/MIME, and -binary keeps the dump bytes
                 ' unaltered. The certificate path is relative and resolves because the working
                 ' directory is the same bin folder checked for it earlier.
-                p.StartInfo.Arguments = "smime -encrypt -binary -text -aes256 -out " & quoteArgument(muOfBackupSyncFile) & " -outform DER " & quoteArgument(muOfSSLLocation)
+                p.StartInfo.Arguments = "smime -encrypt -binary -text -aes256 -out " & quoteArgument(backupSyncFile) & " -outform DER " & quoteArgument(sslCertFile)
                 ' openssl is started before the dump so its stdin is ready to receive the piped
                 ' output.
                 p.Start()
