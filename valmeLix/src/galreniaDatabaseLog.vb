@@ -218,7 +218,7 @@ Public Class galreniaDatabaseLog
             ' The closing date is written into the trigger text as a quoted yyyy-MM-dd literal, so
             ' a changed closing date needs the script regenerated and run again. A DBNull logclose
             ' fails CDate and goes to the Catch.
-            Dim tdATEclose As String = CDate(drLogOf.Item("logclose")).ToString("yyyy-MM-dd")
+            Dim closeDate As String = CDate(drLogOf.Item("logclose")).ToString("yyyy-MM-dd")
             Dim tTimeStamp As String = CDate(drLogOf.Item("logtimestamp")).ToString("yyyy-MM-dd HH:mm:ss")
 
             Dim tTableKey As String = "" 'iigi nevtreh orj ireh StarTable
@@ -274,18 +274,18 @@ Public Class galreniaDatabaseLog
                 ' `<db for abc>`.`abc_01_head` WHERE headid = OLD.parentid. String.Split always
                 ' returns at least one element, so an empty value is replaced with an empty array
                 ' below.
-                Dim colPosArray As String() = druot.Item(column_tblupdate).ToString.Split(",")
-                If druot.Item(column_tblupdate).ToString = String.Empty Then colPosArray = New String() {}
-                Dim fcolID1 = String.Empty
-                Dim fIndId1 = String.Empty
-                Dim fdateRLAT1 = String.Empty
-                Dim fcolName1 = String.Empty
+                Dim updateParts As String() = druot.Item(column_tblupdate).ToString.Split(",")
+                If druot.Item(column_tblupdate).ToString = String.Empty Then updateParts = New String() {}
+                Dim dateColumn = String.Empty
+                Dim headTable = String.Empty
+                Dim parentKeyColumn = String.Empty
+                Dim headKeyColumn = String.Empty
 
-                If colPosArray.Length > 0 Then fcolID1 = colPosArray(0)
+                If updateParts.Length > 0 Then dateColumn = updateParts(0)
                 ' The colon-joined statements all belong to the If. Two or three parts index past
                 ' the end of the array; the exception goes to the Catch and the remaining tables
                 ' get no triggers.
-                If colPosArray.Length > 1 Then fIndId1 = colPosArray(1) : fcolName1 = colPosArray(2) : fdateRLAT1 = colPosArray(3)
+                If updateParts.Length > 1 Then headTable = updateParts(1) : headKeyColumn = updateParts(2) : parentKeyColumn = updateParts(3)
 
 
                 swOf.WriteLine("DROP TRIGGER IF EXISTS `BACKUPBLOCK_DELETE_" & druot.Item(column_tblname) & "`$$")
@@ -301,17 +301,17 @@ Public Class galreniaDatabaseLog
                         swOf.WriteLine("END$$")
                         swOf.WriteLine(" ")
                     Case True
-                        Select Case colPosArray.Length
+                        Select Case updateParts.Length
                             Case 0
                                 swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                             Case 1
-                                swOf.WriteLine("IF OLD." & fcolID1 & " < '" & tdATEclose & "' THEN")
+                                swOf.WriteLine("IF OLD." & dateColumn & " < '" & closeDate & "' THEN")
                                 swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                                 swOf.WriteLine("END IF;")
                             Case Else
                                 swOf.WriteLine("SET @mstdate = NULL;")
-                                swOf.WriteLine("SELECT " & fcolID1 & " INTO @mstdate FROM `" & talderexGV.talderexDatabaseName(fIndId1.Split("_")(0)) & "`.`" & fIndId1 & "` ")
-                                swOf.WriteLine("WHERE " & fcolName1 & " = OLD." & fdateRLAT1 & ";")
+                                swOf.WriteLine("SELECT " & dateColumn & " INTO @mstdate FROM `" & talderexGV.talderexDatabaseName(headTable.Split("_")(0)) & "`.`" & headTable & "` ")
+                                swOf.WriteLine("WHERE " & headKeyColumn & " = OLD." & parentKeyColumn & ";")
 
                                 ' A delete whose parent row is missing is refused, while the
                                 ' insert check further down lets a missing parent through.
@@ -319,7 +319,7 @@ Public Class galreniaDatabaseLog
                                 swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                                 swOf.WriteLine("END IF;")
 
-                                swOf.WriteLine("IF @mstdate < '" & tdATEclose & "' THEN")
+                                swOf.WriteLine("IF @mstdate < '" & closeDate & "' THEN")
                                 swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                                 swOf.WriteLine("END IF;")
                         End Select
@@ -350,17 +350,17 @@ Public Class galreniaDatabaseLog
                 swOf.WriteLine("DECLARE msg VARCHAR(255);")
                 swOf.WriteLine("SET msg = 'Disabled!';")
 
-                Select Case colPosArray.Length
+                Select Case updateParts.Length
                     Case 0
                     Case 1
-                        swOf.WriteLine("IF NEW." & fcolID1 & " < '" & tdATEclose & "' THEN")
+                        swOf.WriteLine("IF NEW." & dateColumn & " < '" & closeDate & "' THEN")
                         swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                         swOf.WriteLine("END IF;")
                     Case Else
                         swOf.WriteLine("SET @mstdate = NULL;")
-                        swOf.WriteLine("SELECT " & fcolID1 & " INTO @mstdate FROM `" & talderexGV.talderexDatabaseName(fIndId1.Split("_")(0)) & "`.`" & fIndId1 & "` ")
-                        swOf.WriteLine("WHERE " & fcolName1 & " = NEW." & fdateRLAT1 & ";")
-                        swOf.WriteLine("IF NOT @mstdate IS NULL AND @mstdate < '" & tdATEclose & "' THEN ")
+                        swOf.WriteLine("SELECT " & dateColumn & " INTO @mstdate FROM `" & talderexGV.talderexDatabaseName(headTable.Split("_")(0)) & "`.`" & headTable & "` ")
+                        swOf.WriteLine("WHERE " & headKeyColumn & " = NEW." & parentKeyColumn & ";")
+                        swOf.WriteLine("IF NOT @mstdate IS NULL AND @mstdate < '" & closeDate & "' THEN ")
                         swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                         swOf.WriteLine("END IF;")
                 End Select
@@ -389,34 +389,34 @@ Public Class galreniaDatabaseLog
 
                 ' Both the old and the new date are checked, so an update can neither change a
                 ' closed row nor move an open row to a date before the closing date.
-                Select Case colPosArray.Length
+                Select Case updateParts.Length
                     Case 0
                     Case 1
-                        swOf.WriteLine("IF OLD." & fcolID1 & " < '" & tdATEclose & "' THEN")
+                        swOf.WriteLine("IF OLD." & dateColumn & " < '" & closeDate & "' THEN")
                         swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                         swOf.WriteLine("END IF;")
 
-                        swOf.WriteLine("IF NEW." & fcolID1 & " < '" & tdATEclose & "' THEN")
+                        swOf.WriteLine("IF NEW." & dateColumn & " < '" & closeDate & "' THEN")
                         swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                         swOf.WriteLine("END IF;")
                     Case Else
                         swOf.WriteLine("SET @mstdate = NULL;")
-                        swOf.WriteLine("SELECT " & fcolID1 & " INTO @mstdate FROM `" & talderexGV.talderexDatabaseName(fIndId1.Split("_")(0)) & "`.`" & fIndId1 & "` ")
-                        swOf.WriteLine("WHERE " & fcolName1 & " = OLD." & fdateRLAT1 & ";")
+                        swOf.WriteLine("SELECT " & dateColumn & " INTO @mstdate FROM `" & talderexGV.talderexDatabaseName(headTable.Split("_")(0)) & "`.`" & headTable & "` ")
+                        swOf.WriteLine("WHERE " & headKeyColumn & " = OLD." & parentKeyColumn & ";")
                         swOf.WriteLine("IF @mstdate IS NULL THEN ")
                         swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                         swOf.WriteLine("END IF;")
-                        swOf.WriteLine("IF @mstdate < '" & tdATEclose & "' THEN")
+                        swOf.WriteLine("IF @mstdate < '" & closeDate & "' THEN")
                         swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                         swOf.WriteLine("END IF;")
 
                         swOf.WriteLine("SET @mstdate = NULL;")
-                        swOf.WriteLine("SELECT " & fcolID1 & " INTO @mstdate FROM `" & talderexGV.talderexDatabaseName(fIndId1.Split("_")(0)) & "`.`" & fIndId1 & "` ")
-                        swOf.WriteLine("WHERE " & fcolName1 & " = NEW." & fdateRLAT1 & ";")
+                        swOf.WriteLine("SELECT " & dateColumn & " INTO @mstdate FROM `" & talderexGV.talderexDatabaseName(headTable.Split("_")(0)) & "`.`" & headTable & "` ")
+                        swOf.WriteLine("WHERE " & headKeyColumn & " = NEW." & parentKeyColumn & ";")
                         swOf.WriteLine("IF @mstdate IS NULL THEN ")
                         swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                         swOf.WriteLine("END IF;")
-                        swOf.WriteLine("IF @mstdate < '" & tdATEclose & "' THEN")
+                        swOf.WriteLine("IF @mstdate < '" & closeDate & "' THEN")
                         swOf.WriteLine("SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = msg;")
                         swOf.WriteLine("END IF;")
                 End Select
