@@ -16,7 +16,7 @@ Partial Public Class talderexDBUpdate
     Private Sub web_structure()
         Try
             'define a webinventory table
-            Dim strDatabaseName As String, jshopData As String, jshopTables As String
+            Dim strDatabaseName As String, webShopDbName As String, vmTablePrefix As String
 
 
             ' The web database name comes from the shared helper for the "web" key. It is spliced
@@ -57,12 +57,12 @@ Partial Public Class talderexDBUpdate
                              "UNIQUE KEY `fldproductid_UNIQUE` (`productid`) " & _
                              ") ENGINE=InnoDB DEFAULT CHARSET=utf8")
             'create mysql vmart tables
-            jshopData = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistClient, "=", "Value", "W100", "WebDefaults", "dbName", "", "")
+            webShopDbName = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistClient, "=", "Value", "W100", "WebDefaults", "dbName", "", "")
             ' Both values come from the client settings list, entry W100 under WebDefaults, keys
             ' dbName and dbSubscript. dbSubscript is glued to each table name with no separator,
             ' so it must carry its own: "vm_" gives "vm_virtuemart_products". Neither value may
             ' contain a backtick.
-            jshopTables = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistClient, "=", "Value", "W100", "WebDefaults", "dbSubscript", "", "")
+            vmTablePrefix = talderexGV.talderexListObject(renriZa.renriZaVariables.dlistClient, "=", "Value", "W100", "WebDefaults", "dbSubscript", "", "")
             ' All shop tables are created inside this database. The _tmp tables are made with
             ' CREATE TABLE ... LIKE, which copies the columns and indexes of the source table as
             ' it stands. Each source must therefore be created before its copy, and a later change
@@ -72,12 +72,12 @@ Partial Public Class talderexDBUpdate
             ' characters, which is 65,481 bytes in utf8; with length bytes and the key it comes to
             ' about 65,500 of 65,535. No text column there can be widened by more than a few
             ' characters.
-            ra = Me("CREATE Temp Web Database", "CREATE DATABASE IF NOT EXISTS `" & jshopData & "`")
+            ra = Me("CREATE Temp Web Database", "CREATE DATABASE IF NOT EXISTS `" & webShopDbName & "`")
 
 
             '1. TABLE  - #__virtuemart_categories
-            ra = Me("CREATE `" & jshopTables & "virtuemart_categories`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_categories` (" & _
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_categories`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_categories` (" & _
                 "`virtuemart_category_id` int(1) unsigned NOT NULL AUTO_INCREMENT, " & _
                 "`virtuemart_vendor_id` int(1) unsigned NOT NULL DEFAULT '1' COMMENT 'BELONGS TO VENDOR', " & _
                 "`category_template` varchar(128) DEFAULT NULL, " & _
@@ -107,8 +107,8 @@ Partial Public Class talderexDBUpdate
                 ") ENGINE=MyISAM DEFAULT CHARSET=utf8 COMMENT='Product Categories are stored here'")
 
             '2. TABLE  - #__virtuemart_categories_en_gb
-            ra = Me("CREATE `" & jshopTables & "virtuemart_categories_en_gb`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_categories_en_gb` (" & _
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_categories_en_gb`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_categories_en_gb` (" & _
                   "`virtuemart_category_id` int(1) unsigned NOT NULL, " & _
                   "`category_name` varchar(180) NOT NULL DEFAULT '', " & _
                   "`category_description` varchar(19000) NOT NULL DEFAULT '', " & _
@@ -121,8 +121,8 @@ Partial Public Class talderexDBUpdate
                   ") ENGINE=MyISAM DEFAULT CHARSET=utf8")
 
             '3. TABLE  - #__virtuemart_category_categories
-            ra = Me("CREATE `" & jshopTables & "virtuemart_category_categories`", _
-                   "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_category_categories` (" & _
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_category_categories`", _
+                   "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_category_categories` (" & _
                           "`id` int(1) unsigned NOT NULL AUTO_INCREMENT, " & _
                           "`category_parent_id` int(1) unsigned NOT NULL DEFAULT '0', " & _
                           "`category_child_id` int(1) unsigned NOT NULL DEFAULT '0', " & _
@@ -134,8 +134,8 @@ Partial Public Class talderexDBUpdate
                           ") ENGINE=MyISAM DEFAULT CHARSET=utf8 COMMENT='Category child-parent relation list'")
 
             '4. TABLE  - #__virtuemart_manufacturers
-            ra = Me("CREATE `" & jshopTables & "virtuemart_manufacturers`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_manufacturers` (" & _
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_manufacturers`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_manufacturers` (" & _
                   "`virtuemart_manufacturer_id` int(1) unsigned NOT NULL AUTO_INCREMENT, " & _
                   "`virtuemart_manufacturercategories_id` int(1) DEFAULT '0', " & _
                   "`metarobot` varchar(400) DEFAULT NULL, " & _
@@ -154,8 +154,8 @@ Partial Public Class talderexDBUpdate
                   ") ENGINE=MyISAM DEFAULT CHARSET=utf8 COMMENT='Manufacturers are those who deliver products'")
 
             '5. TABLE  - #__virtuemart_manufacturers_en_gb
-            ra = Me("CREATE `" & jshopTables & "virtuemart_manufacturers_en_gb`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_manufacturers_en_gb` (" & _
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_manufacturers_en_gb`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_manufacturers_en_gb` (" & _
                   "`virtuemart_manufacturer_id` int(1) unsigned NOT NULL, " & _
                   "`mf_name` varchar(180) NOT NULL DEFAULT '', " & _
                   "`mf_email` varchar(255) NOT NULL DEFAULT '', " & _
@@ -170,8 +170,8 @@ Partial Public Class talderexDBUpdate
                   ") ENGINE=MyISAM DEFAULT CHARSET=utf8")
 
             '6. TABLE  - #__virtuemart_medias
-            ra = Me("CREATE `" & jshopTables & "virtuemart_medias`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_medias` (" & _
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_medias`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_medias` (" & _
                   "`virtuemart_media_id` int(1) unsigned NOT NULL AUTO_INCREMENT, " & _
                   "`virtuemart_vendor_id` int(1) unsigned NOT NULL DEFAULT '1', " & _
                   "`file_title` varchar(126) NOT NULL DEFAULT '', " & _
@@ -204,12 +204,12 @@ Partial Public Class talderexDBUpdate
                   ") ENGINE=MyISAM DEFAULT CHARSET=utf8 COMMENT='Additional Images and Files which are assigned to products'")
 
             '7. TABLE  - #__virtuemart_medias_tmp
-            ra = Me("CREATE `" & jshopTables & "virtuemart_medias_tmp`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_medias_tmp` LIKE `" & jshopData & "`.`" & jshopTables & "virtuemart_medias`")
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_medias_tmp`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_medias_tmp` LIKE `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_medias`")
 
             '8. TABLE  - #__virtuemart_product_categories
-            ra = Me("CREATE `" & jshopTables & "virtuemart_product_categories`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_product_categories` (" & _
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_product_categories`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_product_categories` (" & _
                   "`id` int(1) unsigned NOT NULL AUTO_INCREMENT, " & _
                   "`virtuemart_product_id` int(1) unsigned NOT NULL DEFAULT '0', " & _
                   "`virtuemart_category_id` int(1) unsigned NOT NULL DEFAULT '0', " & _
@@ -220,12 +220,12 @@ Partial Public Class talderexDBUpdate
                   ") ENGINE=MyISAM DEFAULT CHARSET=utf8 COMMENT='Maps Products to Categories'")
 
             '9. TABLE  - #__virtuemart_product_categories_tmp
-            ra = Me("CREATE `" & jshopTables & "virtuemart_product_categories_tmp`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_product_categories_tmp` LIKE `" & jshopData & "`.`" & jshopTables & "virtuemart_product_categories`")
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_product_categories_tmp`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_product_categories_tmp` LIKE `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_product_categories`")
 
             '10. TABLE  - #__virtuemart_product_customfields
-            ra = Me("CREATE `" & jshopTables & "virtuemart_product_customfields`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_product_customfields` (" & _
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_product_customfields`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_product_customfields` (" & _
                   "`virtuemart_customfield_id` int(1) unsigned NOT NULL AUTO_INCREMENT COMMENT 'field id', " & _
                   "`virtuemart_product_id` int(1) NOT NULL DEFAULT '0', " & _
                   "`virtuemart_custom_id` int(1) NOT NULL DEFAULT '1' COMMENT 'custom group id', " & _
@@ -253,12 +253,12 @@ Partial Public Class talderexDBUpdate
                   ") ENGINE=MyISAM DEFAULT CHARSET=utf8 COMMENT='custom fields'")
 
             '11. TABLE  - #__virtuemart_product_customfields_tmp
-            ra = Me("CREATE `" & jshopTables & "virtuemart_product_customfields_tmp`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_product_customfields_tmp` LIKE `" & jshopData & "`.`" & jshopTables & "virtuemart_product_customfields`")
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_product_customfields_tmp`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_product_customfields_tmp` LIKE `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_product_customfields`")
 
             '12. TABLE  - #__virtuemart_product_manufacturers
-            ra = Me("CREATE `" & jshopTables & "virtuemart_product_manufacturers`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_product_manufacturers` (" & _
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_product_manufacturers`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_product_manufacturers` (" & _
                   "`id` int(1) unsigned NOT NULL AUTO_INCREMENT, " & _
                   "`virtuemart_product_id` int(1) DEFAULT '0', " & _
                   "`virtuemart_manufacturer_id` int(1) DEFAULT '0', " & _
@@ -267,12 +267,12 @@ Partial Public Class talderexDBUpdate
                   ") ENGINE=MyISAM DEFAULT CHARSET=utf8 COMMENT='Maps a product to a manufacturer'")
 
             '13. TABLE  - #__virtuemart_product_manufacturers_tmp
-            ra = Me("CREATE `" & jshopTables & "virtuemart_product_manufacturers_tmp`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_product_manufacturers_tmp` LIKE `" & jshopData & "`.`" & jshopTables & "virtuemart_product_manufacturers`")
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_product_manufacturers_tmp`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_product_manufacturers_tmp` LIKE `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_product_manufacturers`")
 
             '14. TABLE  - #__virtuemart_product_medias
-            ra = Me("CREATE `" & jshopTables & "virtuemart_product_medias`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_product_medias` (" & _
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_product_medias`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_product_medias` (" & _
                   "`id` int(1) unsigned NOT NULL AUTO_INCREMENT, " & _
                   "`virtuemart_product_id` int(1) unsigned NOT NULL DEFAULT '0', " & _
                   "`virtuemart_media_id` int(1) unsigned NOT NULL DEFAULT '0', " & _
@@ -284,12 +284,12 @@ Partial Public Class talderexDBUpdate
                   ") ENGINE=MyISAM DEFAULT CHARSET=utf8")
 
             '15. TABLE  - #__virtuemart_product_medias_tmp
-            ra = Me("CREATE `" & jshopTables & "virtuemart_product_medias_tmp`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_product_medias_tmp` LIKE `" & jshopData & "`.`" & jshopTables & "virtuemart_product_medias`")
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_product_medias_tmp`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_product_medias_tmp` LIKE `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_product_medias`")
 
             '16. TABLE  - #__virtuemart_product_prices
-            ra = Me("CREATE `" & jshopTables & "virtuemart_product_prices`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_product_prices` (" & _
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_product_prices`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_product_prices` (" & _
                   "`virtuemart_product_price_id` int(1) unsigned NOT NULL AUTO_INCREMENT, " & _
                   "`virtuemart_product_id` int(1) unsigned NOT NULL DEFAULT '0', " & _
                   "`virtuemart_shoppergroup_id` int(1) unsigned NOT NULL DEFAULT '0', " & _
@@ -320,13 +320,13 @@ Partial Public Class talderexDBUpdate
                   ") ENGINE=MyISAM DEFAULT CHARSET=utf8 COMMENT='Holds price records for a product'")
 
             '17. TABLE  - #__virtuemart_product_prices_tmp
-            ra = Me("CREATE `" & jshopTables & "virtuemart_product_prices_tmp`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_product_prices_tmp` LIKE `" & jshopData & "`.`" & jshopTables & "virtuemart_product_prices`")
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_product_prices_tmp`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_product_prices_tmp` LIKE `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_product_prices`")
 
 
             '18. TABLE  - #__virtuemart_products virtuemart_product_id
-            ra = Me("CREATE `" & jshopTables & "virtuemart_products`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_products` (" & _
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_products`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_products` (" & _
                   "`virtuemart_product_id` int(1) unsigned NOT NULL AUTO_INCREMENT, " & _
                   "`virtuemart_vendor_id` int(1) unsigned NOT NULL DEFAULT '1', " & _
                   "`product_parent_id` int(1) unsigned NOT NULL DEFAULT '0', " & _
@@ -379,8 +379,8 @@ Partial Public Class talderexDBUpdate
                   ") ENGINE=MyISAM DEFAULT CHARSET=utf8 COMMENT='All products are stored here.'")
 
             '19. TABLE  - #__virtuemart_products_en_gb
-            ra = Me("CREATE `" & jshopTables & "virtuemart_products_en_gb`", _
-                "CREATE TABLE IF NOT EXISTS `" & jshopData & "`.`" & jshopTables & "virtuemart_products_en_gb` (" & _
+            ra = Me("CREATE `" & vmTablePrefix & "virtuemart_products_en_gb`", _
+                "CREATE TABLE IF NOT EXISTS `" & webShopDbName & "`.`" & vmTablePrefix & "virtuemart_products_en_gb` (" & _
                   "`virtuemart_product_id` int(1) unsigned NOT NULL, " & _
                   "`product_s_desc` varchar(2000) NOT NULL DEFAULT '', " & _
                   "`product_desc` varchar(18400) NOT NULL DEFAULT '', " & _
