@@ -14,12 +14,12 @@ Partial Public Class galreniaDatabaseUpdate
         ' Any exception goes to the error handler and skips every step after it, including the
         ' field updates.
         Try
-            Dim tnsAcc As String
+            Dim tailoringDbName As String
             Dim i, fnd As Integer
             Dim partList As String
             Dim partRows As DataTable
             Dim partRow As DataRow
-            tnsAcc = talderexGV.talderexDatabaseName("txt", False, "")
+            tailoringDbName = talderexGV.talderexDatabaseName("txt", False, "")
 
             i = 0
             fnd = 0
@@ -51,22 +51,22 @@ Partial Public Class galreniaDatabaseUpdate
                 partList &= "PARTITION pcurrent VALUES LESS THAN MAXVALUE"
             End If
 
-            ' COUNT(*) is 0 only when dexpl is absent from this table in the tnsAcc schema.
+            ' COUNT(*) is 0 only when dexpl is absent from this table in the tailoringDbName schema.
             i = talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) " _
                 & "FROM  INFORMATION_SCHEMA.COLUMNS " _
                 & "WHERE COLUMN_NAME = 'dexpl' " _
                 & " AND TABLE_NAME = 'txt_91_master_det' " _
-                & "AND TABLE_SCHEMA = '" & tnsAcc & "'", False)
+                & "AND TABLE_SCHEMA = '" & tailoringDbName & "'", False)
             If i = 0 Then
                 ra = talderexDB("ALTER `txt_91_master_det` - dexpl",
-                "ALTER TABLE " & tnsAcc & ".`txt_91_master_det` " _
+                "ALTER TABLE " & tailoringDbName & ".`txt_91_master_det` " _
                 & "ADD COLUMN `dexpl` varchar(100) NOT NULL DEFAULT '' AFTER `dpname`")
 
                 ' The fill runs only right after the column is added, so later runs keep existing
                 ' values; mino 5, mtno 12 and dpname Shirt give "5 - 12 - Shirt".
                 ra = talderexDB("UPDATE `txt_91_master_det` - dexpl",
-                                  "UPDATE `" & tnsAcc & "`.`txt_91_master_det` det " _
-                                & " LEFT JOIN `" & tnsAcc & "`.`txt_68_booking_mst` book " _
+                                  "UPDATE `" & tailoringDbName & "`.`txt_91_master_det` det " _
+                                & " LEFT JOIN `" & tailoringDbName & "`.`txt_68_booking_mst` book " _
                                 & "ON book.mtno = det.jtno " _
                                 & "SET `dexpl` = IFNULL(CONCAT(book.mino, ' - ', book.mtno, ' - ', det.dpname), '')")
             End If
@@ -75,23 +75,23 @@ Partial Public Class galreniaDatabaseUpdate
                 & "FROM  INFORMATION_SCHEMA.COLUMNS " _
                 & "WHERE COLUMN_NAME = 'dexpl' " _
                 & " AND TABLE_NAME = 'txt_92_tailor_det' " _
-                & "AND TABLE_SCHEMA = '" & tnsAcc & "'", False)
+                & "AND TABLE_SCHEMA = '" & tailoringDbName & "'", False)
             ' This check is independent of the first table, so either table can be upgraded alone.
             If i = 0 Then
                 ra = talderexDB("ALTER `txt_92_tailor_det` - dexpl",
-                "ALTER TABLE " & tnsAcc & ".`txt_92_tailor_det` " _
+                "ALTER TABLE " & tailoringDbName & ".`txt_92_tailor_det` " _
                 & "ADD COLUMN `dexpl` varchar(100) NOT NULL DEFAULT '' AFTER `dpname`")
 
                 ra = talderexDB("UPDATE `txt_92_tailor_det` - dexpl",
-                                  "UPDATE `" & tnsAcc & "`.`txt_92_tailor_det` det " _
-                                & " LEFT JOIN `" & tnsAcc & "`.`txt_68_booking_mst` book " _
+                                  "UPDATE `" & tailoringDbName & "`.`txt_92_tailor_det` det " _
+                                & " LEFT JOIN `" & tailoringDbName & "`.`txt_68_booking_mst` book " _
                                 & "ON book.mtno = det.jtno " _
                                 & "SET `dexpl` = IFNULL(CONCAT(book.mino, ' - ', book.mtno, ' - ', det.dpname), '')")
             End If
 
             ' These run whether or not any column was added.
-            mbrtnoUpdate(tnsAcc)
-            charFieldUpdate(tnsAcc)
+            mbrtnoUpdate(tailoringDbName)
+            charFieldUpdate(tailoringDbName)
         Catch ex As Exception : renriZaVariables.talderexErrorHandler(ex)
         Finally
         End Try
