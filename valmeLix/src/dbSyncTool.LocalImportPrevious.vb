@@ -34,7 +34,7 @@ Partial Public Class dbSyncTool
             Dim updatedRow As Boolean
             Dim defClmValue As String
             Dim ArrSplit, objectSet As String()
-            Dim insTblString, FileiDate As String
+            Dim insTblString, tableName As String
             Dim insstrImpFilePath As String
             Dim listCollID As String()
             Dim dbsname As String
@@ -177,14 +177,14 @@ Partial Public Class dbSyncTool
                     ' the separator, since the table name after it holds no '#'.
                     Dim tblSeparator As Integer = scriptLine.LastIndexOf("#")
                     ArrSplit = New String() {scriptLine.Substring(0, tblSeparator), scriptLine.Substring(tblSeparator + 1)}
-                    FileiDate = Trim(ArrSplit(1))
+                    tableName = Trim(ArrSplit(1))
                     exeScript = talderexDbsTool.GetListTable(ArrSplit(0), 1, True)
 
                     insTblString = ""
 
-                    RD_talderexCud = talderexGV.talderexListObject(dlistDBupdate, "=", "List", FileiDate.Split("_")(1), FileiDate, "", "", "")
+                    RD_talderexCud = talderexGV.talderexListObject(dlistDBupdate, "=", "List", tableName.Split("_")(1), tableName, "", "", "")
                     For Each row As DataRow In exeScript.Rows
-                        insTblString = "insert into " & "`" & dbsname & "`.`" & FileiDate & "` ("
+                        insTblString = "insert into " & "`" & dbsname & "`.`" & tableName & "` ("
                         For Each clm As DataColumn In exeScript.Columns
                             Select Case clm.ColumnName.ToLower
                                 ' These four columns must be left out both here and in the value
@@ -271,7 +271,7 @@ Partial Public Class dbSyncTool
                         insTblString = insTblString.TrimEnd(",") & ")"
 
                         insTblString = insTblString & ";"
-                        filePath = My.Computer.FileSystem.CombinePath(insstrImpFilePath, FileiDate & ".sql")
+                        filePath = My.Computer.FileSystem.CombinePath(insstrImpFilePath, tableName & ".sql")
                         ' Append adds one insert per line, so the file grows across rows and also
                         ' keeps lines from earlier runs.
                         Using insstemWriter As New StreamWriter(File.Open(filePath, FileMode.Append))
