@@ -8,7 +8,7 @@ Partial Public Class talderexDBUpdate
     Private Sub mst_balance(ByVal mstDbsOf As String)
         Try
             '-->part talderexBacnyV2 Utama Upgrade #20180818.01
-            Dim mstDtTbnChk4AllmstPrt As DataTable = talderexDbsTool.GetListTable("SELECT partition_name FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & talderexGV.talderexDatabaseName("acc", False, "") & "' AND TABLE_NAME = 'acc_40_paymentvoucher_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", 1, False)
+            Dim voucherPartitions As DataTable = talderexDbsTool.GetListTable("SELECT partition_name FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & talderexGV.talderexDatabaseName("acc", False, "") & "' AND TABLE_NAME = 'acc_40_paymentvoucher_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", 1, False)
             ' Partition names come from acc_40_paymentvoucher_mst in the acc database, one per
             ' accounting period, and each becomes a balance column in all four mst balance tables.
             ' If that table has no partitions, no period columns are added anywhere.
@@ -49,11 +49,11 @@ Partial Public Class talderexDBUpdate
                                 "AFTER `fldid`")
             End If
             '-->part talderexBacnyV2 Utama Upgrade #20180818.01
-            If Not (mstDtTbnChk4AllmstPrt Is Nothing OrElse mstDtTbnChk4AllmstPrt.Rows.Count <= 0) Then
+            If Not (voucherPartitions Is Nothing OrElse voucherPartitions.Rows.Count <= 0) Then
                 ' The partitions are read in descending ordinal order, and each one is added AFTER
                 ' fldid, so the final columns come out ascending. For example, p3, p2, p1 added in
                 ' turn gives fldid, p1, p2, p3.
-                For Each kRow As DataRow In mstDtTbnChk4AllmstPrt.Rows
+                For Each kRow As DataRow In voucherPartitions.Rows
                     ' A period column is added only when no column of that name is in the list
                     ' read above. An existing period column is left with its values.
                     If pDtTbCHKChange.Select("COLUMN_NAME = '" & kRow("partition_name") & "'").FirstOrDefault Is Nothing Then
@@ -111,8 +111,8 @@ Partial Public Class talderexDBUpdate
                                 "AFTER `fldid`")
             End If
             '-->part talderexBacnyV2 Utama Upgrade #20180818.01
-            If Not (mstDtTbnChk4AllmstPrt Is Nothing OrElse mstDtTbnChk4AllmstPrt.Rows.Count <= 0) Then
-                For Each kRow As DataRow In mstDtTbnChk4AllmstPrt.Rows
+            If Not (voucherPartitions Is Nothing OrElse voucherPartitions.Rows.Count <= 0) Then
+                For Each kRow As DataRow In voucherPartitions.Rows
                     If pDtTbCHKChange.Select("COLUMN_NAME = '" & kRow("partition_name") & "'").FirstOrDefault Is Nothing Then
                         ra = dbUpdateRA("ALTER TABLE `mst_02_supplier_balance` - `" & kRow("partition_name") & "`", _
                                         "ALTER TABLE `" & mstDbsOf & "`.`mst_02_supplier_balance` " & _
@@ -167,8 +167,8 @@ Partial Public Class talderexDBUpdate
                                 "AFTER `fldid`")
             End If
             '-->part talderexBacnyV2 Utama Upgrade #20180818.01
-            If Not (mstDtTbnChk4AllmstPrt Is Nothing OrElse mstDtTbnChk4AllmstPrt.Rows.Count <= 0) Then
-                For Each kRow As DataRow In mstDtTbnChk4AllmstPrt.Rows
+            If Not (voucherPartitions Is Nothing OrElse voucherPartitions.Rows.Count <= 0) Then
+                For Each kRow As DataRow In voucherPartitions.Rows
                     If pDtTbCHKChange.Select("COLUMN_NAME = '" & kRow("partition_name") & "'").FirstOrDefault Is Nothing Then
                         ra = dbUpdateRA("ALTER TABLE `mst_03_employees_balance` - `" & kRow("partition_name") & "`", _
                                         "ALTER TABLE `" & mstDbsOf & "`.`mst_03_employees_balance` " & _
@@ -220,8 +220,8 @@ Partial Public Class talderexDBUpdate
                                 "AFTER `fldid`")
             End If
             '-->part talderexBacnyV2 Utama Upgrade #20180818.01
-            If Not (mstDtTbnChk4AllmstPrt Is Nothing OrElse mstDtTbnChk4AllmstPrt.Rows.Count <= 0) Then
-                For Each kRow As DataRow In mstDtTbnChk4AllmstPrt.Rows
+            If Not (voucherPartitions Is Nothing OrElse voucherPartitions.Rows.Count <= 0) Then
+                For Each kRow As DataRow In voucherPartitions.Rows
                     If pDtTbCHKChange.Select("COLUMN_NAME = '" & kRow("partition_name") & "'").FirstOrDefault Is Nothing Then
                         ra = dbUpdateRA("ALTER TABLE `mst_04_accounts_balance` - `" & kRow("partition_name") & "`", _
                                         "ALTER TABLE `" & mstDbsOf & "`.`mst_04_accounts_balance` " & _
