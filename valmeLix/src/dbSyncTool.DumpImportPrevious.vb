@@ -12,8 +12,8 @@ Partial Public Class dbSyncTool
         Try
             Dim trackCount As Integer = 0
             Dim mySqlgetData As String = ""
-            Dim dmyLocalDB As String = talderexGV.talderexDatabaseName("local", False, "")
-            Dim dmyRemoteDB As String = talderexGV.talderexDatabaseName("remote", False, "")
+            Dim localDbName As String = talderexGV.talderexDatabaseName("local", False, "")
+            Dim remoteDbName As String = talderexGV.talderexDatabaseName("remote", False, "")
 
 
             Dim getPrevdbNam As String = ""
@@ -49,7 +49,7 @@ Partial Public Class dbSyncTool
                 ' The database comes from the table-name prefix, e.g. "trd_24h_posinvoicehold_det"
                 ' gives "trd"; the next line uses the second segment, "24h".
                 getcurDbNam = talderexGV.talderexDatabaseName(dr.Item("fldtblname").ToString.Split("_")(0), True, "")
-                Dim forComg As String = String.Empty
+                Dim selectColumns As String = String.Empty
 
 
                 Dim xtblColm As DataTable = schema_table(dr.Item("flddbname"), "columns", dr.Item("fldtblname"))
@@ -60,9 +60,9 @@ Partial Public Class dbSyncTool
                     If row.Item(0).ToLower = "cud_status".ToLower Then
                         Exit For
                     End If
-                    forComg &= "t1." & row.Item(0).ToLower & ","
+                    selectColumns &= "t1." & row.Item(0).ToLower & ","
                 Next
-                forComg = forComg.TrimEnd(",")
+                selectColumns = selectColumns.TrimEnd(",")
                 Dim prikeys As String = String.Empty
                 Dim prikeysIsnull As String = String.Empty
 
@@ -84,8 +84,8 @@ Partial Public Class dbSyncTool
                 ' Anti-join: rows kept are local rows with no remote row matching on every key
                 ' column. At least one field must be flagged as key, or the ON and WHERE clauses
                 ' are empty.
-                mySqlgetData = "SELECT " & forComg & " FROM `" & dmyLocalDB & "`.`" & dr.Item("fldtblname") & "` t1 " & _
-                       "LEFT OUTER JOIN `" & dmyRemoteDB & "`.`" & dr.Item("fldtblname") & "` t2 ON " & prikeys & " " & "WHERE " & _
+                mySqlgetData = "SELECT " & selectColumns & " FROM `" & localDbName & "`.`" & dr.Item("fldtblname") & "` t1 " & _
+                       "LEFT OUTER JOIN `" & remoteDbName & "`.`" & dr.Item("fldtblname") & "` t2 ON " & prikeys & " " & "WHERE " & _
                         prikeysIsnull
 
                 Dim _TDataTable As DataTable = talderexDbsTool.GetListTable(mySqlgetData, 1, False)
