@@ -803,11 +803,9 @@ Public Class cPanelClass
         Get
             galreniaDownloadFile = False
             Try
-                ' 3072 is the SecurityProtocolType value for TLS 1.2. The cast is used because the
-                ' enum on .NET 4.0 has no named member for it. ServicePointManager is
-                ' process-wide, so this setting also applies to every later request in the
-                ' application.
-                ServicePointManager.SecurityProtocol = CType(3072, SecurityProtocolType)
+                ' ServicePointManager is process-wide, so this setting also applies to every later
+                ' request in the application.
+                ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
                 Dim userName As String = talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "ISAISY20", "userName", "", "")
                 Dim passWord As String = talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", "ISAISY20", "passWord", "", "")
                 Dim urlAddress As New Uri(fileFrom)
@@ -951,7 +949,7 @@ Public Class cPanelClass
             isaisrunWebFile = String.Empty
             Try
 
-                ServicePointManager.SecurityProtocol = CType(3072, SecurityProtocolType)
+                ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
                 ' Credentials are read from the configuration section named by urlType and offered
                 ' as Basic authentication for this exact URI.
                 Dim userName As String = talderexGV.talderexListObject(dlistVersion, "=", "Value", "URL", urlType, "userName", "", "")
@@ -1048,7 +1046,7 @@ Public Class cPanelClass
 
             Try
 
-                ServicePointManager.SecurityProtocol = CType(3072, SecurityProtocolType)
+                ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
                 ' A random file name is used as the multipart boundary, so it is unlikely to
                 ' appear in the file data.
