@@ -7,7 +7,7 @@ Partial Public Class talderexMdiParent
 
             ' Only entries whose fldValue has at least two comma fields are used. The later code
             ' reads field index 1.
-            Dim favouritelist = From lst As talderexRAFiles In menulist Where CType(lst, talderexRAFiles).fldValue.Split(",").Count > 1 Order By CType(lst, talderexRAFiles).fldDescription Descending
+            Dim favouritelist = From lst As talderexRAFiles In menulist Where lst.fldValue.Split(",").Count > 1 Order By lst.fldDescription Descending
             Dim rc As Integer = 0, rs As Integer = 0, ry As Integer = 5
             ' "Recent" leaves the favourite panel as it is, and "Favourite" leaves the recent
             ' panel as it is. Any other value, including the default empty string, rebuilds both.
@@ -52,7 +52,7 @@ Partial Public Class talderexMdiParent
                     Case Else
                         ' An entry counts as a favourite only when the text before the first "#"
                         ' contains a ":", for example "a:b#x".
-                        If CType(menuItem, talderexRAFiles).fldDescription.Split("#")(0).Split(":").Length > 1 Then
+                        If menuItem.fldDescription.Split("#")(0).Split(":").Length > 1 Then
                             ' for favourite menu
                             If rc < 28 Then
                                 ' There are at most 28 tiles, seven per row, so four rows. Row y
@@ -63,7 +63,7 @@ Partial Public Class talderexMdiParent
                                 With favLabel
                                     .Text = menuItem.fldId
                                     .Name = "lbl" + menuItem.fldId
-                                    .Tag = CType(menuItem, talderexRAFiles)
+                                    .Tag = menuItem
                                     .AutoSize = False
                                     .TextAlign = ContentAlignment.MiddleCenter
                                     .BorderStyle = BorderStyle.FixedSingle
@@ -90,7 +90,7 @@ Partial Public Class talderexMdiParent
                     Case Else
                         ' An entry counts as recent when the text before the first "#" is longer
                         ' than one character. Without a "#", the whole description is used.
-                        If CType(menuItem, talderexRAFiles).fldDescription.Split("#")(0).Length > 1 Then
+                        If menuItem.fldDescription.Split("#")(0).Length > 1 Then
                             ' for Recent menu
                             If recentCount < 20 Then
                                 ' There are at most 20 labels, four per row, with rows 25 pixels
@@ -100,7 +100,7 @@ Partial Public Class talderexMdiParent
                                 With recentLabel
                                     .Text = menuItem.fldId
                                     .Name = "lbl" + menuItem.fldId
-                                    .Tag = CType(menuItem, talderexRAFiles)
+                                    .Tag = menuItem
                                     .AutoSize = False
                                     .TextAlign = ContentAlignment.MiddleLeft
                                     .BorderStyle = BorderStyle.None
@@ -194,11 +194,11 @@ Partial Public Class talderexMdiParent
             ' Support and Develop entries are always shown. Any other entry is shown only when the
             ' second comma field of fldValue is "Enable", in any letter case. A fldValue with no
             ' comma throws here, and the handler below means no link is added.
-            Select Case CType(menuItem, talderexRAFiles).fldGroup.ToLower
+            Select Case menuItem.fldGroup.ToLower
                 Case "Support".ToLower, "Develop".ToLower
                     isAddMenuLink = True
                 Case Else
-                    If CType(menuItem, talderexRAFiles).fldValue.Split(",").Length > 1 AndAlso CType(menuItem, talderexRAFiles).fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
+                    If menuItem.fldValue.Split(",").Length > 1 AndAlso menuItem.fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
                         isAddMenuLink = True
                     End If
             End Select
@@ -228,7 +228,7 @@ Partial Public Class talderexMdiParent
                 With menuLink
                     .Text = menuItem.fldId
                     .Name = "lbl" + menuItem.fldId
-                    .Tag = CType(menuItem, talderexRAFiles)
+                    .Tag = menuItem
                 End With
                 setLabelStyle(curlabel:=menuLink, curPanel:=dispPanel)
                 dispPanel.Controls.Add(menuLink)
@@ -244,8 +244,8 @@ Partial Public Class talderexMdiParent
     Private Sub setGroupMenuPnl(ByRef menuItem As talderexRAFiles)
         Try
             Dim defPnlGroup As String
-            If CType(menuItem, talderexRAFiles).fldValue.Split(",").Count > 3 Then
-                defPnlGroup = CType(menuItem, talderexRAFiles).fldValue.Split(",")(3)
+            If menuItem.fldValue.Split(",").Count > 3 Then
+                defPnlGroup = menuItem.fldValue.Split(",")(3)
 
                 If defPnlGroup.Length > 0 Then
                     ' The group panel is found by name anywhere in the nested controls, and the
@@ -266,9 +266,9 @@ Partial Public Class talderexMdiParent
                         End If
                         Dim groupLink As New LinkLabel
                         With groupLink
-                            .Text = CType(menuItem, talderexRAFiles).fldId
-                            .Name = "lbl" + CType(menuItem, talderexRAFiles).fldId
-                            .Tag = CType(menuItem, talderexRAFiles)
+                            .Text = menuItem.fldId
+                            .Name = "lbl" + menuItem.fldId
+                            .Tag = menuItem
                         End With
                         setLabelStyle(curlabel:=groupLink, curPanel:=defGroupPnl)
                         defGroupPnl.Controls.Add(groupLink)
@@ -389,7 +389,7 @@ Partial Public Class talderexMdiParent
             ' This is a plain string sort of fldValue, descending. Dock=Top puts each later-added
             ' panel above the earlier ones, so on screen the panels run in ascending fldValue
             ' order.
-            Dim mainmenulist = From lst In menulist Order By CType(lst, talderexRAFiles).fldValue Descending
+            Dim mainmenulist = From lst In menulist Order By lst.fldValue Descending
             For Each menuItem As talderexRAFiles In mainmenulist
 
                 ' Get Menu link
@@ -399,11 +399,11 @@ Partial Public Class talderexMdiParent
                 ' The same visibility rule as setRRMenuPnl. A top-level entry with no comma in
                 ' fldValue, or with a null fldGroup, throws inside the loop. That ends the whole
                 ' build, so the entries after it get no panel.
-                Select Case CType(menuItem, talderexRAFiles).fldGroup.ToLower
+                Select Case menuItem.fldGroup.ToLower
                     Case "Support".ToLower, "Develop".ToLower
                         isAddMenuLink = True
                     Case Else
-                        If CType(menuItem, talderexRAFiles).fldValue.Split(",").Length > 1 AndAlso CType(menuItem, talderexRAFiles).fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
+                        If menuItem.fldValue.Split(",").Length > 1 AndAlso menuItem.fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
                             isAddMenuLink = True
                         End If
                 End Select
@@ -411,7 +411,7 @@ Partial Public Class talderexMdiParent
                     Dim dispPanel As New Panel
                     With dispPanel
                         .BorderStyle = BorderStyle.None
-                        .Name = "pnl" + CType(menuItem, talderexRAFiles).fldId
+                        .Name = "pnl" + menuItem.fldId
                         .Dock = DockStyle.Top
                         ' All panels share this one style instance, so they paint the same
                         ' white-to-azure gradient.
@@ -420,26 +420,24 @@ Partial Public Class talderexMdiParent
                     pnlExpandMainMenu.Controls.Add(dispPanel)
                     Dim menuButton As New Button
                     With menuButton
-                        .Text = CType(menuItem, talderexRAFiles).fldId
-                        .Name = "btn" + CType(menuItem, talderexRAFiles).fldId
+                        .Text = menuItem.fldId
+                        .Name = "btn" + menuItem.fldId
                     End With
                     setButtonStyle(curButton:=menuButton, btnExpand:=False)
                     dispPanel.Controls.Add(menuButton)
 
-                    tmpmenulist = New List(Of talderexRAFiles)
-
-                    tmpmenulist = talderexGV.talderexListObject(menulist, "=", "List", "", "", "", "", CType(menuItem, talderexRAFiles).fldId)
+                    tmpmenulist = talderexGV.talderexListObject(menulist, "=", "List", "", "", "", "", menuItem.fldId)
                     ' Entries with a null fldGroup are dropped here because the visibility check
                     ' calls ToLower on it.
-                    Dim filmenu = From lst As talderexRAFiles In tmpmenulist Where CType(lst, talderexRAFiles).fldGroup IsNot Nothing
+                    Dim filmenu = From lst As talderexRAFiles In tmpmenulist Where lst.fldGroup IsNot Nothing
 
                     For Each menulink As talderexRAFiles In filmenu
                         isAddSubLink = False
-                        Select Case CType(menulink, talderexRAFiles).fldGroup.ToLower
+                        Select Case menulink.fldGroup.ToLower
                             Case "Support".ToLower, "Develop".ToLower
                                 isAddSubLink = True
                             Case Else
-                                If CType(menulink, talderexRAFiles).fldValue.Split(",").Length > 1 AndAlso CType(menulink, talderexRAFiles).fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
+                                If menulink.fldValue.Split(",").Length > 1 AndAlso menulink.fldValue.Split(",")(1).ToLower = "Enable".ToLower Then
                                     isAddSubLink = True
                                 End If
 
@@ -447,11 +445,11 @@ Partial Public Class talderexMdiParent
                         If isAddSubLink = True Then
                             Dim subLink As New LinkLabel
                             With subLink
-                                .Text = CType(menulink, talderexRAFiles).fldId
+                                .Text = menulink.fldId
                                 ' This name is built from fldValue, while every other link is
                                 ' named from fldId.
-                                .Name = "lbl" + CType(menulink, talderexRAFiles).fldValue
-                                .Tag = CType(menulink, talderexRAFiles)
+                                .Name = "lbl" + menulink.fldValue
+                                .Tag = menulink
                             End With
                             setLabelStyle(curlabel:=subLink, curPanel:=dispPanel)
                             dispPanel.Controls.Add(subLink)
