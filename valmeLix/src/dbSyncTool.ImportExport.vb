@@ -74,13 +74,13 @@ Partial Public Class dbSyncTool
                             Dim whrclause As String = ""
 
                             For i = 0 To talderexListData.Count - 1
-                                Dim xpromptInput As String() = talderexListData(i).fldValue.Split(",")
-                                If xpromptInput(3).ToLower = "True".ToLower Then
+                                Dim fieldSpec As String() = talderexListData(i).fldValue.Split(",")
+                                If fieldSpec(3).ToLower = "True".ToLower Then
                                     ReDim Preserve flds_pk(UBound(flds_pk) + 1)
-                                    flds_pk(UBound(flds_pk)) = xpromptInput(0)
+                                    flds_pk(UBound(flds_pk)) = fieldSpec(0)
                                     Dim whrParam As String = "@w" & i
-                                    whrclause &= xpromptInput(0) & " = " & whrParam & " AND "
-                                    talderexDbsCommand.Parameters.AddWithValue(whrParam, childRow(xpromptInput(0)) & "")
+                                    whrclause &= fieldSpec(0) & " = " & whrParam & " AND "
+                                    talderexDbsCommand.Parameters.AddWithValue(whrParam, childRow(fieldSpec(0)) & "")
                                 End If
                             Next
 

@@ -98,16 +98,16 @@ Partial Public Class dbSyncTool
                                                fs.Item("fldtblname"), "", "", "")
                         Dim keycol() As String = {}
                         Dim wherecls As String = ""
-                        Dim kc As String()
+                        Dim fieldSpec As String()
                         For C As Integer = 0 To dListData.Count - 1
-                            kc = dListData.Item(C).fldValue.Split(",")
+                            fieldSpec = dListData.Item(C).fldValue.Split(",")
                             ' The fourth comma-separated field marks a key column and the first
                             ' holds its name; key columns form the WHERE clause and are kept out
                             ' of the SET list.
-                            If kc(3).ToLower = "True".ToLower Then
+                            If fieldSpec(3).ToLower = "True".ToLower Then
                                 ReDim Preserve keycol(UBound(keycol) + 1)
-                                keycol(UBound(keycol)) = kc(0)
-                                wherecls &= kc(0) & " = '" & MySql.Data.MySqlClient.MySqlHelper.EscapeString("" & dr_of(kc(0))) & "' AND "
+                                keycol(UBound(keycol)) = fieldSpec(0)
+                                wherecls &= fieldSpec(0) & " = '" & MySql.Data.MySqlClient.MySqlHelper.EscapeString("" & dr_of(fieldSpec(0))) & "' AND "
                             End If
                         Next
                         ' Drops the trailing " AND " (5 characters), e.g. "a = '1' AND b = '2' AND

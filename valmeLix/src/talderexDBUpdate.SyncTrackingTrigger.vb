@@ -170,19 +170,19 @@ Partial Public Class talderexDBUpdate
                     ' e.g. "01" for "mst_01_customer". A name without an underscore makes
                     ' Split(...)(1) throw, and the Catch ends the whole script run.
                     Dim sqlKEY As String = talderexGV.talderexListObject(renriZaVariables.mlistDBupdate, "=", "Value", datarow(2).ToString.Split("_")(1), datarow(2), "", "", "").ToString.Split(",")(0)
-                    Dim rfd As List(Of talderexRAFiles): rfd = talderexGV.talderexListObject(renriZaVariables.dlistDBupdate, "=", "List", datarow(2).ToString.Split("_")(1), datarow(2), "", "", "")
-                    Dim mrfd As Char() = ","
+                    Dim fieldDefs As List(Of talderexRAFiles): fieldDefs = talderexGV.talderexListObject(renriZaVariables.dlistDBupdate, "=", "List", datarow(2).ToString.Split("_")(1), datarow(2), "", "", "")
+                    Dim separator As Char() = ","
                     Dim cnt As Integer = 0
                     '----------------------------------------------------------------------------
                     'Columns UPDATE.
-                    While cnt <= rfd.Count - 1
+                    While cnt <= fieldDefs.Count - 1
 
                         ' Each fldValue needs at least four comma-separated fields. Field 0 is the
                         ' column name and field 3 = "true" puts the column into the delete record.
-                        Dim mrfds As String() = rfd(cnt).fldValue.Split(mrfd)
-                        If mrfds(3).ToLower = "True".ToLower Then _
-                        sqlUPDATE &= "" & mrfds(0) & "= ', OLD." & mrfds(0) & ", ', "
-                        If rfd(cnt).fldDescription = "fldsync" Then sqlsyncOLD &= "OLD." & mrfds(0) & ", " : sqlsyncNEW &= "NEW." & mrfds(0) & ", "
+                        Dim fieldSpec As String() = fieldDefs(cnt).fldValue.Split(separator)
+                        If fieldSpec(3).ToLower = "True".ToLower Then _
+                        sqlUPDATE &= "" & fieldSpec(0) & "= ', OLD." & fieldSpec(0) & ", ', "
+                        If fieldDefs(cnt).fldDescription = "fldsync" Then sqlsyncOLD &= "OLD." & fieldSpec(0) & ", " : sqlsyncNEW &= "NEW." & fieldSpec(0) & ", "
                         cnt += 1
                     End While
 
