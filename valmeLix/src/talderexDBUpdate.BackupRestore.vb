@@ -198,11 +198,11 @@ Partial Public Class talderexDBUpdate
             pb1.Value = 0
             For Each dr1 As DataGridViewRow In dgvTable.Rows
                 If dr1.Cells("chkBoxT").Value Then
-                    Dim namath As String = dr1.Cells("fileName").Value
-                    rtbWrite(namath & "..........", False, True, "rtbLog")
+                    Dim dumpFileName As String = dr1.Cells("fileName").Value
+                    rtbWrite(dumpFileName & "..........", False, True, "rtbLog")
                     ' The schema is the text before the first dot, following the schema.table.@#$
                     ' naming used by the backup. For example, acct.ledger.@#$ gives acct.
-                    Dim schemaName As String = System.IO.Path.GetFileNameWithoutExtension(namath).Split(".")(0)
+                    Dim schemaName As String = System.IO.Path.GetFileNameWithoutExtension(dumpFileName).Split(".")(0)
                     ' The schema must exist before mysql is started with it as the default
                     ' database. Backticks are doubled so the name stays one quoted identifier.
                     ra = talderexDbsTool.talderexExecuteSQL("CREATE SCHEMA IF NOT EXISTS `" & schemaName.Replace("`", "``") & "`")
@@ -215,7 +215,7 @@ Partial Public Class talderexDBUpdate
 
                     ' If fileName holds a full path, Path.Combine returns it unchanged. A bare
                     ' name resolves under the mysql bin folder.
-                    Using dumpFile As FileStream = File.OpenRead(System.IO.Path.Combine(myprocess.StartInfo.WorkingDirectory, namath))
+                    Using dumpFile As FileStream = File.OpenRead(System.IO.Path.Combine(myprocess.StartInfo.WorkingDirectory, dumpFileName))
                         ' The file's bytes are copied to the raw stream, so the dump's encoding
                         ' reaches mysql without being re-encoded by the StreamWriter.
                         dumpFile.CopyTo(stdin.BaseStream)
