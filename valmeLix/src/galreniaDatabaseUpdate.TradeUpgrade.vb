@@ -20,42 +20,42 @@ Partial Public Class galreniaDatabaseUpdate
             ' Every table below lives in this schema. Only the partition lookup reads the
             ' accounting schema.
             Dim ldbname As String = talderexGV.talderexDatabaseName("trd", False, "")
-            Dim lpartcn As Integer = 0
-            Dim lpartc1 As Integer = 0
-            Dim ldtdfld As String = String.Empty
+            Dim partitionCount As Integer = 0
+            Dim existsCount As Integer = 0
+            Dim numericScale As String = String.Empty
             ' The new trade tables take their partition names and bounds from the payment voucher
             ' master in the accounting schema, so both schemas split rows on the same day
             ' boundaries. Rows are read in ordinal order, lowest bound first, which is the order
             ' RANGE partitions must be listed in.
-            Dim ldadata As DataTable = talderexDbsTool.GetListTable("SELECT PARTITION_NAME, PARTITION_DESCRIPTION FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & talderexGV.talderexDatabaseName("acc", False, "") & "' AND TABLE_NAME = 'acc_40_paymentvoucher_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION", 1, False)
-            Dim lscriptx As String = String.Empty
+            Dim voucherPartitions As DataTable = talderexDbsTool.GetListTable("SELECT PARTITION_NAME, PARTITION_DESCRIPTION FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & talderexGV.talderexDatabaseName("acc", False, "") & "' AND TABLE_NAME = 'acc_40_paymentvoucher_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION", 1, False)
+            Dim partitionClause As String = String.Empty
 
-            If ldadata IsNot Nothing AndAlso ldadata.Rows.Count > 0 Then
-                For Each ldrow As DataRow In ldadata.Rows
+            If voucherPartitions IsNot Nothing AndAlso voucherPartitions.Rows.Count > 0 Then
+                For Each ldrow As DataRow In voucherPartitions.Rows
                     ' Each bound is copied as the stored number and later applied to to_days() of
                     ' a date. It keeps its meaning only while the source table is also ranged on a
                     ' to_days day count.
-                    lscriptx &= "PARTITION " & ldrow("PARTITION_NAME") & " VALUES LESS THAN "
+                    partitionClause &= "PARTITION " & ldrow("PARTITION_NAME") & " VALUES LESS THAN "
                     ' MAXVALUE has to be written without brackets, so it is matched
                     ' case-insensitively and appended as-is.
                     If ldrow("PARTITION_DESCRIPTION").ToString.ToLower = "MAXVALUE".ToLower Then
-                        lscriptx &= ldrow("PARTITION_DESCRIPTION")
+                        partitionClause &= ldrow("PARTITION_DESCRIPTION")
                     Else
                         ' Only bounded partitions get a following separator; one left after a final
                         ' bounded partition is trimmed once the loop ends.
                         ' Example: rows (p1, 737790) and (pmax, MAXVALUE) give "PARTITION p1
                         ' VALUES LESS THAN (737790), PARTITION pmax VALUES LESS THAN MAXVALUE".
-                        lscriptx &= "(" & ldrow("PARTITION_DESCRIPTION") & "), "
+                        partitionClause &= "(" & ldrow("PARTITION_DESCRIPTION") & "), "
                     End If
                 Next
-                lscriptx = lscriptx.TrimEnd(","c, " "c)
+                partitionClause = partitionClause.TrimEnd(","c, " "c)
             Else
                 ' If the lookup returns Nothing or no rows, a two-way split is used instead.
                 ' to_days('2020-01-01') is 737790, so a row dated 2019-12-31 goes to popening and
                 ' a row dated 2020-01-01 or later goes to pcurrent. The 2000-01-01 column defaults
                 ' also land in popening.
-                lscriptx &= "PARTITION popening VALUES LESS THAN (to_days('2020-01-01')),  "
-                lscriptx &= "PARTITION pcurrent VALUES LESS THAN MAXVALUE"
+                partitionClause &= "PARTITION popening VALUES LESS THAN (to_days('2020-01-01')),  "
+                partitionClause &= "PARTITION pcurrent VALUES LESS THAN MAXVALUE"
             End If
             ' IF NOT EXISTS makes this a no-op when the table already exists, so an existing table
             ' keeps its old columns and gets later columns only through the ALTER statements
@@ -96,12 +96,12 @@ Partial Public Class galreniaDatabaseUpdate
             ' Partitioning is applied only when the table has no partitions. A rerun therefore
             ' leaves an existing layout in place, even one that differs from the clause built
             ' above.
-            lpartcn = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_c9_proforma_det' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
-            If lpartcn = 0 Then
+            partitionCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_c9_proforma_det' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
+            If partitionCount = 0 Then
                 ' PARTITION BY rebuilds the whole table. Detail rows are split on ddate and the
                 ' master below on mdate using the same clause, so a header and its lines of one
                 ' date fall in partitions with the same name.
-                ra = talderexDB("ALTER `trd_c9_proforma_det` - partition", "ALTER TABLE `" & ldbname & "`.`trd_c9_proforma_det` PARTITION BY RANGE (to_days(ddate)) (" & lscriptx & ")")
+                ra = talderexDB("ALTER `trd_c9_proforma_det` - partition", "ALTER TABLE `" & ldbname & "`.`trd_c9_proforma_det` PARTITION BY RANGE (to_days(ddate)) (" & partitionClause & ")")
             End If
             ' mtno_UNIQUE, mautono_UNIQUE and mino_UNIQUE all end in mdate for the partitioning
             ' rule, so uniqueness holds only within one date: the same mtno may appear on two
@@ -166,9 +166,9 @@ Partial Public Class galreniaDatabaseUpdate
                 "KEY `ind_track` (`mtrack`) " &
                 ") ENGINE=InnoDB DEFAULT CHARSET=utf8")
 
-            lpartcn = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_c9_proforma_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
-            If lpartcn = 0 Then
-                ra = talderexDB("ALTER `trd_c9_proforma_mst` - partition", "ALTER TABLE `" & ldbname & "`.`trd_c9_proforma_mst` PARTITION BY RANGE (to_days(mdate)) (" & lscriptx & ")")
+            partitionCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_c9_proforma_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
+            If partitionCount = 0 Then
+                ra = talderexDB("ALTER `trd_c9_proforma_mst` - partition", "ALTER TABLE `" & ldbname & "`.`trd_c9_proforma_mst` PARTITION BY RANGE (to_days(mdate)) (" & partitionClause & ")")
             End If
             ' The notes table is never partitioned, so its unique keys need no date, and nTno and
             ' dautono are each unique across all dates.
@@ -240,8 +240,8 @@ Partial Public Class galreniaDatabaseUpdate
             ' four places. Any scale other than 4, including a larger one, triggers the change.
             ' CHANGE COLUMN restates the whole column, so NOT NULL and DEFAULT 0 replace whatever
             ' the column had before.
-            ldtdfld = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20_salesinvoice_mst' AND COLUMN_NAME = 'mdisc'", False))
-            If ldtdfld <> "4" Then
+            numericScale = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20_salesinvoice_mst' AND COLUMN_NAME = 'mdisc'", False))
+            If numericScale <> "4" Then
                 ' DECIMAL(13,4) leaves 9 integer digits, so the largest value is 999,999,999.9999,
                 ' against 99,999,999,999.99 for DECIMAL(13,2). An existing value beyond 9 integer
                 ' digits does not fit the new type.
@@ -249,73 +249,73 @@ Partial Public Class galreniaDatabaseUpdate
                     "CHANGE COLUMN `mdisc` `mdisc` DECIMAL(13,4) NOT NULL DEFAULT 0")
             End If
 
-            ldtdfld = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20_salesinvoice_mst' AND COLUMN_NAME = 'mvatamount'", False))
-            If ldtdfld <> "4" Then
+            numericScale = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20_salesinvoice_mst' AND COLUMN_NAME = 'mvatamount'", False))
+            If numericScale <> "4" Then
                 ra = talderexDB("ALTER `trd_20_salesinvoice_mst` - mvatamount", "ALTER TABLE " & ldbname & ".`trd_20_salesinvoice_mst` " &
                     "CHANGE COLUMN `mvatamount` `mvatamount` DECIMAL(13,4) NOT NULL DEFAULT 0")
             End If
 
-            ldtdfld = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20_salesinvoice_mst' AND COLUMN_NAME = 'mvatitem'", False))
-            If ldtdfld <> "4" Then
+            numericScale = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20_salesinvoice_mst' AND COLUMN_NAME = 'mvatitem'", False))
+            If numericScale <> "4" Then
                 ra = talderexDB("ALTER `trd_20_salesinvoice_mst` - mvatitem", "ALTER TABLE " & ldbname & ".`trd_20_salesinvoice_mst` " &
                     "CHANGE COLUMN `mvatitem` `mvatitem` DECIMAL(13,4) NOT NULL DEFAULT 0")
             End If
 
             ' DECIMAL(10,4) leaves 6 integer digits, so quantities stop at 999,999.9999.
-            ldtdfld = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20_salesinvoice_det' AND COLUMN_NAME = 'dqty'", False))
-            If ldtdfld <> "4" Then
+            numericScale = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20_salesinvoice_det' AND COLUMN_NAME = 'dqty'", False))
+            If numericScale <> "4" Then
                 ra = talderexDB("ALTER `trd_20_salesinvoice_det` - dqty", "ALTER TABLE " & ldbname & ".`trd_20_salesinvoice_det` " &
                     "CHANGE COLUMN `dqty` `dqty` DECIMAL(10,4) NOT NULL DEFAULT 0")
             End If
 
             ' The line VAT amount is widened to DECIMAL(10,4), while dqtyamt below becomes
             ' DECIMAL(13,4). The t-tables created below use the same pair of types.
-            ldtdfld = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20_salesinvoice_det' AND COLUMN_NAME = 'dqtyvatamt'", False))
-            If ldtdfld <> "4" Then
+            numericScale = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20_salesinvoice_det' AND COLUMN_NAME = 'dqtyvatamt'", False))
+            If numericScale <> "4" Then
                 ra = talderexDB("ALTER `trd_20_salesinvoice_det` - dqtyvatamt", "ALTER TABLE " & ldbname & ".`trd_20_salesinvoice_det` " &
                     "CHANGE COLUMN `dqtyvatamt` `dqtyvatamt` DECIMAL(10,4) NOT NULL DEFAULT 0")
             End If
 
-            ldtdfld = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20_salesinvoice_det' AND COLUMN_NAME = 'dqtyamt'", False))
-            If ldtdfld <> "4" Then
+            numericScale = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20_salesinvoice_det' AND COLUMN_NAME = 'dqtyamt'", False))
+            If numericScale <> "4" Then
                 ra = talderexDB("ALTER `trd_20_salesinvoice_det` - dqtyamt", "ALTER TABLE " & ldbname & ".`trd_20_salesinvoice_det` " &
                     "CHANGE COLUMN `dqtyamt` `dqtyamt` DECIMAL(13,4) NOT NULL DEFAULT 0")
             End If
 
             ' The return tables get the same scale changes as the invoice tables, so both carry
             ' four places in the same columns.
-            ldtdfld = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_21_salesreturn_mst' AND COLUMN_NAME = 'mdisc'", False))
-            If ldtdfld <> "4" Then
+            numericScale = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_21_salesreturn_mst' AND COLUMN_NAME = 'mdisc'", False))
+            If numericScale <> "4" Then
                 ra = talderexDB("ALTER `trd_21_salesreturn_mst` - mdisc", "ALTER TABLE " & ldbname & ".`trd_21_salesreturn_mst` " &
                     "CHANGE COLUMN `mdisc` `mdisc` DECIMAL(13,4) NOT NULL DEFAULT 0")
             End If
 
-            ldtdfld = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_21_salesreturn_mst' AND COLUMN_NAME = 'mvatamount'", False))
-            If ldtdfld <> "4" Then
+            numericScale = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_21_salesreturn_mst' AND COLUMN_NAME = 'mvatamount'", False))
+            If numericScale <> "4" Then
                 ra = talderexDB("ALTER `trd_21_salesreturn_mst` - mvatamount", "ALTER TABLE " & ldbname & ".`trd_21_salesreturn_mst` " &
                     "CHANGE COLUMN `mvatamount` `mvatamount` DECIMAL(13,4) NOT NULL DEFAULT 0")
             End If
 
-            ldtdfld = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_21_salesreturn_mst' AND COLUMN_NAME = 'mvatitem'", False))
-            If ldtdfld <> "4" Then
+            numericScale = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_21_salesreturn_mst' AND COLUMN_NAME = 'mvatitem'", False))
+            If numericScale <> "4" Then
                 ra = talderexDB("ALTER `trd_21_salesreturn_mst` - mvatitem", "ALTER TABLE " & ldbname & ".`trd_21_salesreturn_mst` " &
                     "CHANGE COLUMN `mvatitem` `mvatitem` DECIMAL(13,4) NOT NULL DEFAULT 0")
             End If
 
-            ldtdfld = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_21_salesreturn_det' AND COLUMN_NAME = 'dqty'", False))
-            If ldtdfld <> "4" Then
+            numericScale = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_21_salesreturn_det' AND COLUMN_NAME = 'dqty'", False))
+            If numericScale <> "4" Then
                 ra = talderexDB("ALTER `trd_21_salesreturn_det` - dqty", "ALTER TABLE " & ldbname & ".`trd_21_salesreturn_det` " &
                     "CHANGE COLUMN `dqty` `dqty` DECIMAL(10,4) NOT NULL DEFAULT 0")
             End If
 
-            ldtdfld = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_21_salesreturn_det' AND COLUMN_NAME = 'dqtyvatamt'", False))
-            If ldtdfld <> "4" Then
+            numericScale = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_21_salesreturn_det' AND COLUMN_NAME = 'dqtyvatamt'", False))
+            If numericScale <> "4" Then
                 ra = talderexDB("ALTER `trd_21_salesreturn_det` - dqtyvatamt", "ALTER TABLE " & ldbname & ".`trd_21_salesreturn_det` " &
                     "CHANGE COLUMN `dqtyvatamt` `dqtyvatamt` DECIMAL(10,4) NOT NULL DEFAULT 0")
             End If
 
-            ldtdfld = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_21_salesreturn_det' AND COLUMN_NAME = 'dqtyamt'", False))
-            If ldtdfld <> "4" Then
+            numericScale = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_21_salesreturn_det' AND COLUMN_NAME = 'dqtyamt'", False))
+            If numericScale <> "4" Then
                 ra = talderexDB("ALTER `trd_21_salesreturn_det` - dqtyamt", "ALTER TABLE " & ldbname & ".`trd_21_salesreturn_det` " &
                     "CHANGE COLUMN `dqtyamt` `dqtyamt` DECIMAL(13,4) NOT NULL DEFAULT 0")
             End If
@@ -357,9 +357,9 @@ Partial Public Class galreniaDatabaseUpdate
 
             ' The t-tables use the same clause as the proforma tables. Their dautono and
             ' det_UNIQUE keys both end in ddate for the same partitioning rule.
-            lpartcn = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t1_salesinvoice_det' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
-            If lpartcn = 0 Then
-                ra = talderexDB("ALTER `trd_t1_salesinvoice_det` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t1_salesinvoice_det` PARTITION BY RANGE (to_days(ddate)) (" & lscriptx & ")")
+            partitionCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t1_salesinvoice_det' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
+            If partitionCount = 0 Then
+                ra = talderexDB("ALTER `trd_t1_salesinvoice_det` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t1_salesinvoice_det` PARTITION BY RANGE (to_days(ddate)) (" & partitionClause & ")")
             End If
 
             ' Here mino is nullable, and MySQL does not treat NULLs as equal in a unique index, so
@@ -428,9 +428,9 @@ Partial Public Class galreniaDatabaseUpdate
                 "KEY `ind_track` (`mtrack`) " &
                 ") ENGINE=InnoDB DEFAULT CHARSET=utf8")
 
-            lpartcn = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t1_salesinvoice_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
-            If lpartcn = 0 Then
-                ra = talderexDB("ALTER `trd_t1_salesinvoice_mst` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t1_salesinvoice_mst` PARTITION BY RANGE (to_days(mdate)) (" & lscriptx & ")")
+            partitionCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t1_salesinvoice_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
+            If partitionCount = 0 Then
+                ra = talderexDB("ALTER `trd_t1_salesinvoice_mst` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t1_salesinvoice_mst` PARTITION BY RANGE (to_days(mdate)) (" & partitionClause & ")")
             End If
 
             ' nTno is NOT NULL with no default, so every insert must supply it. dautono defaults
@@ -483,9 +483,9 @@ Partial Public Class galreniaDatabaseUpdate
                 "KEY `ind_ttno` (`ttno`,`tsno`) USING BTREE " &
                 ") ENGINE=InnoDB DEFAULT CHARSET=utf8")
 
-            lpartcn = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t2_stockissue_det' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
-            If lpartcn = 0 Then
-                ra = talderexDB("ALTER `trd_t2_stockissue_det` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t2_stockissue_det` PARTITION BY RANGE (to_days(ddate)) (" & lscriptx & ")")
+            partitionCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t2_stockissue_det' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
+            If partitionCount = 0 Then
+                ra = talderexDB("ALTER `trd_t2_stockissue_det` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t2_stockissue_det` PARTITION BY RANGE (to_days(ddate)) (" & partitionClause & ")")
             End If
 
             ra = talderexDB("CREATE `trd_t2_stockissue_mst`", "CREATE TABLE IF NOT EXISTS " & ldbname & ".`trd_t2_stockissue_mst` (" &
@@ -534,9 +534,9 @@ Partial Public Class galreniaDatabaseUpdate
                 "KEY `ind_note` (`mnote`) USING BTREE " &
                 ") ENGINE=InnoDB DEFAULT CHARSET=utf8")
 
-            lpartcn = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t2_stockissue_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
-            If lpartcn = 0 Then
-                ra = talderexDB("ALTER `trd_t2_stockissue_mst` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t2_stockissue_mst` PARTITION BY RANGE (to_days(mdate)) (" & lscriptx & ")")
+            partitionCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t2_stockissue_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
+            If partitionCount = 0 Then
+                ra = talderexDB("ALTER `trd_t2_stockissue_mst` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t2_stockissue_mst` PARTITION BY RANGE (to_days(mdate)) (" & partitionClause & ")")
             End If
 
             ra = talderexDB("CREATE `trd_t2_stockissue_not`", "CREATE TABLE IF NOT EXISTS " & ldbname & ".`trd_t2_stockissue_not` (" &
@@ -587,9 +587,9 @@ Partial Public Class galreniaDatabaseUpdate
                 "KEY `ind_ttno` (`ttno`,`tsno`) USING BTREE " &
                 ") ENGINE=InnoDB DEFAULT CHARSET=utf8")
 
-            lpartcn = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t3_stockapprove_det' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
-            If lpartcn = 0 Then
-                ra = talderexDB("ALTER `trd_t3_stockapprove_det` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t3_stockapprove_det` PARTITION BY RANGE (to_days(ddate)) (" & lscriptx & ")")
+            partitionCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t3_stockapprove_det' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
+            If partitionCount = 0 Then
+                ra = talderexDB("ALTER `trd_t3_stockapprove_det` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t3_stockapprove_det` PARTITION BY RANGE (to_days(ddate)) (" & partitionClause & ")")
             End If
 
             ra = talderexDB("CREATE `trd_t3_stockapprove_mst`", "CREATE TABLE IF NOT EXISTS " & ldbname & ".`trd_t3_stockapprove_mst` (" &
@@ -638,9 +638,9 @@ Partial Public Class galreniaDatabaseUpdate
                 "KEY `ind_note` (`mnote`) USING BTREE " &
                 ") ENGINE=InnoDB DEFAULT CHARSET=utf8")
 
-            lpartcn = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t3_stockapprove_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
-            If lpartcn = 0 Then
-                ra = talderexDB("ALTER `trd_t3_stockapprove_mst` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t3_stockapprove_mst` PARTITION BY RANGE (to_days(mdate)) (" & lscriptx & ")")
+            partitionCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t3_stockapprove_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
+            If partitionCount = 0 Then
+                ra = talderexDB("ALTER `trd_t3_stockapprove_mst` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t3_stockapprove_mst` PARTITION BY RANGE (to_days(mdate)) (" & partitionClause & ")")
             End If
 
             ra = talderexDB("CREATE `trd_t3_stockapprove_not`", "CREATE TABLE IF NOT EXISTS " & ldbname & ".`trd_t3_stockapprove_not` (" &
@@ -691,9 +691,9 @@ Partial Public Class galreniaDatabaseUpdate
                 "KEY `ind_ttno` (`ttno`,`tsno`) USING BTREE " &
                 ") ENGINE=InnoDB DEFAULT CHARSET=utf8")
 
-            lpartcn = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t4_salesreturn_det' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
-            If lpartcn = 0 Then
-                ra = talderexDB("ALTER `trd_t4_salesreturn_det` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t4_salesreturn_det` PARTITION BY RANGE (to_days(ddate)) (" & lscriptx & ")")
+            partitionCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t4_salesreturn_det' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
+            If partitionCount = 0 Then
+                ra = talderexDB("ALTER `trd_t4_salesreturn_det` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t4_salesreturn_det` PARTITION BY RANGE (to_days(ddate)) (" & partitionClause & ")")
             End If
 
             ra = talderexDB("CREATE `trd_t4_salesreturn_mst`", "CREATE TABLE IF NOT EXISTS " & ldbname & ".`trd_t4_salesreturn_mst` (" &
@@ -758,9 +758,9 @@ Partial Public Class galreniaDatabaseUpdate
                 "KEY `ind_track` (`mtrack`) " &
                 ") ENGINE=InnoDB DEFAULT CHARSET=utf8")
 
-            lpartcn = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t4_salesreturn_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
-            If lpartcn = 0 Then
-                ra = talderexDB("ALTER `trd_t4_salesreturn_mst` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t4_salesreturn_mst` PARTITION BY RANGE (to_days(mdate)) (" & lscriptx & ")")
+            partitionCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_t4_salesreturn_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False))
+            If partitionCount = 0 Then
+                ra = talderexDB("ALTER `trd_t4_salesreturn_mst` - partition", "ALTER TABLE `" & ldbname & "`.`trd_t4_salesreturn_mst` PARTITION BY RANGE (to_days(mdate)) (" & partitionClause & ")")
             End If
 
             ra = talderexDB("CREATE `trd_t4_salesreturn_not`", "CREATE TABLE IF NOT EXISTS " & ldbname & ".`trd_t4_salesreturn_not` (" &
@@ -793,22 +793,22 @@ Partial Public Class galreniaDatabaseUpdate
             ra = talderexDB("CREATE `trd_20h_salesinvoice_not`", "CREATE TABLE IF NOT EXISTS `" & ldbname & "`.`trd_20h_salesinvoice_not` LIKE `" & ldbname & "`.`trd_20_salesinvoice_not`")
             '*------------------------ sales invoice foreign table ------------------------*'
 
-            lpartc1 = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.STATISTICS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_mst' AND INDEX_NAME = 'mautono_UNIQUE'", False))
+            existsCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.STATISTICS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_mst' AND INDEX_NAME = 'mautono_UNIQUE'", False))
             ' Unique keys are dropped from the master copy so it can hold rows that repeat
             ' mautono, mbrtno or mino on one date. mtno_UNIQUE is kept, so (mtno, mdate) stays
             ' unique. Each drop runs only if the index exists, because DROP INDEX on a missing
             ' name fails.
-            If lpartc1 > 0 Then
+            If existsCount > 0 Then
                 ra = talderexDB("ALTER `trd_20h_salesinvoice_mst` - mautono_UNIQUE", "ALTER TABLE " & ldbname & ".`trd_20h_salesinvoice_mst` DROP INDEX `mautono_UNIQUE`")
             End If
 
-            lpartc1 = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.STATISTICS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_mst' AND INDEX_NAME = 'mbrtno_UNIQUE'", False))
-            If lpartc1 > 0 Then
+            existsCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.STATISTICS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_mst' AND INDEX_NAME = 'mbrtno_UNIQUE'", False))
+            If existsCount > 0 Then
                 ra = talderexDB("ALTER `trd_20h_salesinvoice_mst` - mbrtno_UNIQUE", "ALTER TABLE " & ldbname & ".`trd_20h_salesinvoice_mst` DROP INDEX `mbrtno_UNIQUE`")
             End If
 
-            lpartc1 = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.STATISTICS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_mst' AND INDEX_NAME = 'mino_UNIQUE'", False))
-            If lpartc1 > 0 Then
+            existsCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.STATISTICS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_mst' AND INDEX_NAME = 'mino_UNIQUE'", False))
+            If existsCount > 0 Then
                 ra = talderexDB("ALTER `trd_20h_salesinvoice_mst` - mino_UNIQUE", "ALTER TABLE " & ldbname & ".`trd_20h_salesinvoice_mst` DROP INDEX `mino_UNIQUE`")
             End If
 
@@ -816,36 +816,36 @@ Partial Public Class galreniaDatabaseUpdate
             ' dautono_UNIQUE, so it works only when the index holding dautono in the copied detail
             ' table has that name. det_UNIQUE is kept, so (dtno, dsno, ddate) stays unique in the
             ' copy.
-            ldtdfld = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT INDEX_NAME FROM INFORMATION_SCHEMA.STATISTICS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_det' AND COLUMN_NAME = 'dautono'", False))
-            If ldtdfld.Length > 0 Then
+            numericScale = CStr(talderexDbsTool.talderexScalarQueryValue("SELECT INDEX_NAME FROM INFORMATION_SCHEMA.STATISTICS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_det' AND COLUMN_NAME = 'dautono'", False))
+            If numericScale.Length > 0 Then
                 ra = talderexDB("ALTER `trd_20h_salesinvoice_det` - dautono_UNIQUE", "ALTER TABLE " & ldbname & ".`trd_20h_salesinvoice_det` DROP INDEX `dautono_UNIQUE`")
             End If
 
             ' Only dautono_UNIQUE is dropped from the notes copy; every other index cloned from
             ' the source stays.
-            lpartc1 = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.STATISTICS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_not' AND INDEX_NAME = 'dautono_UNIQUE'", False))
-            If lpartc1 > 0 Then
+            existsCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.STATISTICS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_not' AND INDEX_NAME = 'dautono_UNIQUE'", False))
+            If existsCount > 0 Then
                 ra = talderexDB("ALTER `trd_20h_salesinvoice_not` - dautono_UNIQUE", "ALTER TABLE " & ldbname & ".`trd_20h_salesinvoice_not` DROP INDEX `dautono_UNIQUE`")
             End If
 
             ' The copy was just cloned, so mname is missing unless trd_20_salesinvoice_mst already
             ' has it. The check keeps ADD COLUMN from running against a column the source brought
             ' over.
-            lpartc1 = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_mst' AND COLUMN_NAME = 'mname'", False))
-            If lpartc1 = 0 Then
+            existsCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_mst' AND COLUMN_NAME = 'mname'", False))
+            If existsCount = 0 Then
                 ra = talderexDB("ALTER `trd_20h_salesinvoice_mst` - mname", "ALTER TABLE " & ldbname & ".`trd_20h_salesinvoice_mst` ADD COLUMN `mname` VARCHAR(100) NOT NULL DEFAULT ''")
             End If
 
             ' Any partitioning the copy took over from its source is removed here, leaving the
             ' table as one unpartitioned piece. With no partitions, none of its remaining unique
             ' keys needs to contain the date.
-            lpartc1 = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_mst' AND partition_name IS NOT NULL", False))
-            If lpartc1 > 0 Then
+            existsCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_mst' AND partition_name IS NOT NULL", False))
+            If existsCount > 0 Then
                 ra = talderexDB("ALTER `trd_20h_salesinvoice_mst` - PARTITION", "ALTER TABLE " & ldbname & ".`trd_20h_salesinvoice_mst` REMOVE PARTITIONING")
             End If
 
-            lpartc1 = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_det' AND partition_name IS NOT NULL", False))
-            If lpartc1 > 0 Then
+            existsCount = CInt(talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & ldbname & "' AND TABLE_NAME = 'trd_20h_salesinvoice_det' AND partition_name IS NOT NULL", False))
+            If existsCount > 0 Then
                 ra = talderexDB("ALTER `trd_20h_salesinvoice_det` - PARTITION", "ALTER TABLE " & ldbname & ".`trd_20h_salesinvoice_det` REMOVE PARTITIONING")
             End If
 
