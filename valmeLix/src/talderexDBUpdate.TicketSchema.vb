@@ -226,14 +226,14 @@ Partial Public Class talderexDBUpdate
             ' When the voucher table has no partitions, dStr stays empty and neither ticket table
             ' is repartitioned.
             If dStr.Length > 0 Then
-                Dim zz As Integer = 0
+                Dim partitionCount As Integer = 0
                 ' Partitioning is copied only onto a ticket table that has no partitions yet.
                 ' Tables created by the statements above already carry their own popening/pcurrent
                 ' layout and are left as they are.
-                zz = talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & d & "' AND TABLE_NAME = 'cnt_36_ticket_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False)
-                If zz = 0 Then ra = Me("ALTER `cnt_36_ticket_mst` - partition", "ALTER TABLE `" & d & "`.`cnt_36_ticket_mst` PARTITION BY RANGE (to_days(mdate)) (" & dStr & ")")
-                zz = talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & d & "' AND TABLE_NAME = 'cnt_36_ticket_det' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False)
-                If zz = 0 Then ra = Me("ALTER `cnt_36_ticket_det` - partition", "ALTER TABLE `" & d & "`.`cnt_36_ticket_det` PARTITION BY RANGE (to_days(ddate)) (" & dStr & ")")
+                partitionCount = talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & d & "' AND TABLE_NAME = 'cnt_36_ticket_mst' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False)
+                If partitionCount = 0 Then ra = Me("ALTER `cnt_36_ticket_mst` - partition", "ALTER TABLE `" & d & "`.`cnt_36_ticket_mst` PARTITION BY RANGE (to_days(mdate)) (" & dStr & ")")
+                partitionCount = talderexDbsTool.talderexScalarQueryValue("SELECT COUNT(*) FROM INFORMATION_SCHEMA.PARTITIONS WHERE TABLE_SCHEMA = '" & d & "' AND TABLE_NAME = 'cnt_36_ticket_det' AND partition_name IS NOT NULL ORDER BY PARTITION_ORDINAL_POSITION DESC", False)
+                If partitionCount = 0 Then ra = Me("ALTER `cnt_36_ticket_det` - partition", "ALTER TABLE `" & d & "`.`cnt_36_ticket_det` PARTITION BY RANGE (to_days(ddate)) (" & dStr & ")")
             End If
 
             CreateUpdateFlag(d)
