@@ -140,9 +140,9 @@ Partial Public Class dbSyncTool
                 rtbWrite(logString, False, False, "actlog")
 
                 'create sql file
-                Dim zzd As String = My.Computer.FileSystem.CombinePath(ExportFile, row_Item.Item("fldtblname") & ".sql")
-                Dim y As New IO.StreamWriter(File.Open(zzd, FileMode.Create))
-                Using y
+                Dim sqlFilePath As String = My.Computer.FileSystem.CombinePath(ExportFile, row_Item.Item("fldtblname") & ".sql")
+                Dim sqlWriter As New IO.StreamWriter(File.Open(sqlFilePath, FileMode.Create))
+                Using sqlWriter
                     For Each row As DataRow In dt_source_local.Rows
                         datafields = String.Empty
                         dynwhere = ""
@@ -237,10 +237,10 @@ Partial Public Class dbSyncTool
                         Next
                         dynwhere = dynwhere.TrimEnd(","c, " "c)
                         firstFile = firstFile.TrimEnd(",") & ") ON DUPLICATE KEY UPDATE " & dynwhere & ";"
-                        y.WriteLine(firstFile)
+                        sqlWriter.WriteLine(firstFile)
                         pb1.Value += 1
                     Next
-                    y.Close()
+                    sqlWriter.Close()
                 End Using
 
             Next
