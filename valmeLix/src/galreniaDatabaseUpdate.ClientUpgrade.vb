@@ -55,10 +55,10 @@ Partial Public Class galreniaDatabaseUpdate
                 partition &= "PARTITION pcurrent VALUES LESS THAN MAXVALUE"
             End If
 
-            Dim ctljb_keyID As String = String.Empty
+            Dim jobCardFieldsGroup As String = String.Empty
             Dim talderexFile As List(Of renriZa.talderexRAFiles) = Nothing
-            ctljb_keyID = talderexGV.talderexListObject(talderex.dlistRalviria, "=", "Value", "97", "", "CustomFields", "", "")
-            talderexFile = talderexGV.talderexListObject(talderex.dlistClient, "=", "List", ctljb_keyID, "", "", talderex.galreniaDictionary("clientName"), "")
+            jobCardFieldsGroup = talderexGV.talderexListObject(talderex.dlistRalviria, "=", "Value", "97", "", "CustomFields", "", "")
+            talderexFile = talderexGV.talderexListObject(talderex.dlistClient, "=", "List", jobCardFieldsGroup, "", "", talderex.galreniaDictionary("clientName"), "")
             ' Only the first matching client entry is used. With no match, no job-card table is
             ' created.
             If talderexFile.Count > 0 Then
@@ -93,14 +93,14 @@ Partial Public Class galreniaDatabaseUpdate
 
             End If
 
-            Dim pvmodes As String = talderexGV.talderexFileName("UserAdministrator", 1, 2, "", "")
-            Dim pvmode As New List(Of renriZa.talderexRAFiles)
+            Dim adminSettingsFile As String = talderexGV.talderexFileName("UserAdministrator", 1, 2, "", "")
+            Dim adminSettings As New List(Of renriZa.talderexRAFiles)
 
-            pvmode = renriZa.talderexRAFiles.talderexStreamRead(pvmodes)
+            adminSettings = renriZa.talderexRAFiles.talderexStreamRead(adminSettingsFile)
             Dim trdDatabaseName As String = talderexGV.talderexDatabaseName("trd", False, "")
 
             ' Holds the comma-separated client names that use consolidated invoicing.
-            Dim strid As String = talderexGV.talderexListObject(pvmode, "=", "Description", "", "Consolidated Invoice", "", "", "Consolidated Invoice").ToString
+            Dim strid As String = talderexGV.talderexListObject(adminSettings, "=", "Description", "", "Consolidated Invoice", "", "", "Consolidated Invoice").ToString
             Dim clientname As String() = strid.Split(",")
             For Each bname As String In clientname
                 ' Names are trimmed and compared case-insensitively, so "ABC , xyz" matches "xyz".
