@@ -72,7 +72,7 @@ Public Class DbUpdateSchemaTests
         End Using
     End Function
 
-    ' The state that the Remove AI scripts (issue 11) leave on the def tables that Update I makes
+    ' The state that the Remove AI scripts leave on the def tables that Update I makes
     ' with an AUTO_INCREMENT key: the builders drop the copies' unique keys on mautono.
     Private Shared Sub RemovedAutoIncrement()
         For Each table As String In {"def_0000_defaults", "def_0018_partition", "def_0019_autonumber"}
