@@ -126,7 +126,7 @@ Public Class SyncToolTests
 
     Private Shared ReadOnly SyncSchemas As String() = {"srv_local_tables", "srv_remote_tables", "srv_lsync_tables", "srv_rsync_tables", "srv_lsyncdel_tables", "srv_rsyncdel_tables"}
 
-    Private Shared ReadOnly SyncTables As String() = {"clc_38_patient", "mst_01_customer", "mst_03_employees"}
+    Private Shared ReadOnly SyncTables As String() = {"clc_38_patient", "mst_01_customer", "mst_19_branch"}
 
     ' The test's tables taken off both sync lists (their rows there, numbered by the shipped autono trigger).
     Private Shared ReadOnly Unlisted As String = String.Concat({"srv", "web"}.Select(Function(prefix) "DELETE FROM " & prefix & "_01_def.def_0001_sync_tables WHERE fldtblname IN ('" & String.Join("', '", SyncTables) & "');"))
@@ -157,16 +157,16 @@ Public Class SyncToolTests
             "INSERT INTO web_01_clc.clc_38_patient (fldpatientid, fldpatientregno, fldpatientname, updated_at) VALUES ('S901R', 'S901R', 'made there', '2025-01-02 10:00:00'), ('S901O', 'S901O', 'old', '2023-01-01 00:00:00');")
     End Sub
 
-    ' mst_03_employees listed, one row made on each side with an apostrophe in its name and no
-    ' date or time (msdate and mstime are nullable there).
-    Private Shared Sub PrepareEmployees()
-        ListSyncTable("mst", "mst_03_employees")
-        Sql("INSERT INTO srv_01_mst.mst_03_employees (fldemployeeid, fldemployeename, updated_at) VALUES ('VTE-1', 'O''Brien here', '2025-01-01 10:00:00');" &
-            "INSERT INTO web_01_mst.mst_03_employees (fldemployeeid, fldemployeename, updated_at) VALUES ('VTE-2', 'O''Neil there', '2025-01-02 10:00:00');")
+    ' mst_19_branch listed, one row made on each side with an apostrophe in its name and no date
+    ' or time (msdate and mstime are nullable there).
+    Private Shared Sub PrepareBranches()
+        ListSyncTable("mst", "mst_19_branch")
+        Sql("INSERT INTO srv_01_mst.mst_19_branch (mautono, fldbranchid, fldbranchname, updated_at) VALUES (901, 'VTB-1', 'O''Brien here', '2025-01-01 10:00:00');" &
+            "INSERT INTO web_01_mst.mst_19_branch (mautono, fldbranchid, fldbranchname, updated_at) VALUES (902, 'VTB-2', 'O''Neil there', '2025-01-02 10:00:00');")
     End Sub
 
-    Private Shared Function EmployeeIn(db As String, id As String) As String
-        Return Scalar("SELECT CONCAT(fldemployeename, ',', IFNULL(msdate, 'no date'), ',', IFNULL(mstime, 'no time')) FROM " & db & "_01_mst.mst_03_employees WHERE fldemployeeid = '" & id & "'")
+    Private Shared Function BranchIn(db As String, id As String) As String
+        Return Scalar("SELECT CONCAT(fldbranchname, ',', IFNULL(msdate, 'no date'), ',', IFNULL(mstime, 'no time')) FROM " & db & "_01_mst.mst_19_branch WHERE fldbranchid = '" & id & "'")
     End Function
 
     ' After each test: the sync defaults as they were, and the rows and working tables that the test adds.
@@ -175,7 +175,7 @@ Public Class SyncToolTests
                                              Unlisted &
                                              "DELETE FROM srv_01_clc.clc_38_patient WHERE fldpatientid LIKE 'S901%'; DELETE FROM web_01_clc.clc_38_patient WHERE fldpatientid LIKE 'S901%';" &
                                              "DELETE FROM srv_01_mst.mst_01_customer WHERE flddebtorid LIKE 'VTC-%'; DELETE FROM web_01_mst.mst_01_customer WHERE flddebtorid LIKE 'VTC-%';" &
-                                             "DELETE FROM srv_01_mst.mst_03_employees WHERE fldemployeeid LIKE 'VTE-%'; DELETE FROM web_01_mst.mst_03_employees WHERE fldemployeeid LIKE 'VTE-%';")
+                                             "DELETE FROM srv_01_mst.mst_19_branch WHERE fldbranchid LIKE 'VTB-%'; DELETE FROM web_01_mst.mst_19_branch WHERE fldbranchid LIKE 'VTB-%';")
         For Each db In SyncSchemas
             For Each table In SyncTables
                 script.Append("DROP TABLE IF EXISTS `" & db & "`.`" & table & "`;")
@@ -193,7 +193,7 @@ Public Class SyncToolTests
     Public Sub SynchroniseMovesAChangedRowBothWays()
         PrepareDefaults("Synchronise")
         PrepareSyncTable()
-        PrepareEmployees()
+        PrepareBranches()
         Dim log As String = Nothing
         Dim messages = WithTool(Sub(tool)
                                     Find(Of TextBox)(tool, "txtConfirm").Text = "PROCEED"
@@ -204,8 +204,8 @@ Public Class SyncToolTests
         Assert.Contains("Sync Completed", log)
         Assert.Equal("made there", NameIn("srv", "S901R"))
         Assert.Equal("made here", NameIn("web", "S901L"))
-        Assert.Equal("O'Neil there,no date,no time", EmployeeIn("srv", "VTE-2"))
-        Assert.Equal("O'Brien here,no date,no time", EmployeeIn("web", "VTE-1"))
+        Assert.Equal("O'Neil there,no date,no time", BranchIn("srv", "VTB-2"))
+        Assert.Equal("O'Brien here,no date,no time", BranchIn("web", "VTB-1"))
         Assert.Equal("Completed", Scalar("SELECT fldvalue FROM web_01_def.def_0002_sync_defaults WHERE fldgroup = 'pushStatus' AND fldid = 'Status'"))
         Assert.Equal("OPEN", Scalar("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear"))
     End Sub
@@ -331,7 +331,7 @@ Public Class SyncToolTests
     Public Sub SynchroniseThroughTheSyncServer()
         PrepareDefaults("Synchronise")
         PrepareSyncTable()
-        PrepareEmployees()
+        PrepareBranches()
         Dim log As String = Nothing
         Dim messages = WithTool(Sub(tool)
                                     renriZaVariables.mlistInitialize.First(Function(r) r.fldId = "talderexDbsDisconnectRemote").fldValue = "ENABLE"
@@ -347,8 +347,8 @@ Public Class SyncToolTests
         Assert.Contains("Sync Completed", log)
         Assert.Equal("made there", NameIn("srv", "S901R"))
         Assert.Equal("made here", NameIn("web", "S901L"))
-        Assert.Equal("O'Neil there,no date,no time", EmployeeIn("srv", "VTE-2"))
-        Assert.Equal("O'Brien here,no date,no time", EmployeeIn("web", "VTE-1"))
+        Assert.Equal("O'Neil there,no date,no time", BranchIn("srv", "VTB-2"))
+        Assert.Equal("O'Brien here,no date,no time", BranchIn("web", "VTB-1"))
     End Sub
 
 End Class
