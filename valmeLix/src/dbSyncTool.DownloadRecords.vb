@@ -259,21 +259,9 @@ Partial Public Class dbSyncTool
 
                             Select Case col.DataType.Name.ToLower
                                 Case "datetime".ToLower
-                                    If getRow(col.ColumnName) Is DBNull.Value Then
-                                        isSQLupdate = "NULL"
-                                    Else
-                                        Dim tempdate As Date = CDate(getRow(col.ColumnName))
-                                        isSQLupdate = "'" & tempdate.ToString("yyyy-MM-dd HH:mm:ss") & "'"
-                                    End If
-
+                                    isSQLupdate = scriptDateTimeValue(getRow(col.ColumnName))
                                 Case "timespan".ToLower
-                                    If getRow(col.ColumnName) Is DBNull.Value Then
-                                        isSQLupdate = "NULL"
-                                    Else
-                                        Dim TimeSp As TimeSpan = getRow(col.ColumnName)
-                                        isSQLupdate = "'" & TimeSp.ToString & "'"
-                                    End If
-
+                                    isSQLupdate = scriptDateTimeValue(getRow(col.ColumnName))
                                 Case "String".ToLower
                                     ' A NULL string is written as an empty string, and the fetched
                                     ' row is changed as well.

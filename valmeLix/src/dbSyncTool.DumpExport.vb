@@ -147,24 +147,9 @@ Partial Public Class dbSyncTool
 
                                     Select Case dc1.DataType.Name.ToLower
                                         Case "datetime".ToLower
-                                            Dim dateValue As DateTime
-
-                                            If dr1(dc1.ColumnName) Is DBNull.Value Then
-                                                cValue = "NULL"
-                                            Else
-                                                dateValue = dr1(dc1.ColumnName)
-                                                cValue = "'" & dateValue.ToString("yyyy-MM-dd HH:mm:ss") & "'"
-                                            End If
-
+                                            cValue = scriptDateTimeValue(dr1(dc1.ColumnName))
                                         Case "timespan".ToLower
-                                            Dim timeValue As TimeSpan
-                                            If dr1(dc1.ColumnName) Is DBNull.Value Then
-                                                cValue = "NULL"
-                                            Else
-                                                timeValue = dr1(dc1.ColumnName)
-                                                cValue = "'" & timeValue.ToString & "'"
-                                            End If
-
+                                            cValue = scriptDateTimeValue(dr1(dc1.ColumnName))
                                         Case "String".ToLower
                                             If dr1(dc1.ColumnName) Is DBNull.Value Then
                                                 dr1(dc1.ColumnName) = ""

@@ -142,19 +142,9 @@ Partial Public Class dbSyncTool
                                 Case Else
                                     Select Case dtColumn.DataType.Name.ToLower
                                         Case "datetime".ToLower
-                                            If talderexTableRow_dr(dtColumn.ColumnName) Is DBNull.Value Then
-                                                fieldValue = "NULL"
-                                            Else
-                                                Dim dateValue As Date = talderexTableRow_dr(dtColumn.ColumnName)
-                                                fieldValue = "'" & dateValue.ToString("yyyy-MM-dd HH:mm:ss") & "'"
-                                            End If
+                                            fieldValue = scriptDateTimeValue(talderexTableRow_dr(dtColumn.ColumnName))
                                         Case "timespan".ToLower
-                                            If talderexTableRow_dr(dtColumn.ColumnName) Is DBNull.Value Then
-                                                fieldValue = "NULL"
-                                            Else
-                                                Dim timeValue As TimeSpan = talderexTableRow_dr(dtColumn.ColumnName)
-                                                fieldValue = "'" & timeValue.ToString & "'"
-                                            End If
+                                            fieldValue = scriptDateTimeValue(talderexTableRow_dr(dtColumn.ColumnName))
                                         Case "String".ToLower
                                             If talderexTableRow_dr(dtColumn.ColumnName) Is DBNull.Value Then talderexTableRow_dr(dtColumn.ColumnName) = ""
                                             Dim tmpstr As String = talderexTableRow_dr(dtColumn.ColumnName).Replace("\", "\\").Replace(",", "\,").Replace("'", "\'").Replace("""", "\""").Replace(":", "\:")

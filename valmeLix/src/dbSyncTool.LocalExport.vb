@@ -140,20 +140,9 @@ Partial Public Class dbSyncTool
                             End Select
                             Select Case col.DataType.Name.ToLower
                                 Case "datetime".ToLower
-                                    If dr_of(col.ColumnName) Is DBNull.Value Then
-                                        colval = "NULL"
-                                    Else
-                                        Dim dateval As DateTime = (dr_of(col.ColumnName))
-                                        ' Written in MySQL's literal form, yyyy-MM-dd HH:mm:ss.
-                                        colval = "'" & dateval.ToString("yyyy-MM-dd HH:mm:ss") & "'"
-                                    End If
+                                    colval = scriptDateTimeValue(dr_of(col.ColumnName))
                                 Case "timespan".ToLower
-                                    If dr_of(col.ColumnName) Is DBNull.Value Then
-                                        colval = "NULL"
-                                    Else
-                                        Dim timeval As TimeSpan = dr_of.Item(col.ColumnName)
-                                        colval = "'" & timeval.ToString & "'"
-                                    End If
+                                    colval = scriptDateTimeValue(dr_of(col.ColumnName))
                                 Case "String".ToLower
                                     ' A null string column is written back into the row as "", so
                                     ' it is inserted as '' rather than NULL.

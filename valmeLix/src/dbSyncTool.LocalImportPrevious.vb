@@ -38,8 +38,6 @@ Partial Public Class dbSyncTool
             Dim insstrImpFilePath As String
             Dim listCollID As String()
             Dim dbsname As String
-            Dim dateValue As DateTime
-            Dim timeSpnValue As TimeSpan
             Dim filePath As String
 
             sno = 0
@@ -237,19 +235,9 @@ Partial Public Class dbSyncTool
                                     ' 90 minutes becomes '01:30:00'.
                                     Select Case clm.DataType.Name.ToLower
                                         Case "datetime".ToLower()
-                                            If row(clm.ColumnName) Is DBNull.Value Then
-                                                defClmValue = "NULL"
-                                            Else
-                                                dateValue = row(clm.ColumnName)
-                                                defClmValue = "'" & dateValue.ToString("yyyy-MM-dd HH:mm:ss") & "'"
-                                            End If
+                                            defClmValue = scriptDateTimeValue(row(clm.ColumnName))
                                         Case "timespan".ToLower()
-                                            If row(clm.ColumnName) Is DBNull.Value Then
-                                                defClmValue = "NULL"
-                                            Else
-                                                timeSpnValue = row(clm.ColumnName)
-                                                defClmValue = "'" & timeSpnValue.ToString() & "'"
-                                            End If
+                                            defClmValue = scriptDateTimeValue(row(clm.ColumnName))
                                         Case "String".ToLower()
                                         ' A null string is inserted as '' rather than NULL.
                                         If row(clm.ColumnName) Is DBNull.Value Then

@@ -108,19 +108,9 @@ continueFor2:
                             End Select
                             Select Case dtCol.DataType.Name.ToLower
                                 Case "datetime".ToLower
-                                    If dtRow(dtCol.ColumnName) Is DBNull.Value Then
-                                        wString = "NULL"
-                                    Else
-                                        Dim ct As Date = dtRow(dtCol.ColumnName)
-                                        wString = "'" & ct.ToString("yyyy-MM-dd HH:mm:ss") & "'"
-                                    End If
+                                    wString = scriptDateTimeValue(dtRow(dtCol.ColumnName))
                                 Case "timespan".ToLower
-                                    If dtRow(dtCol.ColumnName) Is DBNull.Value Then
-                                        wString = "NULL"
-                                    Else
-                                        Dim timeS As TimeSpan = dtRow(dtCol.ColumnName)
-                                        wString = "'" & timeS.ToString & "'"
-                                    End If
+                                    wString = scriptDateTimeValue(dtRow(dtCol.ColumnName))
                                 Case "String".ToLower
                                     If dtRow(dtCol.ColumnName) Is DBNull.Value Then dtRow(dtCol.ColumnName) = ""
                                     Dim te As String = dtRow(dtCol.ColumnName).Replace("\", "\\").Replace(",", "\,").Replace("'", "\'").Replace("""", "\""").Replace(":", "\:")

@@ -201,21 +201,9 @@ Partial Public Class dbSyncTool
                             End Select
                             Select Case col.DataType.Name.ToLower
                                 Case "datetime".ToLower
-                                    If row.Item(col.ColumnName) Is DBNull.Value Then
-                                        datafields = "NULL"
-                                    Else
-                                        Dim dtm As DateTime = CDate(row.Item(col.ColumnName))
-                                        datafields = "'" & dtm.ToString("yyyy-MM-dd HH:mm:ss") & "'"
-                                    End If
-
+                                    datafields = scriptDateTimeValue(row.Item(col.ColumnName))
                                 Case "timespan".ToLower
-                                    If row.Item(col.ColumnName) Is DBNull.Value Then
-                                        datafields = "NULL"
-                                    Else
-                                        Dim mtsp As TimeSpan = row.Item(col.ColumnName)
-                                        datafields = "'" & mtsp.ToString & "'"
-                                    End If
-
+                                    datafields = scriptDateTimeValue(row.Item(col.ColumnName))
                                 Case "String".ToLower
                                     'data cleaning
                                     If row.Item(col.ColumnName) Is DBNull.Value Then

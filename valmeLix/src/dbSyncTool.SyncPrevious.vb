@@ -148,22 +148,9 @@ Partial Public Class dbSyncTool
 
                                 Select Case col.DataType.Name.ToLower
                                     Case "datetime".ToLower
-                                        If tlb2.Rows(0)(col.ColumnName) Is DBNull.Value Then
-                                            colrow = "NULL"
-                                        Else
-                                            Dim _d_date As DateTime = tlb2.Rows(0)(col.ColumnName)
-                                            colrow = "'" & _d_date.ToString("yyyy-MM-dd HH:mm:ss") & "'"
-                                        End If
-
+                                        colrow = scriptDateTimeValue(tlb2.Rows(0)(col.ColumnName))
                                     Case "timespan".ToLower
-
-                                        If tlb2.Rows(0)(col.ColumnName) Is DBNull.Value Then
-                                            colrow = "NULL"
-                                        Else
-                                            Dim _d_time As TimeSpan = tlb2.Rows(0)(col.ColumnName)
-                                            colrow = "'" & _d_time.ToString & "'"
-                                        End If
-
+                                        colrow = scriptDateTimeValue(tlb2.Rows(0)(col.ColumnName))
                                     Case "String".ToLower
                                         If tlb2.Rows(0)(col.ColumnName) Is DBNull.Value Then
                                             tlb2.Rows(0)(col.ColumnName) = ""

@@ -370,6 +370,16 @@ Partial Public Class dbSyncTool
         Return "`" & name.Replace("`", "``") & "`"
     End Function
 
+    ''' <summary>
+    ''' A date or time column's value as the sync scripts write it: NULL for a null value, a
+    ''' date-time as 'yyyy-MM-dd HH:mm:ss', a time span by its ToString, e.g. '01:30:00'.
+    ''' </summary>
+    Private Shared Function scriptDateTimeValue(ByVal value As Object) As String
+        If value Is DBNull.Value Then Return "NULL"
+        If TypeOf value Is TimeSpan Then Return "'" & value.ToString & "'"
+        Return "'" & CDate(value).ToString("yyyy-MM-dd HH:mm:ss") & "'"
+    End Function
+
 #End Region
 
 End Class
