@@ -346,9 +346,7 @@ Partial Public Class talderexMdiParent
             Select Case e.KeyCode
                 Case Keys.Enter
                     'Search Keyword for Menu by TextBox
-                    Do While pnlSearch.Controls.Count > 0
-                        pnlSearch.Controls(0).Dispose()
-                    Loop
+                    disposeChildControls(pnlSearch)
                     pnlSearch.Controls.Clear()
                     For Each menu As talderexRAFiles In menulist
                         ' Entries whose id equals their type or group are headings and are left
