@@ -14,17 +14,17 @@ Partial Public Class talderexMdiParent
     ''' </summary>
     Private Sub bw_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bw.DoWork
         Dim yearSynced As Boolean = False
+        Dim updatePost As Integer
+        Dim ovipnClass As New talderexDatabaseTools
         Try
             'Variable
             Dim cipnClass As Type
             Dim ovipnObject As Object
-            Dim updatePost As Integer
             Dim sSQLCommand As String
             Dim postStatus As String = String.Empty
 
             'Worker
             updatePost = 0
-            Dim ovipnClass As New talderexDatabaseTools
 
             'Check form
             Select Case mdiFrmCall(0)
@@ -153,33 +153,17 @@ Partial Public Class talderexMdiParent
                     End Select
             End Select
 
-            'Updated yearend only if continues
-            Select Case mdiFrmCall(0)
-                Case "0030", "0031", "0035", "6801", "SR01", "J001", "0032", "0033"
-                    'Update yearend if yes enable consolidate to talderex year and chart of accounts
-                    updatePost = ovipnClass.talderexExecuteSQL("UPDATE " & talderexGV.talderexDatabaseName("talderex", False, "") & "." & _
-                                                           talderexGV.talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", "0011", "", "TableFinancialYear", "", "") & " " & _
-                                                           "SET `flddescription`= 'OPEN' WHERE " & _
-                                                           "fldtype = '" & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("companyId") & "") & "' AND " & _
-                                                           "fldid = '" & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("databaseYear") & "") & "'", 0, False)
-            End Select
-
         Catch ex As Exception
-            'Return yearend to open when the job stopped after setting it
-            If yearSynced Then
-                Try
-                    Dim resetClass As New talderexDatabaseTools
-                    Dim resetPost As Integer = resetClass.talderexExecuteSQL("UPDATE " & talderexGV.talderexDatabaseName("talderex", False, "") & "." & _
-                                                                 talderexGV.talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", "0011", "", "TableFinancialYear", "", "") & " " & _
-                                                                 "SET `flddescription`= 'OPEN' WHERE " & _
-                                                                 "fldtype = '" & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("companyId") & "") & "' AND " & _
-                                                                 "fldid = '" & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("databaseYear") & "") & "'", 0, False)
-                Catch resetEx As Exception
-                    renriZaVariables.talderexErrorHandler(resetEx)
-                End Try
-            End If
             renriZaVariables.talderexErrorHandler(ex)
         Finally
+            'Updated yearend back to open once the job set it to SYNC, whether or not the job completed
+            If yearSynced Then
+                updatePost = ovipnClass.talderexExecuteSQL("UPDATE " & talderexGV.talderexDatabaseName("talderex", False, "") & "." & _
+                                                       talderexGV.talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", "0011", "", "TableFinancialYear", "", "") & " " & _
+                                                       "SET `flddescription`= 'OPEN' WHERE " & _
+                                                       "fldtype = '" & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("companyId") & "") & "' AND " & _
+                                                       "fldid = '" & MySqlHelper.EscapeString(renriZaVariables.galreniaDictionary("databaseYear") & "") & "'", 0, False)
+            End If
         End Try
     End Sub
 
