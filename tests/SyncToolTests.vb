@@ -128,15 +128,19 @@ Public Class SyncToolTests
 
     Private Shared ReadOnly SyncTables As String() = {"clc_38_patient", "mst_01_customer", "mst_19_branch"}
 
-    ' The test's tables taken off both sync lists (their rows there, numbered by the shipped autono trigger).
-    Private Shared ReadOnly Unlisted As String = String.Concat({"srv", "web"}.Select(Function(prefix) "DELETE FROM " & prefix & "_01_def.def_0001_sync_tables WHERE fldtblname IN ('" & String.Join("', '", SyncTables) & "');"))
+    ' Tables taken off both sync lists (their rows there, numbered by the shipped autono trigger).
+    Private Shared Function Unlist(tables As String()) As String
+        Return String.Concat({"srv", "web"}.Select(Function(prefix) "DELETE FROM " & prefix & "_01_def.def_0001_sync_tables WHERE fldtblname IN ('" & String.Join("', '", tables) & "');"))
+    End Function
+
+    Private Shared ReadOnly Unlisted As String = Unlist(SyncTables)
 
     ' A shipped table of a module (its key column in the shipped settings) with the client's
     ' working copies, listed in both sync_tables (local set srv_01_<module>, remote web_01_<module>).
     ' The copies as Create Sync Databases makes them from a Create Single Database schema: without
     ' the unique key on mautono.
     Private Shared Sub ListSyncTable(moduleName As String, table As String)
-        Dim script As New Text.StringBuilder(String.Concat({"srv", "web"}.Select(Function(prefix) "DELETE FROM " & prefix & "_01_def.def_0001_sync_tables WHERE fldtblname = '" & table & "';")))
+        Dim script As New Text.StringBuilder(Unlist({table}))
         For Each db In SyncSchemas
             script.Append("DROP TABLE IF EXISTS `" & db & "`.`" & table & "`; CREATE TABLE `" & db & "`.`" & table & "` LIKE srv_01_" & moduleName & "." & table & ";" &
                           "ALTER TABLE `" & db & "`.`" & table & "` DROP INDEX IF EXISTS `mautono_UNIQUE`;")
