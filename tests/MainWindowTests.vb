@@ -498,6 +498,7 @@ Public Class MainWindowTests
         Dim id As String = "W8" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
         Dim phone As String = "04" & (100000 + New Random().Next(800000)).ToString
         Dim located As String = Nothing, chosen As String = Nothing, headers As String() = Nothing, ledgerHeaders As String() = Nothing, ledgerListed As New List(Of String)
+        Dim keyLocated As String = Nothing
         Dim messages As List(Of String) = WithEmployeeLookup(id, "Locate " & id, phone,
             Sub(setup, employeeID, lookup, grid, openList)
                 Dim searchText = Find(Of TextBox)(lookup, "searchText")
@@ -525,7 +526,22 @@ Public Class MainWindowTests
                 For Each row As DataRow In CType(grid.DataSource, DataTable).Rows
                     ledgerListed.Add(row("fldid") & "")
                 Next
-                PressKey(grid, Keys.Escape)
+                ' With the search key set to Telephone (the settings' Code List Search Key of the
+                ' employees), the ledger list loads located by telephone, and so does the next load,
+                ' whose Enter returns the code.
+                Dim searchKey = renriZaVariables.mlistCustom.First(Function(r) r.fldGroup = "03" AndAlso r.fldId = "CodeListSearchKey")
+                searchKey.fldValue = "Telephone"
+                Try
+                    reload()
+                    reload()
+                Finally
+                    searchKey.fldValue = "None"
+                End Try
+                Dim keyed As DataRow = CType(grid.DataSource, DataTable).Rows(0)
+                keyLocated = keyed("fldlocate") & "|" & keyed("fldid")
+                grid.CurrentCell = grid.Rows(0).Cells(1)
+                PressKey(grid, Keys.Enter)
+                keyLocated &= "|" & employeeID.Text
             End Sub)
         Assert.Empty(messages)
         Assert.Equal({"Locate", "Code", "Name", "Balance"}, headers)
@@ -533,6 +549,7 @@ Public Class MainWindowTests
         Assert.Equal(id, chosen)
         Assert.Equal({"Code", "Name", "Balance"}, ledgerHeaders)
         Assert.Equal({id}, ledgerListed)
+        Assert.Equal(phone & "|" & id & "|" & id, keyLocated)
     End Sub
 
     <Fact>

@@ -425,7 +425,7 @@ Public Class lstMasterCodeList
 
                             ' Reassigning the field lasts: from here on, every grid choice, key
                             ' handler and later query of this instance treats the list as
-                            ' CodeListLocate, with the locate column first in dest_fldList.
+                            ' CodeListLocate, with the locate column first in dFieldList.
                             If searchKey_str_chk.ToLower <> "None".ToLower Then
                                 listType = "CodeListLocate"
 
@@ -439,8 +439,9 @@ Public Class lstMasterCodeList
                                     Case "Alias".ToLower
                                         dest_fldList = talderexGV.talderexListObject(lo_list, "=", "Value", dbsType_str.Substring(4, 2), "", "", "", "fldremark").ToString.Split(",")(0)
                                 End Select
-                                dest_fldList = dest_fldList & talderexGV.talderexListObject(renriZaVariables.mlistDBupdate, "=", "Description", dbsType_str.Substring(4, 2), dbsType_str, "", "", "")
+                                dest_fldList = dest_fldList & "," & talderexGV.talderexListObject(renriZaVariables.mlistDBupdate, "=", "Description", dbsType_str.Substring(4, 2), dbsType_str, "", "", "")
                                 dest_fldList = dest_fldList + ",fldclbal"
+                                dFieldList = dest_fldList
                             End If
                     End Select
             End Select
