@@ -196,6 +196,12 @@ Public Class SyncToolTests
     <Fact>
     Public Sub SynchroniseMovesAChangedRowBothWays()
         PrepareDefaults("Synchronise")
+        ' Six active terminals, five of them (51-55) through this round already: their flags and
+        ' this one's add up to ten, so this push marks terminal 50 through too.
+        Sql("UPDATE web_01_def.def_0002_sync_defaults SET fldvalue = '6' WHERE fldid = 'activeCounters';" &
+            "UPDATE web_01_def.def_0002_sync_defaults SET fldvalue = '2' WHERE fldtype = 'counterFlag' AND fldid = '51';" &
+            "INSERT INTO web_01_def.def_0002_sync_defaults (mautono, fldgroup, fldid, fldtype, flddescription, fldvalue) VALUES " &
+            "(13, 'syncdate', '52', 'counterFlag', 'ENABLE', '2'), (14, 'syncdate', '53', 'counterFlag', 'ENABLE', '2'), (15, 'syncdate', '54', 'counterFlag', 'ENABLE', '2'), (16, 'syncdate', '55', 'counterFlag', 'ENABLE', '2')")
         PrepareSyncTable()
         PrepareBranches()
         Dim log As String = Nothing
@@ -211,6 +217,7 @@ Public Class SyncToolTests
         Assert.Equal("O'Neil there,no date,no time", BranchIn("srv", "VTB-2"))
         Assert.Equal("O'Brien here,no date,no time", BranchIn("web", "VTB-1"))
         Assert.Equal("Completed", Scalar("SELECT fldvalue FROM web_01_def.def_0002_sync_defaults WHERE fldgroup = 'pushStatus' AND fldid = 'Status'"))
+        Assert.Equal("2", Scalar("SELECT fldvalue FROM web_01_def.def_0002_sync_defaults WHERE fldtype = 'counterFlag' AND fldid = '50'"))
         Assert.Equal("OPEN", Scalar("SELECT flddescription FROM srv_talderex_6500.talderex_0011_financialyear"))
     End Sub
 

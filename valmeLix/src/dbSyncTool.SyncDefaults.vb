@@ -63,7 +63,7 @@ Partial Public Class dbSyncTool
                         ' enabled counterFlag fldvalue must hold integer text, or the evaluation
                         ' throws and the function returns False.
                         dTableCountFlags.Columns("fldvalueInt").Expression = "Convert(fldvalue, 'System.Int32')"
-                        Dim sumCounterFlags As String = dTableCountFlags.Compute("Sum(fldvalueInt)", "")
+                        Dim sumCounterFlags As Integer = dTableCountFlags.Compute("Sum(fldvalueInt)", "")
                         dTableCountFlags.Columns.Remove("fldvalueInt")
 
                         ' Each enabled terminal's counterFlag fldvalue steps 0, then 1, then 2
