@@ -257,9 +257,9 @@ Public Class talderexDBCompare
                 End If
             Next
 
-            ' ToTable copies the filtered rows into a new table, and the script generators read
-            ' column values from this grid.
-            dgvColumn.DataSource = dtCompare.DefaultView.ToTable
+            ' A view of its own over dtCompare's filtered rows: cell edits reach dtCompare, which
+            ' the compare adapter saves, and the script generators read column values from this grid.
+            dgvColumn.DataSource = New DataView(dtCompare, dtCompare.DefaultView.RowFilter, "", DataViewRowState.CurrentRows)
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)
         End Try
@@ -402,7 +402,7 @@ Public Class talderexDBCompare
             End If
 
             Dim dropLogFile As String = String.Empty
-            dropLogFile = My.Computer.FileSystem.CombinePath(fileName, "drop_log_triggers.sql")
+            dropLogFile = My.Computer.FileSystem.CombinePath(fileName, dbsName & "_drop_log_triggers.sql")
 
             If Not Directory.Exists(fileName) Then
                 Directory.CreateDirectory(fileName)
@@ -736,7 +736,7 @@ Public Class talderexDBCompare
                             Select Case drwColumn.Cells("column_type").Value.ToString.Split("(")(0)
                                 Case "varchar", "char"
                                     columnValue = "''"
-                                Case "int", "smallint"
+                                Case "int", "smallint", "tinyint", "mediumint", "bigint"
                                     columnValue = "'0'"
                                 Case "decimal"
                                     columnValue = "'0.00'"
@@ -744,6 +744,8 @@ Public Class talderexDBCompare
                                     columnValue = "'2000-01-01'"
                                 Case "time"
                                     columnValue = "'00:00:00'"
+                                Case "datetime", "timestamp"
+                                    columnValue = "'2000-01-01 00:00:00'"
                             End Select
                         Else
                             columnValue = drwColumn.Cells("column_value").Value
@@ -751,9 +753,10 @@ Public Class talderexDBCompare
 
                         ' Here restoreFields collects the SELECT list for the INSERT.
                         restoreFields &= columnValue & ", "
-                        ' column_value is used as the log table column to read from.
-                        restoreValues &= "`" & drwColumn.Cells("column_name").Value & "` = logtbl.`" & drwColumn.Cells("column_value").Value & "`, "
-                        restoreUpdate &= "orgtbl.`" & drwColumn.Cells("column_name").Value & "` = logtbl.`" & drwColumn.Cells("column_value").Value & "`, "
+                        ' column_value is used as the log table column to read from; a column with
+                        ' none (missing on the client) takes the default above.
+                        restoreValues &= "`" & drwColumn.Cells("column_name").Value & "` = " & If(drwColumn.Cells("column_value").Value.ToString = "", columnValue, "logtbl.`" & drwColumn.Cells("column_value").Value & "`") & ", "
+                        restoreUpdate &= "orgtbl.`" & drwColumn.Cells("column_name").Value & "` = " & If(drwColumn.Cells("column_value").Value.ToString = "", columnValue, "logtbl.`" & drwColumn.Cells("column_value").Value & "`") & ", "
                     Next
 
                     columnList = columnList.Remove(columnList.Length - 2, 2)
