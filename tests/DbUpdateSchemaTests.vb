@@ -100,12 +100,15 @@ Public Class DbUpdateSchemaTests
             "ALTER `def_0000_defaults`.", "ALTER `def_0018_partition` - `fldautono_UNIQUE`", "ALTER `def_0018_partition` - `fldautono_UNIQUE`",
             "ALTER `def_0018_partition`.", "ALTER `def_0019_autonumber`.", "CREATE `acc_95_quotation_mst`"}
         Dim errors1 As String = Nothing, log1 As String = Nothing, version1 As String = Nothing, errors2 As String = Nothing
-        Dim version2 As String = Nothing, columns As String = Nothing, balances As String = Nothing
+        Dim version2 As String = Nothing, columns As String = Nothing, balances As String = Nothing, terminal As String = Nothing
         Dim messages = WithConsole(Sub(console)
                                        OnScratchServer(Sub()
                                                            Query("INSERT INTO srv_talderex_6500.talderex_6500_defaults (defgroup, defid) VALUES ('0000', 'standin')")
                                                            Query("INSERT INTO srv_01_mst.mst_01_customer (flddebtorid, flddebtordtbal, flddebtorclbal) VALUES ('BAL-1', 100, 30), ('BAL-2', 7, 2)")
+                                                           ' No terminal yet: I seeds this one's row.
+                                                           Query("DELETE FROM srv_talderex_6500.talderex_6500_terminal")
                                                            RunConfirmed(console, "lnklblStructure_Font_7")
+                                                           terminal = Query("SELECT CONCAT_WS(',', fldgroup, fldtype, flddescription) FROM srv_talderex_6500.talderex_6500_terminal")
                                                            balances = Query("SELECT CONCAT(fldid, ':', flddtbal, '/', fldclbal) FROM srv_01_mst.mst_01_customer_balance WHERE fldid LIKE 'BAL-%' ORDER BY fldid")
                                                            errors1 = Find(Of RichTextBox)(console, "rtbErrorLog").Text
                                                            log1 = Find(Of RichTextBox)(console, "rtbLog").Text
@@ -125,6 +128,8 @@ Public Class DbUpdateSchemaTests
         Assert.Equal("20220110", version1)
         ' The customers' balances moved into the balance table before I dropped them from the master.
         Assert.Equal("BAL-1:100.0000/30.0000" & vbLf & "BAL-2:7.0000/2.0000", balances)
+        ' Terminal 50 in company 01's branch 01.
+        Assert.Equal("50,0101,01", terminal)
         Assert.Equal("", errors2)
         Assert.Equal("02_20220201", version2)
         ' I created mst_00_country; II added the terminal's status and made the short text columns CHAR.

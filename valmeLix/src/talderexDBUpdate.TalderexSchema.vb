@@ -58,7 +58,7 @@ Partial Public Class talderexDBUpdate
             countInt = Val(talderexDbsTool.talderexScalarDataValue("COUNT(*)", "talderex_6500_terminal", "", False).ToString)
             If countInt = 0 Then
                 ra = Me("INSERT " & talderexDBAName & ".`talderex_6500_terminal`", "INSERT INTO " & talderexDBAName & ".`talderex_6500_terminal` (`fldgroup`, `fldtype`, `fldid`, `flddescription`, `fldvalue`) VALUES " & _
-                         "('50', '" & EscapeStructureValue(renriZa.renriZaVariables.galreniaDictionary.Item("companyId")) & "', '01'), '" & EscapeStructureValue(renriZa.renriZaVariables.galreniaDictionary.Item("productId")) & "', '" & EscapeStructureValue(renriZa.renriZaVariables.galreniaDictionary.Item("companyId")) & "', '" & EscapeStructureValue(renriZa.renriZaVariables.galreniaDictionary.Item("companyName")) & "')")
+                         "('50', '" & EscapeStructureValue(renriZa.renriZaVariables.galreniaDictionary.Item("companyId")) & "01', '" & EscapeStructureValue(renriZa.renriZaVariables.galreniaDictionary.Item("productId")) & "', '" & EscapeStructureValue(renriZa.renriZaVariables.galreniaDictionary.Item("companyId")) & "', '" & EscapeStructureValue(renriZa.renriZaVariables.galreniaDictionary.Item("companyName")) & "')")
             End If
 
             ' Looks for the financial year table in the "def" schema. It is moved only if it is
