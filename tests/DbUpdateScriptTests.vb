@@ -362,10 +362,21 @@ Public Class DbUpdateScriptTests
                         results.Add(DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(CONCAT(fldstorid, ':', fldprodid, ':', pcurrent + fldclbal) ORDER BY fldstorid) FROM srv_01_prd.prd_08_stores_balance"))
                         Generate(console, "BRANCHCONTROLACCOUNTS") : Go(console)
                         results.Add(DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(DISTINCT fldid ORDER BY fldid) FROM srv_01_def.def_0000_defaults WHERE fldgroup = '0014'"))
+                        ' The TX edition's default masters hold two more employees; its own tables (txt),
+                        ' which the shipped database of this edition (SC) doesn't hold, come after them.
+                        Dim edition As String = renriZaVariables.galreniaDictionary("versionName")
+                        renriZaVariables.galreniaDictionary("versionName") = "TX"
+                        Try
+                            Generate(console, "DEFAULTMASTERS") : results.Add(Go(console))
+                        Finally
+                            renriZaVariables.galreniaDictionary("versionName") = edition
+                        End Try
+                        results.Add(DbUpdateSchemaTests.Query("SELECT GROUP_CONCAT(fldemployeename ORDER BY fldemployeeid) FROM srv_01_mst.mst_03_employees"))
                     End Sub)
             End Sub, "SC", folder, folder)
-        Assert.Empty(messages)
-        Assert.Equal({"Executed!", "1:General Customer/24", "1:1550000000016,2:2550000000015", "TrueExecuted!", "0850-000001:0550-000001:0.00,0850-000002:0550-000001:0.00", ",0101"}, results.ToArray)
+        Assert.Contains("Table 'srv_01_txt.txt_11_size' doesn't exist", Assert.Single(messages))
+        Assert.Equal({"Executed!", "1:General Customer/24", "1:1550000000016,2:2550000000015", "TrueExecuted!", "0850-000001:0550-000001:0.00,0850-000002:0550-000001:0.00", ",0101",
+                      "Executed!", "General Employee,Cutting Master,Tailor"}, results.ToArray)
     End Sub
 
     ' Sync Tracking (SC: def and the journal) on the shipped company 01, on a server of its own:

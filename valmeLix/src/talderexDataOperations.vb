@@ -646,10 +646,10 @@ Public Class talderexDataOperations
                 If renriZa.renriZaVariables.galreniaDictionary("versionName") = "TX" Then
                     sw.WriteLine("('0350-000001', 'General Employee', '', '0650-000003', ")
                     sw.WriteLine(" '', '', '', '', '', '', 'On Account', '50', '0350-000001', '" & Format(Now.Date, "yyyy-MM-dd") & "', '" & Format(TimeOfDay, "HH:mm:ss") & "'), ")
-                    sw.WriteLine("'0350-000002', 'Cutting Master', '', '0650-000016',  ")
-                    sw.WriteLine("'0.00', '0.00', '', '', '', '', '', '', 'On Account', '50', '0350-000001', '" & Format(Now.Date, "yyyy-MM-dd") & "', '" & Format(TimeOfDay, "HH:mm:ss") & "'), ")
-                    sw.WriteLine("'0350-000003', 'Tailor', '', '0650-000017',  ")
-                    sw.WriteLine("'687.00', '0.00', '', '', '', '', '', '', 'On Account', '50', '0350-000001', '" & Format(Now.Date, "yyyy-MM-dd") & "', '" & Format(TimeOfDay, "HH:mm:ss") & "'); ")
+                    sw.WriteLine("('0350-000002', 'Cutting Master', '', '0650-000016',  ")
+                    sw.WriteLine("'', '', '', '', '', '', 'On Account', '50', '0350-000001', '" & Format(Now.Date, "yyyy-MM-dd") & "', '" & Format(TimeOfDay, "HH:mm:ss") & "'), ")
+                    sw.WriteLine("('0350-000003', 'Tailor', '', '0650-000017',  ")
+                    sw.WriteLine("'', '', '', '', '', '', 'On Account', '50', '0350-000001', '" & Format(Now.Date, "yyyy-MM-dd") & "', '" & Format(TimeOfDay, "HH:mm:ss") & "'); ")
                 Else
                     sw.WriteLine("('0350-000001', 'General Employee', '', '0650-000003', ")
                     sw.WriteLine(" '', '', '', '', '', '', 'On Account', '50', '0350-000001', '" & Format(Now.Date, "yyyy-MM-dd") & "', '" & Format(TimeOfDay, "HH:mm:ss") & "'); ")
