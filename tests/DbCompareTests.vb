@@ -45,6 +45,11 @@ Public Class DbCompareTests
                      End Sub, answers)
     End Function
 
+    ' A double-click on the grid's current cell, as the mouse gives it.
+    Private Shared Sub DoubleClickCurrent(grid As DataGridView)
+        GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New DataGridViewCellEventArgs(0, grid.CurrentCell.RowIndex)})
+    End Sub
+
     <Fact>
     Public Sub CompareMarksMissingAndChangedColumns()
         MakeDatabases()
@@ -69,14 +74,14 @@ Public Class DbCompareTests
                                     ClickLink(Find(Of LinkLabel)(compare, "lnklblSave_Font_7"))
                                     Dim schemas = Find(Of DataGridView)(compare, "dgvSchema")
                                     schemas.CurrentCell = schemas.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells(0).Value = "srv_01_mst").Cells(0)
-                                    GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(schemas, {New DataGridViewCellEventArgs(0, schemas.CurrentCell.RowIndex)})
+                                    DoubleClickCurrent(schemas)
                                     Dim tableGrid = Find(Of DataGridView)(compare, "dgvTable")
                                     For Each row As DataGridViewRow In tableGrid.Rows
                                         If Not row.IsNewRow Then tables.Add(row.Cells("table_name").Value)
                                     Next
                                     ' A value edited in the column grid of a double-clicked table is saved too.
                                     tableGrid.CurrentCell = tableGrid.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells("table_name").Value = "mst_9915_cmptest").Cells("table_name")
-                                    GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tableGrid, {New DataGridViewCellEventArgs(0, tableGrid.CurrentCell.RowIndex)})
+                                    DoubleClickCurrent(tableGrid)
                                     Find(Of DataGridView)(compare, "dgvColumn").Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells("column_name").Value = "fldname").Cells("column_value").Value = "fldid"
                                     ClickLink(Find(Of LinkLabel)(compare, "lnklblSave_Font_7"))
                                 End Sub)
@@ -103,7 +108,7 @@ Public Class DbCompareTests
                                     Dim schemas = Find(Of DataGridView)(compare, "dgvSchema")
                                     For Each schema As DataGridViewRow In schemas.Rows
                                         schemas.CurrentCell = schema.Cells(0)
-                                        GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(schemas, {New DataGridViewCellEventArgs(0, schema.Index)})
+                                        DoubleClickCurrent(schemas)
                                         CallByName(compare, "procedureImportData", CallType.Method, schema.Cells(0).Value, folder)
                                     Next
                                 End Sub)

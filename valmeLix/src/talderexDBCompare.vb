@@ -755,8 +755,9 @@ Public Class talderexDBCompare
                         restoreFields &= columnValue & ", "
                         ' column_value is used as the log table column to read from; a column with
                         ' none (missing on the client) takes the default above.
-                        restoreValues &= "`" & drwColumn.Cells("column_name").Value & "` = " & If(drwColumn.Cells("column_value").Value.ToString = "", columnValue, "logtbl.`" & drwColumn.Cells("column_value").Value & "`") & ", "
-                        restoreUpdate &= "orgtbl.`" & drwColumn.Cells("column_name").Value & "` = " & If(drwColumn.Cells("column_value").Value.ToString = "", columnValue, "logtbl.`" & drwColumn.Cells("column_value").Value & "`") & ", "
+                        Dim logValue As String = If(drwColumn.Cells("column_value").Value.ToString = "", columnValue, "logtbl.`" & drwColumn.Cells("column_value").Value & "`")
+                        restoreValues &= "`" & drwColumn.Cells("column_name").Value & "` = " & logValue & ", "
+                        restoreUpdate &= "orgtbl.`" & drwColumn.Cells("column_name").Value & "` = " & logValue & ", "
                     Next
 
                     columnList = columnList.Remove(columnList.Length - 2, 2)
